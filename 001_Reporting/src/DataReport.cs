@@ -1,0 +1,317 @@
+using System;
+using System.Diagnostics;
+using System.Globalization;
+using System.IO;
+using System.Reflection;
+using System.Xml;
+using Obmevel.Graphics;
+using Obmevel.Report;
+using Obmevel.Report.Grid;
+using Obmevel.Report.Section;
+using Obmevel.Report.Text;
+using Brushes = Obmevel.Graphics.Brushes;
+using Font = Obmevel.Graphics.Font;
+using FontStyle = Obmevel.Graphics.FontStyle;
+using Image = Obmevel.Graphics.Image;
+using Pens = Obmevel.Graphics.Pens;
+using Style = Obmevel.Report.Text.Style;
+
+namespace Reporting
+{
+    /// <summary>
+    /// Shared page setup, styles and table helpers for all report types. InitialiseReport must run
+    /// before any method that uses section or header.
+    /// </summary>
+    class DataReport
+    {
+        internal Report report;
+        internal ISection section;
+        internal IHeader header;
+        protected ReportParameters reportParams;
+        private readonly string logoFileName;
+        protected int numberChannels;
+
+        protected static Style headerStyle = new Style(new Font("Arial", 8f), Brushes.Black);
+        protected static Style titleStyle = new Style(new Font("Arial", 16, FontStyle.Bold), Brushes.Black);
+        protected static Style subTitleStyle = new Style(new Font("Arial", 10, FontStyle.Bold), Brushes.Black);
+        protected static Style valueStyle = new Style(new Font("Arial", 8f), Brushes.Black);
+        protected static Style typeStyle = new Style(new Font("Arial", 8, FontStyle.Bold), Brushes.Black);
+        protected static Style channelStyle = new Style(new Font("Arial", 8, FontStyle.Underline), Brushes.Black);
+        protected static Style tableTitleStyle = new Style(new Font("Arial", 7, FontStyle.Bold), Brushes.White);
+        protected static Brush tableHeaderBrush = Brushes.SaddleBrown;
+        protected static Style tableValueStyle = new Style(new Font("Arial", 7f), Brushes.Black);
+        protected static Style watermarkStyle = new Style(new Font("Arial", 60), Brushes.Gainsboro);
+
+        public DataReport(ReportParameters reportParams, string logoFileName)
+        {
+            this.reportParams = reportParams;
+            // The logo is resolved next to the entry executable rather than the working directory,
+            // so it is found however the program is started.
+            this.logoFileName = Path.Combine(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location), logoFileName);
+        }
+
+        protected void InitialiseReport()
+        {
+            report = new Report();
+            var assembly = Assembly.GetExecutingAssembly();
+            if (assembly != null && assembly.Location != null)
+            {
+                var versionInfo = FileVersionInfo.GetVersionInfo(assembly.Location);
+                report.Info.Title = "Analysis Report";
+                report.Info.Author = versionInfo.CompanyName;
+                report.Info.Copyright = versionInfo.LegalCopyright;
+            }
+            // The section must exist before the header, because the header is added to it and
+            // sized from its page settings.
+            InitialiseSection();
+            InitialiseHeader();
+        }
+
+        private void InitialiseSection()
+        {
+            section = report.AddSection();
+            section.PageSize = PageSizes.A4;
+            section.PageSpacings.All = 35;
+            section.PageNumbering = new PageNumbering();
+            section.PageNumbering.Style = new Style(Fonts.Arial, Brushes.Black);
+            section.PageNumbering.Template = Properties.Resources.ReportNumbering;
+            // Continue and SkipFirst=false number every page, the first included, starting from 1.
+            section.PageNumbering.Continue = true;
+            section.PageNumbering.SkipFirst = false;
+            section.PageNumbering.Alignment = PageNumberAlignment.Right;
+            section.PageNumbering.OffsetX = -10f;
+
+            // A value of 1 marks the report as unapproved; any other value, including 0 when the
+            // element is missing, gives no watermark.
+            if (reportParams.ApprovedValue == 1)
+            {
+                var stationery = section.AddStationery();
+                // Repeat places the stationery on every page, so the watermark text is drawn twice
+                // on each page, once in the lower half and once in the upper half.
+                stationery.Repeat = true;
+                var stationeryText = stationery.AddText(70f, 650f, -30f);
+                stationeryText.Style = watermarkStyle;
+                stationeryText.AddContent(Properties.Resources.Unapproved);
+                stationeryText = stationery.AddText(70f, 250f, -30f);
+                stationeryText.Style = watermarkStyle;
+                stationeryText.AddContent(Properties.Resources.Unapproved);
+            }
+        }
+
+        private void InitialiseHeader()
+        {
+            header = section.AddHeader();
+            header.Height = 50;
+            header.Repeat = true;
+            var image = new Image(logoFileName);
+            // Right-aligns the logo inside the right margin: page width minus the 35-point spacing
+            // minus the image width.
+            header.AddImage(image, section.PageSize.Width - section.PageSpacings.Right - image.Width, 0);
+            var assembly = Assembly.GetExecutingAssembly();
+            if (assembly != null && assembly.Location != null)
+            {
+                var versionInfo = FileVersionInfo.GetVersionInfo(assembly.Location);
+                var version = versionInfo.FileMajorPart.ToString(CultureInfo.InvariantCulture) + "." + versionInfo.FileMinorPart.ToString(CultureInfo.InvariantCulture);
+                IText text = header.AddText(0, 0);
+                text.Style = headerStyle;
+                text.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.ReportVersionFormat, versionInfo.ProductName, version));
+                text = header.AddText(0, 12);
+                text.Style = headerStyle;
+                // The zone name shown switches to the daylight name while daylight saving is in
+                // effect, so it matches the printed local time.
+                var isDSTCurrent = TimeZone.CurrentTimeZone.StandardName;
+                if (TimeZone.CurrentTimeZone.IsDaylightSavingTime(DateTime.Now)) isDSTCurrent = TimeZone.CurrentTimeZone.DaylightName;
+                text.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.ReportDate, DateTime.Now.ToLocalTime().ToShortTimeString(), DateTime.Now.ToLocalTime().ToShortDateString(), isDSTCurrent));
+            }
+        }
+
+        /// <summary>
+        /// Reads only the first NumberOfChannels element of the experiment file and stops. If the
+        /// file is missing or malformed, numberChannels keeps its previous value, 0 by default.
+        /// </summary>
+        protected void CheckNumberChannels()
+        {
+            try
+            {
+                using (var inputTextReader = new XmlTextReader(reportParams.ExperimentFileName))
+                {
+                    inputTextReader.WhitespaceHandling = WhitespaceHandling.None;
+                    var numberChannelsFound = false;
+                    // The loop condition is checked only after Read, so the loop ends on the pass
+                    // after the value is found.
+                    while (inputTextReader.Read() && !numberChannelsFound)
+                    {
+                        if (inputTextReader.NodeType == XmlNodeType.Element)
+                        {
+                            switch (inputTextReader.Name)
+                            {
+                                case "NumberOfChannels":
+                                    numberChannels = Convert.ToInt32(GetElementValue(inputTextReader), CultureInfo.InvariantCulture);
+                                    numberChannelsFound = true;
+                                    break;
+                            }
+                        }
+                    }
+                }
+            }
+            catch (XmlException)
+            {
+            }
+            catch (FileNotFoundException)
+            {
+            }
+        }
+
+        protected void AddGap()
+        {
+            var gap = section.AddGap();
+            // A fixed 10-point vertical space, also placed before every results grid.
+            gap.Height = new FixedHeight(10);
+        }
+
+        /// <summary>
+        /// Creates a two-column name/value grid whose columns split 30:70, with a subtitle above
+        /// it.
+        /// </summary>
+        protected void AddResultsGrid(out IGrid grid, string name)
+        {
+            AddGap();
+            var text = section.AddText();
+            text.Style = subTitleStyle;
+            text.AddContent(name);
+            grid = section.AddGrid();
+            grid.Borders = new Borders(Pens.White, Pens.Black);
+            IColumn column = grid.AddColumn();
+            column.Width = new RelativeWidth(30);
+            column = grid.AddColumn();
+            column.Width = new RelativeWidth(70);
+        }
+
+        /// <summary>
+        /// A null grid is ignored, so callers may pass a grid that was never created.
+        /// </summary>
+        protected static void AddGridRow(IGrid grid, string rowName, string rowValue)
+        {
+            if (grid == null)
+            {
+                return;
+            }
+            IRow row = grid.AddRow();
+            AddRowCell(row, typeStyle, rowName);
+            AddRowCell(row, valueStyle, rowValue);
+        }
+
+        protected static void AddChannelGridRow(IGrid grid, string rowName)
+        {
+            if (grid == null)
+            {
+                return;
+            }
+            IRow row = grid.AddRow();
+            AddRowCell(row, channelStyle, rowName);
+        }
+
+        protected static void AddRowCell(IRow row, Style style, string content)
+        {
+            ICell cell = row.AddCell();
+            cell.Paddings.All = 1;
+            cell.Alignment.Vertical = Alignment.Middle;
+            IText text = cell.AddText();
+            text.Style = style;
+            text.AddContent(content);
+        }
+
+        protected static void AddColumn(IGrid table, string title)
+        {
+            IColumn column = table.AddColumn();
+            // Every table column is a fixed 60 points wide, so wide tables can run past the page
+            // width.
+            column.Width = new FixedWidth(60);
+            ICell cell = table.Header.AddCell();
+            cell.Borders = new Borders(Pens.Black);
+            cell.Paddings.All = 3;
+            cell.Background.Brush = tableHeaderBrush;
+            cell.Alignment.Vertical = Alignment.Bottom;
+            IText text = cell.AddText();
+            text.Style = tableTitleStyle;
+            text.AddContent(title);
+            text.Alignment = TextAlignment.Center;
+        }
+
+        protected static void AddValue(IRow row, string value)
+        {
+            var text = AddAnyValue(row, value);
+            if (text != null) text.Alignment = TextAlignment.Right;
+        }
+        
+        protected static void AddValueLeft(IRow row, string value)
+        {
+            var text = AddAnyValue(row, value);
+            if (text != null) text.Alignment = TextAlignment.Left;
+        }
+
+        /// <summary>
+        /// The cell is always added, even for a null value, so the columns stay aligned. Null
+        /// returns null, which is why the callers check before setting alignment.
+        /// </summary>
+        protected static IText AddAnyValue(IRow row, string value)
+        {
+            ICell cell = row.AddCell();
+            cell.Borders = new Borders(Pens.Black);
+            cell.Paddings.All = 1;
+            cell.Alignment.Vertical = Alignment.Bottom;
+            if (value != null)
+            {
+                IText text = cell.AddText();
+                text.Style = tableValueStyle;
+                text.AddContent(value);
+                return text;
+            }
+            return null;
+        }
+
+        protected static string GetRectangleValues(XmlTextReader reader)
+        {
+            var left = reader.GetAttribute("Left");
+            var right = reader.GetAttribute("Right");
+            var top = reader.GetAttribute("Top");
+            var bottom = reader.GetAttribute("Bottom");
+            // The values are attribute strings taken as they stand; a missing attribute is passed
+            // to the format as null.
+            return string.Format(CultureInfo.InvariantCulture, Properties.Resources.RectangleFormat, left, right, top, bottom);
+        }
+
+        /// <summary>
+        /// Packs the lane and band numbers into one sortable number: lane 3, band 12 gives 3.0012.
+        /// This stays unique only while band numbers are below 10000.
+        /// </summary>
+        protected static double GetBandValues(XmlTextReader reader) 
+        {
+            double laneNumber = Convert.ToDouble(reader.GetAttribute("LaneNumber"), CultureInfo.InvariantCulture);
+            double bandNumber = Convert.ToDouble(reader.GetAttribute("BandNumber"), CultureInfo.InvariantCulture);
+            return (laneNumber + (bandNumber / 10000));
+        }
+
+        /// <summary>
+        /// Same contract as ReportParameters.GetElementValue: returns the first text child, or null
+        /// for an empty element.
+        /// </summary>
+        protected static string GetElementValue(XmlTextReader reader)
+        {
+            while (reader.Read())
+            {
+                if (reader.NodeType == XmlNodeType.Text)
+                {
+                    var str = reader.Value;
+                    reader.Skip();
+                    return str;
+                }
+                if (reader.NodeType == XmlNodeType.EndElement)
+                {
+                    return null;
+                }
+            }
+            return null;
+        }
+    }
+}

@@ -1,0 +1,6 @@
+''' <summary>
+''' Controls dock to the top, so the last one added appears topmost.
+''' </summary>
+Public Class ctrSocketsPalette
+
+End Class

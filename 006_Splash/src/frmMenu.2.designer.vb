@@ -1,0 +1,52 @@
+Partial Class frmMenu
+    Inherits FloatingHint.ContainerForm
+
+    Private WithEvents pnlStart As System.Windows.Forms.TableLayoutPanel
+    Private WithEvents pnlStartButtons As System.Windows.Forms.FlowLayoutPanel
+    Private WithEvents lnkStartUpgrade As System.Windows.Forms.LinkLabel
+    Private WithEvents tmrTick As System.Windows.Forms.Timer
+    Private WithEvents pnlTop As frmMenu.DBPanel
+    Private WithEvents pnlUp As System.Windows.Forms.Panel
+    Private WithEvents btnHome As RoundButton
+    Private WithEvents btnUp As RoundButton
+    Private WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Private WithEvents pnlEdit As System.Windows.Forms.TableLayoutPanel
+    Private WithEvents pnlEditButtons As System.Windows.Forms.Panel
+    Private WithEvents btnDelete As System.Windows.Forms.Button
+    Private WithEvents btnMoveDown As System.Windows.Forms.Button
+    Private WithEvents btnMoveUp As System.Windows.Forms.Button
+    Private WithEvents pnlSearch As System.Windows.Forms.TableLayoutPanel
+    Private WithEvents pnlPreview As System.Windows.Forms.Panel
+    Private WithEvents btnAdd As System.Windows.Forms.Button
+    Private WithEvents tvResources As System.Windows.Forms.TreeView
+    Private WithEvents pnlFolders As System.Windows.Forms.Panel
+    Private WithEvents lstFiles As System.Windows.Forms.ListView
+    Private WithEvents tvFolders As FolderTree
+    Private WithEvents lblEditExplain As System.Windows.Forms.Label
+    Private WithEvents pnlResourceSettings As System.Windows.Forms.FlowLayoutPanel
+    Private WithEvents chkOnlyAvailable As System.Windows.Forms.CheckBox
+    Private WithEvents pnlAgeLine As System.Windows.Forms.FlowLayoutPanel
+    Private WithEvents nudAgeMinimum As System.Windows.Forms.NumericUpDown
+    Private WithEvents nudAgeMaximum As System.Windows.Forms.NumericUpDown
+    Private WithEvents cmbSubject As System.Windows.Forms.ComboBox
+    Private WithEvents tmrResourceSearch As System.Windows.Forms.Timer
+    Private WithEvents Label3 As System.Windows.Forms.Label
+    Private WithEvents txtResourceSearch As System.Windows.Forms.TextBox
+    Private WithEvents lblFilesNone As System.Windows.Forms.Label
+    Private WithEvents pnlFiles As System.Windows.Forms.Panel
+    Private WithEvents pnlActivities As System.Windows.Forms.TableLayoutPanel
+    Private WithEvents btnAddActivity As System.Windows.Forms.Button
+    Private WithEvents pnlEditBody As System.Windows.Forms.Panel
+    Private WithEvents pnlAuto As System.Windows.Forms.TableLayoutPanel
+    Private WithEvents lnkManual As System.Windows.Forms.LinkLabel
+    Private WithEvents btnAddPage As System.Windows.Forms.Button
+    Private WithEvents btnEdit As System.Windows.Forms.Button
+    Private WithEvents btnAddFolder As System.Windows.Forms.Button
+    Private WithEvents pnlUsers As System.Windows.Forms.TableLayoutPanel
+    Private WithEvents pnlUserButtons As System.Windows.Forms.FlowLayoutPanel
+    Private WithEvents btnUserAdd As System.Windows.Forms.Button
+    Private WithEvents btnUserDelete As System.Windows.Forms.Button
+    Private WithEvents btnUserRename As System.Windows.Forms.Button
+    Private WithEvents btnUserExport As System.Windows.Forms.Button
+    Private WithEvents btnUserImport As System.Windows.Forms.Button
+End Class

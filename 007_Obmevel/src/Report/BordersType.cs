@@ -1,0 +1,12 @@
+namespace Obmevel.Report
+{
+	// public
+	public enum BordersType
+	{
+		/// <summary>
+		/// Round means the borders carry corner settings.
+		/// </summary>
+		Default,
+		Round,
+	}
+}

@@ -1,0 +1,85 @@
+using System;
+using System.Collections.Generic;
+using Obmevel.Graphics;
+using Obmevel.Report.Flow;
+using Obmevel.Report.List;
+using Obmevel.Report.Repeater;
+using Obmevel.Report.Slot;
+using Text = Obmevel.Report.Text;
+using Tree = Obmevel.Report.Tree;
+
+namespace Obmevel.Report.Grid
+{
+    /// <summary>
+    /// Grid cell: a content container with spans that reach into neighbouring columns and rows.
+    /// </summary>
+    public interface ICell : IElement
+    {
+        IRow Row { get; }
+
+        Alignment Alignment { get; set; }
+
+        Borders Borders { get; set; }
+
+        Paddings Paddings { get; set; }
+
+        Background Background { get; set; }
+
+        Foreground Foreground { get; set; }
+
+        /// <summary>
+        /// Number of grid columns this cell covers.
+        /// </summary>
+        int ColSpan { get; set; }
+
+        /// <summary>
+        /// Number of rows this cell covers.
+        /// </summary>
+        int RowSpan { get; set; }
+
+        /// <summary>
+        /// Cells take the same content kinds as other containers, but no column break.
+        /// </summary>
+        Text.IText AddText();
+        IImage AddImage();
+        IImage AddImage(Image image);
+        IMetafile AddMetafile();
+        IMetafile AddMetafile(Metafile metafile);
+        IFrame AddFrame(string factoryId, string extensionId);
+        IGroup AddGroup();
+
+        IGrid AddGrid();
+
+        ISlot AddSlot();
+
+        IList AddList();
+
+        Tree.ITree AddTree();
+
+        IFlow AddFlow();
+
+        ISite AddSite();
+
+        ICanvas AddCanvas();
+
+        IRepeater AddRepeater();
+
+        IPageNumber AddPageNumber();
+        IPageReference AddPageReference(string reference);
+        IPageBreak AddPageBreak();
+        IGap AddGap();
+
+        void Clear();
+        void Remove(IElement element);
+
+        /// <summary>
+        /// Index-taking overloads pass the element's position along with it.
+        /// </summary>
+        IElement Find(Predicate<IElement> match);
+        IElement Find(Func<IElement, int, bool> match);
+        List<IElement> Select(Predicate<IElement> match);
+        List<IElement> Select(Func<IElement, int, bool> match);
+        void Perform(Predicate<IElement> match, Action<IElement> action);
+        void Perform(Func<IElement, int, bool> match, Action<IElement> action);
+    }
+}

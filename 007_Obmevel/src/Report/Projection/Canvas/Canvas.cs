@@ -1,0 +1,435 @@
+using System;
+using System.IO;
+using Obmevel.Graphics;
+using Obmevel.Utils;
+using R = Obmevel.Report;
+
+namespace Obmevel.Report.Projection.Canvas
+{
+	/// <summary>
+	/// Projects a report canvas by replaying its recorded command stream.
+	/// </summary>
+	internal class Canvas : Projection.Area
+	{
+		private R.Canvas _canvas;
+
+		public Canvas(R.Canvas canvas)
+		{
+			_canvas = canvas;
+		}
+
+		public override void Draw(IGraphics graphics)
+		{
+			if (Width <= 0 || Height <= 0)
+				return;
+
+			Point point = ClientToView(0, 0);
+			float X = point.X;
+			float Y = point.Y;
+			
+			float x = X + _scene.Left;
+			float y = Y + _scene.Top;
+			// The translation moves the recorded coordinates into view space, and the save and
+			// restore keep it from affecting later elements.
+			graphics.SaveState();
+			graphics.Translate(x, y);
+			Playback(graphics, _canvas.Stream, _canvas.Report);
+			graphics.RestoreState();
+		}
+
+		/// <summary>
+		/// Each record is a one-byte opcode followed by its operands, and the operand order must
+		/// match the writer exactly. Unknown opcodes read no operands, so anything after one is
+		/// misread. Font, brush, pen and image operands are indexes into the report's tables.
+		/// </summary>
+		private static void Playback(IGraphics graphics, Stream stream, Report report)
+		{
+			Obmevel.Report.Canvas.Reader crb = new Obmevel.Report.Canvas.Reader(stream);
+			// Replay always starts at the beginning, whatever position an earlier read left
+			// behind.
+			crb.Stream.Position = 0;
+			while (true)
+			{
+				// ReadByte returning -1 marks the end of the stream and is the only way the loop
+				// stops.
+				int b = crb.ReadByte();
+				if (b == -1)
+					break;
+
+				switch (b)
+				{
+					// Font
+					case 1:
+					{
+						graphics.Font = report.Fonts[crb.ReadInt()];
+						break;
+					}
+					// No Font
+					case 2:
+					{
+						graphics.Font = null;
+						break;
+					}
+					// Brush
+					case 3:
+					{
+						graphics.Brush = report.Brushes[crb.ReadInt()];
+						break;
+					}
+					// No Brush
+					case 4:
+					{
+						graphics.Brush = null;
+						break;
+					}
+					// Pen
+					case 5:
+					{
+						graphics.Pen = report.Pens[crb.ReadInt()];
+						break;
+					}
+					// No Pen
+					case 6:
+					{
+						graphics.Pen = null;
+						break;
+					}
+					// CharSpacing
+					case 7:
+					{
+						graphics.CharSpacing = crb.ReadFloat();
+						break;
+					}
+					// AlternateFill
+					case 8:
+					{
+						graphics.AlternateFill = crb.ReadBoolean();
+						break;
+					}
+					// SaveClip
+					case 9:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float w = crb.ReadFloat();
+						float h = crb.ReadFloat();
+						graphics.SaveClip(x, y, w, h);
+						break;
+					}
+					// RestoreClip
+					case 10:
+					{
+						graphics.RestoreClip();
+						break;
+					}
+					// SaveState
+					case 11:
+					{
+						graphics.SaveState();
+						break;
+					}
+					// RestoreState
+					case 12:
+					{
+						graphics.RestoreState();
+						break;
+					}
+					// Transform
+					case 13:
+					{
+						float a = crb.ReadFloat();
+						float b2 = crb.ReadFloat();
+						float c = crb.ReadFloat();
+						float d = crb.ReadFloat();
+						float e = crb.ReadFloat();
+						float f = crb.ReadFloat();
+						graphics.Transform(new Matrix(a, b2, c, d, e, f));
+						break;
+					}
+					// Start Hyperlink
+					case 14:
+					{
+						// A flag selects the form: true means a URL string, false means a page
+						// index with a target point.
+						if (crb.ReadBoolean())
+						{
+							string url = crb.ReadString();
+							// A "Page:" link holds a one-based page, then an optional y, or an x
+							// and a y. For example "Page:3,72" goes to index 2 at x 0, y 72
+							// points. Any other value count keeps page 1 and the origin.
+							if (url.StartsWith("Page:"))
+							{
+								string[] values = Converter.Split(url.Substring(5));
+								int page = 1;
+								float x = 0, y = 0;
+								switch (values.Length)
+								{
+									case 1:
+										page = Converter.ToInt(values[0]);
+										break;
+									case 2:
+										page = Converter.ToInt(values[0]);
+										y = Converter.ToPoints(values[1]);
+										break;
+									case 3:
+										page = Converter.ToInt(values[0]);
+										x = Converter.ToPoints(values[1]);
+										y = Converter.ToPoints(values[2]);
+										break;
+								}
+								graphics.StartHyperlink(page-1, x, y);
+							}
+							else if (report.Ids.ContainsKey(url))
+							{
+								Destination destination = report.Ids[url].GetDestination();
+								// An id with no destination starts no hyperlink, yet its operands
+								// have already been read, so the stream stays aligned.
+								if (destination == null)
+									break;
+
+								graphics.StartHyperlink(destination.Page.AbsoluteIndex, destination.X, destination.Y);
+							}
+							else
+							{
+								graphics.StartHyperlink(url);
+							}
+						}
+						else
+						{
+							// The stored index is used as is, without the minus one applied to
+							// "Page:" values.
+							int index = crb.ReadInt();
+							float x = crb.ReadFloat();
+							float y = crb.ReadFloat();
+							graphics.StartHyperlink(index, x, y);
+						}
+						break;
+					}
+					// End Hyperlink
+					case 15:
+					{
+						graphics.EndHyperlink();
+						break;
+					}
+					// Hyperlink Area
+					case 16:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float w = crb.ReadFloat();
+						float h = crb.ReadFloat();
+
+						graphics.HyperlinkArea(x, y, w, h);
+						break;
+					}
+					// String
+					case 17:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						string text = crb.ReadString();
+						graphics.DrawString(x, y, text);
+						break;
+					}
+					// Rectangle
+					case 18:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float width = crb.ReadFloat();
+						float height = crb.ReadFloat();
+						// The paint mode is a single byte cast directly to PaintMode.
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawRectangle(x, y, width, height, mode);
+						break;
+					}
+					// Rrectangle
+					case 19:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float width = crb.ReadFloat();
+						float height = crb.ReadFloat();
+						float arcWidth = crb.ReadFloat();
+						float arcHeight = crb.ReadFloat();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawRoundRect(x, y, width, height, arcWidth, arcHeight, mode);
+						break;
+					}
+					// Line
+					case 20:
+					{
+						float x1 = crb.ReadFloat();
+						float y1 = crb.ReadFloat();
+						float x2 = crb.ReadFloat();
+						float y2 = crb.ReadFloat();
+						graphics.DrawLine(x1, y1, x2, y2);
+						break;
+					}
+					// Lines
+					case 21:
+					{
+						PointCollection points = crb.ReadPoints();
+						graphics.DrawLines(points);
+						break;
+					}
+					// Polygon
+					case 22:
+					{
+						PointCollection points = crb.ReadPoints();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawPolygon(points, mode);
+						break;
+					}
+					// Ellipse
+					case 23:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float width = crb.ReadFloat();
+						float height = crb.ReadFloat();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawEllipse(x, y, width, height, mode);
+						break;
+					}
+					// Arc
+					case 24:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float width = crb.ReadFloat();
+						float height = crb.ReadFloat();
+						float startAngle = crb.ReadFloat();
+						float arcAngle = crb.ReadFloat();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawArc(x, y, width, height, startAngle, arcAngle, mode);
+						break;
+					}
+					// Pie
+					case 25:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float width = crb.ReadFloat();
+						float height = crb.ReadFloat();
+						float startAngle = crb.ReadFloat();
+						float arcAngle = crb.ReadFloat();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawPie(x, y, width, height, startAngle, arcAngle, mode);
+						break;
+					}
+					// Chord
+					case 26:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float width = crb.ReadFloat();
+						float height = crb.ReadFloat();
+						float startAngle = crb.ReadFloat();
+						float arcAngle = crb.ReadFloat();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawChord(x, y, width, height, startAngle, arcAngle, mode);
+						break;
+					}
+					// Curve
+					case 27:
+					{
+						PointCollection points = crb.ReadPoints();
+						float tension = crb.ReadFloat();
+						graphics.DrawCurve(points, tension);
+						break;
+					}
+					// ClosedCurve
+					case 28:
+					{
+						PointCollection points = crb.ReadPoints();
+						float tension = crb.ReadFloat();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawClosedCurve(points, tension, mode);
+						break;
+					}
+					// Bezier
+					case 29:
+					{
+						float a1 = crb.ReadFloat();
+						float b1 = crb.ReadFloat();
+						float a2 = crb.ReadFloat();
+						float b2 = crb.ReadFloat();
+						float a3 = crb.ReadFloat();
+						float b3 = crb.ReadFloat();
+						float a4 = crb.ReadFloat();
+						float b4 = crb.ReadFloat();
+						graphics.DrawBezier(a1, b1, a2, b2, a3, b3, a4, b4);
+						break;
+					}
+					// Beziers
+					case 30:
+					{
+						PointCollection points = crb.ReadPoints();
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.DrawBeziers(points, mode);
+						break;
+					}
+					// Shape
+					case 31:
+					{
+						PaintMode mode = (PaintMode)crb.ReadByte();
+						graphics.StartShape(mode);
+						break;
+					}
+					// MoveTo
+					case 32:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						graphics.MoveTo(x, y);
+						break;
+					}
+					// LineTo
+					case 33:
+					{
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						graphics.LineTo(x, y);
+						break;
+					}
+					// CurveTo
+					case 34:
+					{
+						float x1 = crb.ReadFloat();
+						float y1 = crb.ReadFloat();
+						float x2 = crb.ReadFloat();
+						float y2 = crb.ReadFloat();
+						float x3 = crb.ReadFloat();
+						float y3 = crb.ReadFloat();
+						graphics.CurveTo(x1, y1, x2, y2, x3, y3);
+						break;
+					}
+					// ClosePath
+					case 35:
+					{
+						graphics.ClosePath();
+						break;
+					}
+					// EndShape
+					case 36:
+					{
+						graphics.EndShape();
+						break;
+					}
+					// Image
+					case 37:
+					{
+						Image image = report.Images[crb.ReadInt()];
+						float x = crb.ReadFloat();
+						float y = crb.ReadFloat();
+						float width = crb.ReadFloat();
+						float height = crb.ReadFloat();
+						graphics.DrawImage(image, x, y, width, height);
+						break;
+					}
+				}
+			}
+		}
+	}
+}

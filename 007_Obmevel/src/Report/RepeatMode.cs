@@ -1,0 +1,14 @@
+namespace Obmevel.Report
+{
+	// public
+	public enum RepeatMode
+	{
+		/// <summary>
+		/// Image tiling direction.
+		/// </summary>
+		None,
+		Horizontal,
+		Vertical,
+		All,
+	}
+}

@@ -1,0 +1,17 @@
+namespace Obmevel.Report.Resources
+{
+ #region Using directives
+
+ using System.Drawing;
+ #endregion
+
+ /// <summary>
+ /// Named colour resource.
+ /// </summary>
+ public interface IColor
+ {
+  string Name { get; set; }
+
+  Color Value { get; set; }
+ }
+}

@@ -1,0 +1,17 @@
+namespace Obmevel.Report.Shape
+{
+ #region Using directives
+
+ #endregion
+
+ public interface IEllipse : IElement
+ {
+  float X { get; set; }
+        
+  float Y { get; set; }
+        
+  float Width { get; set; }
+        
+  float Height { get; set; }
+ }
+}

@@ -1,0 +1,93 @@
+using Obmevel.Report.Projection;
+using Obmevel.Graphics;
+using Obmevel.Report.Projection.Shapes;
+
+namespace Obmevel.Report.Shapes
+{
+	/// <summary>
+	/// A pie slice with the same geometry as an arc, plus a brush to fill it.
+	/// </summary>
+	internal class Pie : Element, IPie
+	{
+		private Pen _pen;
+		private Brush _brush;
+		private float _x, _y, _width, _height;
+		private float _startAngle, _endAngle;
+		private float _angle;
+
+		public Pie(Report report, IElement parent) : base(report, parent) { }
+
+		#region Свойства класса
+
+		public override ElementType Type { get { return ElementType.Pie; } }
+
+		public Pen Pen { get { return _pen; } set { _pen = value; } }
+		public Brush Brush { get { return _brush; } set { _brush = value; } }
+		public float X { get { return _x; } set { _x = value; } }
+		public float Y { get { return _y; } set { _y = value; } }
+
+		public float Width
+		{
+			get { return _width; }
+			set
+			{
+				// Negative sizes are rejected; the angles are stored without any range check.
+				if (value < 0) throw new System.ArgumentOutOfRangeException(null, "[0.0, ...]");
+
+				_width = value;
+			}
+		}
+
+		public float Height
+		{
+			get { return _height; }
+			set
+			{
+				if (value < 0) throw new System.ArgumentOutOfRangeException(null, "[0.0, ...]");
+
+				_height = value;
+			}
+		}
+
+		public float StartAngle { get { return _startAngle; } set { _startAngle = value; } }
+		public float EndAngle { get { return _endAngle; } set { _endAngle = value; } }
+		public float Angle { get { return _angle; } set { _angle = value; } }
+
+		#endregion
+
+		#region Методы класса
+
+		/// <summary>
+		/// Center of the bounding box, for example X = 0 and Width = 100 gives x = 50.
+		/// </summary>
+		public Point GetCenter()
+		{
+			float x = _x + _width / 2;
+			float y = _y + _height / 2;
+			return new Point(x, y);
+		}
+
+		public override MeasureResult Measure(Composition composition, IGraphics graphics, bool breakApart)
+		{
+			// The slice covers the whole scene and is always placed complete.
+			var area = new Projection.Shapes.Pie(this);
+			area.Parent = composition;
+			area.Left = composition.Scene.Left;
+			area.Top = composition.Scene.Top;
+			area.Width = composition.Scene.Width;
+			area.Height = composition.Scene.Height;
+			area.ResetScene();
+			composition.Content.Add(area);
+
+			return MeasureResult.All;
+		}
+
+		public override void Process(IVisitor visitor)
+		{
+			visitor.Process(this);
+			visitor.Exit(this);
+		}
+
+		#endregion
+	}
+}

@@ -1,0 +1,7 @@
+using System.Drawing;
+
+namespace Obmevel.Report
+{
+	// public
+	public delegate bool ThumbnailEventHandler(Bitmap bitmap, int pageNumber, int totalPages);
+}

@@ -1,0 +1,11 @@
+using Obmevel.Utils;
+
+namespace Obmevel.TTF
+{
+	internal class ActiveGlyphs : HashSet<ushort>
+	{
+		public ActiveGlyphs() : base(256)
+		{
+		}
+	}
+}

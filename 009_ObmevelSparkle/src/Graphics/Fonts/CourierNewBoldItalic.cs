@@ -1,0 +1,15 @@
+using System.Drawing;
+using System.IO;
+
+namespace Obmevel.Sparkle.Graphics.Fonts
+{
+	/// <summary>
+	/// Courier New bold italic at any size; the face data is read once and shared.
+	/// </summary>
+	public class CourierNewBoldItalic : Font
+	{
+		public CourierNewBoldItalic(float size)
+			: base(_fontData.Stream, size) { }
+		private static FontData _fontData = new FontData("Courier New", FontStyle.Bold | FontStyle.Italic);
+	}
+}

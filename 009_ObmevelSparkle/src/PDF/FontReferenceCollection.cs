@@ -1,0 +1,11 @@
+using System.Collections.Generic;
+
+namespace Obmevel.Sparkle.PDF
+{
+    internal class FontReferenceCollection : List<FontReference>
+    {
+        public FontReferenceCollection()
+        {
+        }
+    }
+}
