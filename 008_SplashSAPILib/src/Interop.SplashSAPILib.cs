@@ -140,6 +140,23 @@ internal sealed class ISAPI4Events_EventProvider : ISAPI4Events_Event, IDisposab
         m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)cpc;
     }
     
+    /// <summary>
+    /// Detaches every sink still advised and releases the connection point.
+    /// </summary>
+    private void Finalize()
+    {
+        lock (this)
+        {
+            if (m_ConnectionPoint is null)
+                return;
+            foreach (ISAPI4Events_SinkHelper helper in m_aEventSinkHelpers)
+                m_ConnectionPoint.Unadvise(helper.m_dwCookie);
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+            m_ConnectionPoint = null;
+            m_aEventSinkHelpers = null;
+        }
+    }
+
     public void Dispose()
     {
         Finalize();
@@ -188,6 +205,23 @@ internal sealed class _ISAPI5Events_EventProvider : _ISAPI5Events_Event, IDispos
         m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)cpc;
     }
     
+    /// <summary>
+    /// Detaches every sink still advised and releases the connection point.
+    /// </summary>
+    private void Finalize()
+    {
+        lock (this)
+        {
+            if (m_ConnectionPoint is null)
+                return;
+            foreach (_ISAPI5Events_SinkHelper helper in m_aEventSinkHelpers)
+                m_ConnectionPoint.Unadvise(helper.m_dwCookie);
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+            m_ConnectionPoint = null;
+            m_aEventSinkHelpers = null;
+        }
+    }
+
     public void Dispose()
     {
         Finalize();
@@ -327,6 +361,8 @@ public interface ISAPI5
 [ClassInterface(ClassInterfaceType.None)]
 public class SAPI4Class : ISAPI4, SAPI4, ISAPI4Events_Event
 {
+    public virtual extern event ISAPI4Events_OnTTSDoneEventHandler OnTTSDone;
+
     [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(2)]
     public virtual extern void SelectEngine([In] int ID);
@@ -412,4 +448,54 @@ public class SAPI5Class : ISAPI5, SAPI5, _ISAPI5Events_Event
     [DispId(16)]
     [return: MarshalAs(UnmanagedType.BStr)]
     public virtual extern string GetStringInfo(int nIndex, [MarshalAs(UnmanagedType.BStr)] string pKey);
+}
+
+/// <summary>
+/// Coclass interface of the older engine; shares ISAPI4's id and creates SAPI4Class.
+/// </summary>
+[ComImport]
+[System.Runtime.InteropServices.Guid("A1B68545-236A-4BCD-8288-1F5CC66F58D3")]
+[CoClass(typeof(SAPI4Class))]
+public interface SAPI4 : ISAPI4, ISAPI4Events_Event
+{
+}
+
+/// <summary>
+/// Coclass interface of the newer engine; shares ISAPI5's id and creates SAPI5Class.
+/// </summary>
+[ComImport]
+[System.Runtime.InteropServices.Guid("A1B68545-236A-4BCD-8288-1F5CC66F58D5")]
+[CoClass(typeof(SAPI5Class))]
+public interface SAPI5 : ISAPI5, _ISAPI5Events_Event
+{
+}
+
+/// <summary>
+/// Managed view of the ISAPI4Events connection point.
+/// </summary>
+[ComEventInterface(typeof(ISAPI4Events), typeof(ISAPI4Events_EventProvider))]
+[TypeLibType(TypeLibTypeFlags.FHidden)]
+public interface ISAPI4Events_Event
+{
+    event ISAPI4Events_OnTTSDoneEventHandler OnTTSDone;
+}
+
+/// <summary>
+/// Dispatch-only outgoing interface of the newer engine; it declares no event methods.
+/// </summary>
+[ComImport]
+[System.Runtime.InteropServices.Guid("A1B68545-236A-4BCD-8288-1F5CC66F58D7")]
+[TypeLibType(TypeLibTypeFlags.FDispatchable)]
+[InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+public interface _ISAPI5Events
+{
+}
+
+/// <summary>
+/// Managed view of the _ISAPI5Events connection point.
+/// </summary>
+[ComEventInterface(typeof(_ISAPI5Events), typeof(_ISAPI5Events_EventProvider))]
+[TypeLibType(TypeLibTypeFlags.FHidden)]
+public interface _ISAPI5Events_Event
+{
 }
