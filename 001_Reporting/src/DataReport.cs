@@ -12,9 +12,12 @@ using Obmevel.Report.Text;
 using Brushes = Obmevel.Graphics.Brushes;
 using Font = Obmevel.Graphics.Font;
 using FontStyle = Obmevel.Graphics.FontStyle;
+using GridHeader = Obmevel.Report.Grid.IHeader;
+using IHeader = Obmevel.Report.Section.IHeader;
 using Image = Obmevel.Graphics.Image;
 using Pens = Obmevel.Graphics.Pens;
 using Style = Obmevel.Report.Text.Style;
+using Path = System.IO.Path;
 
 namespace Reporting
 {
@@ -70,22 +73,21 @@ namespace Reporting
         private void InitialiseSection()
         {
             section = report.AddSection();
-            section.PageSize = PageSizes.A4;
-            section.PageSpacings.All = 35;
-            section.PageNumbering = new PageNumbering();
-            section.PageNumbering.Style = new Style(Fonts.Arial, Brushes.Black);
-            section.PageNumbering.Template = Properties.Resources.ReportNumbering;
-            // Continue and SkipFirst=false number every page, the first included, starting from 1.
-            section.PageNumbering.Continue = true;
-            section.PageNumbering.SkipFirst = false;
-            section.PageNumbering.Alignment = PageNumberAlignment.Right;
-            section.PageNumbering.OffsetX = -10f;
+            section.Size = PageSize.A4;
+            section.Spacings.All = 35;
+            // The page number is drawn in a footer repeated on every page, the first included, so
+            // it stands at the bottom right of each page, counted from 1.
+            var pageNumbering = section.AddFooter().AddPageNumber(0f, 0f);
+            pageNumbering.Style = new Style(new Obmevel.Graphics.Fonts.Arial(12f), Brushes.Black);
+            pageNumbering.Template = Properties.Resources.ReportNumbering;
+            pageNumbering.Alignment = NumberAlignment.Right;
+            pageNumbering.Spacings.Right = 10f;
 
             // A value of 1 marks the report as unapproved; any other value, including 0 when the
             // element is missing, gives no watermark.
             if (reportParams.ApprovedValue == 1)
             {
-                var stationery = section.AddStationery();
+                var stationery = section.AddWatermark();
                 // Repeat places the stationery on every page, so the watermark text is drawn twice
                 // on each page, once in the lower half and once in the upper half.
                 stationery.Repeat = true;
@@ -101,12 +103,12 @@ namespace Reporting
         private void InitialiseHeader()
         {
             header = section.AddHeader();
-            header.Height = 50;
+            header.Height = new DirectHeight(50);
             header.Repeat = true;
             var image = new Image(logoFileName);
             // Right-aligns the logo inside the right margin: page width minus the 35-point spacing
             // minus the image width.
-            header.AddImage(image, section.PageSize.Width - section.PageSpacings.Right - image.Width, 0);
+            header.AddImage(image, section.Size.Width - section.Spacings.Right - image.Width, 0);
             var assembly = Assembly.GetExecutingAssembly();
             if (assembly != null && assembly.Location != null)
             {
@@ -166,7 +168,7 @@ namespace Reporting
         {
             var gap = section.AddGap();
             // A fixed 10-point vertical space, also placed before every results grid.
-            gap.Height = new FixedHeight(10);
+            gap.Height = new DirectHeight(10);
         }
 
         /// <summary>
@@ -215,7 +217,7 @@ namespace Reporting
         {
             ICell cell = row.AddCell();
             cell.Paddings.All = 1;
-            cell.Alignment.Vertical = Alignment.Middle;
+            cell.Alignment.Vertical = VerticalAlignment.Middle;
             IText text = cell.AddText();
             text.Style = style;
             text.AddContent(content);
@@ -226,12 +228,14 @@ namespace Reporting
             IColumn column = table.AddColumn();
             // Every table column is a fixed 60 points wide, so wide tables can run past the page
             // width.
-            column.Width = new FixedWidth(60);
-            ICell cell = table.Header.AddCell();
+            column.Width = new DirectWidth(60);
+            // The grid's one header row, made with its first column.
+            var gridHeader = (GridHeader)table.Find(element => element is GridHeader);
+            ICell cell = ((IRow)gridHeader.Find(element => element is IRow) ?? gridHeader.AddRow()).AddCell();
             cell.Borders = new Borders(Pens.Black);
             cell.Paddings.All = 3;
             cell.Background.Brush = tableHeaderBrush;
-            cell.Alignment.Vertical = Alignment.Bottom;
+            cell.Alignment.Vertical = VerticalAlignment.Bottom;
             IText text = cell.AddText();
             text.Style = tableTitleStyle;
             text.AddContent(title);
@@ -259,7 +263,7 @@ namespace Reporting
             ICell cell = row.AddCell();
             cell.Borders = new Borders(Pens.Black);
             cell.Paddings.All = 1;
-            cell.Alignment.Vertical = Alignment.Bottom;
+            cell.Alignment.Vertical = VerticalAlignment.Bottom;
             if (value != null)
             {
                 IText text = cell.AddText();

@@ -6,6 +6,7 @@ using Obmevel.Graphics;
 using Obmevel.Report;
 using Obmevel.Report.Grid;
 using Obmevel.Report.Text;
+using Path = System.IO.Path;
 
 namespace Reporting
 {
@@ -57,7 +58,7 @@ namespace Reporting
 			this.AddGap();
 			Image image = new Image(this.reportParams.ImageBitmapFileName);
 			IGroup iGroup = this.section.AddGroup();
-			iGroup.Alignment.Horizontal = Alignment.Center;
+			iGroup.Alignment.Horizontal = HorizontalAlignment.Center;
 			iGroup.AddImage(image);
 		}
 
@@ -118,7 +119,7 @@ namespace Reporting
         private void AddIndividualLaneTable(out IGrid laneTableGrid)
 		{
 			laneTableGrid = this.section.AddGrid();
-			laneTableGrid.Header.Repeat = true;
+			laneTableGrid.AddHeader().Repeat = true;
 			DataReport.AddColumn(laneTableGrid, "Lane");
 			DataReport.AddColumn(laneTableGrid, "Bands");
 			DataReport.AddColumn(laneTableGrid, "Band Volume");

@@ -8,6 +8,7 @@ using Obmevel.Graphics;
 using Obmevel.Report;
 using Obmevel.Report.Grid;
 using Obmevel.Report.Text;
+using Path = System.IO.Path;
 
 namespace Reporting
 {
@@ -140,7 +141,7 @@ namespace Reporting
             Image lanesImage = new Image(reportParams.ImageBitmapFileName);
             IGroup group1 = this.section.AddGroup();
 
-            group1.Alignment.Horizontal = Alignment.Center;
+            group1.Alignment.Horizontal = HorizontalAlignment.Center;
             group1.AddImage(lanesImage);
         }
         #endregion
@@ -203,7 +204,7 @@ namespace Reporting
         private void AddIndividualLaneTable(out IGrid laneTableGrid)
         {
             laneTableGrid = section.AddGrid();
-            laneTableGrid.Header.Repeat = true;
+            laneTableGrid.AddHeader().Repeat = true;
 
             AddColumn(laneTableGrid, "Lane");
             AddColumn(laneTableGrid, "Bands");
@@ -396,7 +397,7 @@ namespace Reporting
         private void AddIndividualBandTable(out IGrid grid)
         {
             grid = section.AddGrid();
-            grid.Header.Repeat = true;
+            grid.AddHeader().Repeat = true;
             
             // The "Channel" column comes first, followed by "Band No", matching the order of
             // AddChannelValue and AddValue in AddBandRows.

@@ -8,6 +8,7 @@ using Obmevel.Report;
 using Obmevel.Report.Text;
 using Obmevel.Report.Grid;
 using Obmevel.Graphics;
+using Path = System.IO.Path;
 
 namespace Reporting
 {
@@ -77,7 +78,7 @@ namespace Reporting
             bandTableGrid = section.AddGrid();
             // Repeats the column headings on each page when the table runs over more than one
             // page.
-            bandTableGrid.Header.Repeat = true;
+            bandTableGrid.AddHeader().Repeat = true;
             AddColumn(bandTableGrid, "Band No");
             AddColumn(bandTableGrid, "Position");
             AddColumn(bandTableGrid, "Rf");

@@ -8,6 +8,7 @@ using Obmevel.Report;
 using Obmevel.Report.Text;
 using Obmevel.Report.Grid;
 using Obmevel.Graphics;
+using Path = System.IO.Path;
 
 namespace Reporting 
 {
@@ -55,7 +56,7 @@ namespace Reporting
             AddGap();
             Image mwCurveImage = new Image(reportParams.BitmapFileNames[0]);
             IGroup imageGroup = section.AddGroup();
-            imageGroup.Alignment.Horizontal = Alignment.Center;
+            imageGroup.Alignment.Horizontal = HorizontalAlignment.Center;
             imageGroup.AddImage(mwCurveImage);
         }
 
@@ -66,7 +67,7 @@ namespace Reporting
             calibrationBandTableTitle.Style = subTitleStyle;
             calibrationBandTableTitle.AddContent(Properties.Resources.BandTableTitle);
             bandTableGrid = section.AddGrid();
-            bandTableGrid.Header.Repeat = true;
+            bandTableGrid.AddHeader().Repeat = true;
             AddColumn(bandTableGrid, "Lane");
             AddColumn(bandTableGrid, "Band");
             AddColumn(bandTableGrid, "Raw Volume");
