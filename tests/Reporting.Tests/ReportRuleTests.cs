@@ -1,0 +1,109 @@
+using System.IO;
+using Xunit;
+
+namespace Reporting.Tests
+{
+    /// <summary>
+    /// The rules the reports rest on: the approval lines and the watermark, which lanes a lane
+    /// report covers, and a bitmap that is not there.
+    /// </summary>
+    public class ReportRuleTests
+    {
+        private const string OneLane = "<ReportType>Lane Report</ReportType><NumberOfLanes>1</NumberOfLanes><LaneNumber>2</LaneNumber>";
+
+        [Fact]
+        public void UnapprovedReport_CarriesTheWatermarkOnEveryPage()
+        {
+            using (var folder = new ReportFolder())
+            {
+                var parameters = folder.ParsedParameters("<ReportType>Lane Report</ReportType><NumberOfLanes>2</NumberOfLanes>" +
+                    "<ImageBitmapFileName>" + folder.Bitmap("gel.bmp") + "</ImageBitmapFileName>" +
+                    "<BitmapFileName>" + folder.Bitmap("lane1.bmp") + "</BitmapFileName><BitmapFileName>" + folder.Bitmap("lane2.bmp") + "</BitmapFileName>" +
+                    "<Approved>1</Approved><ApprovedUserName>jsmith</ApprovedUserName><ApprovedVersion>2</ApprovedVersion>");
+
+                var pdf = new LaneDataReport(parameters, ReportFolder.Logo).CreateReport();
+
+                var first = ReportFolder.PdfText(pdf, 1);
+                Assert.Contains("Unapproved", first.Replace("Approval Status:", "").Replace("Approval Status: Unapproved", ""));
+                Assert.Contains("Currenly Worked On By:", first);
+                for (var page = 1; page <= ReportFolder.PdfPages(pdf); page++)
+                {
+                    Assert.Equal(2, Count(ReportFolder.PdfText(pdf, page), "Unapproved") - (page == 1 ? 1 : 0) - (page > 1 ? 1 : 0));
+                }
+            }
+        }
+
+        [Fact]
+        public void ApprovedReport_HasTheApproverAndCheckInLines_AndNoWatermark()
+        {
+            using (var folder = new ReportFolder())
+            {
+                var parameters = folder.ParsedParameters("<ReportType>Gel Report</ReportType><ImageBitmapFileName>" + folder.Bitmap("gel.bmp") + "</ImageBitmapFileName>" +
+                    "<Approved>2</Approved><ApprovedUserName>jsmith</ApprovedUserName><ApprovedDate>2010-05-04</ApprovedDate>" +
+                    "<ApprovedVersion>3</ApprovedVersion><CheckinDate>2010-05-03</CheckinDate><CheckinUserName>adoe</CheckinUserName>");
+
+                var text = ReportFolder.PdfText(new GelDataReport(parameters, ReportFolder.Logo).CreateReport());
+
+                Assert.Contains("Approved By:", text);
+                Assert.Contains("jsmith", text);
+                Assert.Contains("Data Creator:", text);
+                Assert.Contains("adoe", text);
+                Assert.Contains("2010-05-03", text);
+                Assert.DoesNotContain("Unapproved", text);
+            }
+        }
+
+        [Fact]
+        public void ApprovedByTheDummyUser_HasOnlyTheShortApprovalLines()
+        {
+            using (var folder = new ReportFolder())
+            {
+                var parameters = folder.ParsedParameters("<ReportType>QCal Report</ReportType><CurveNumber>1</CurveNumber>" +
+                    "<BitmapFileName>" + folder.Bitmap("curve.bmp") + "</BitmapFileName>" +
+                    "<Approved>2</Approved><ApprovedUserName>dummy</ApprovedUserName><CheckinUserName>adoe</CheckinUserName>");
+
+                var text = ReportFolder.PdfText(new QuantCalDataReport(parameters, ReportFolder.Logo).CreateReport());
+
+                Assert.Contains("Approved", text);
+                Assert.DoesNotContain("Approved By:", text);
+                Assert.DoesNotContain("adoe", text);
+            }
+        }
+
+        [Fact]
+        public void LaneReportOfOneLane_CoversOnlyThatLane_WithoutTheGelOverview()
+        {
+            using (var folder = new ReportFolder())
+            {
+                var parameters = folder.ParsedParameters(OneLane + "<BitmapFileName>" + folder.Bitmap("lane2.bmp") + "</BitmapFileName>");
+
+                var pdf = new LaneDataReport(parameters, ReportFolder.Logo).CreateReport();
+
+                Assert.Equal(Path.Combine(folder.Folder, "run1_Lane2.pdf"), pdf);
+                var text = ReportFolder.PdfText(pdf);
+                Assert.Contains("Lane Two", text);
+                Assert.DoesNotContain("Lane One", text);
+                Assert.DoesNotContain("Gel Data Report", text);
+            }
+        }
+
+        [Fact]
+        public void MissingBitmap_StopsTheReportWithAnIOError_BeforeAnyPdf()
+        {
+            using (var folder = new ReportFolder())
+            {
+                var parameters = folder.ParsedParameters(OneLane + "<BitmapFileName>" + Path.Combine(folder.Folder, "gone.bmp") + "</BitmapFileName>");
+
+                Assert.ThrowsAny<IOException>(() => new LaneDataReport(parameters, ReportFolder.Logo).CreateReport());
+                Assert.False(File.Exists(Path.Combine(folder.Folder, "run1_Lane2.pdf")));
+            }
+        }
+
+        private static int Count(string text, string word)
+        {
+            var count = 0;
+            for (var i = text.IndexOf(word); i >= 0; i = text.IndexOf(word, i + 1)) count++;
+            return count;
+        }
+    }
+}
