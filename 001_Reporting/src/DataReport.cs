@@ -10,8 +10,7 @@ using Obmevel.Report.Grid;
 using Obmevel.Report.Section;
 using Obmevel.Report.Text;
 using Brushes = Obmevel.Graphics.Brushes;
-using Font = Obmevel.Graphics.Font;
-using FontStyle = Obmevel.Graphics.FontStyle;
+using Fonts = Obmevel.Graphics.Fonts;
 using GridHeader = Obmevel.Report.Grid.IHeader;
 using IHeader = Obmevel.Report.Section.IHeader;
 using Image = Obmevel.Graphics.Image;
@@ -34,16 +33,16 @@ namespace Reporting
         private readonly string logoFileName;
         protected int numberChannels;
 
-        protected static Style headerStyle = new Style(new Font("Arial", 8f), Brushes.Black);
-        protected static Style titleStyle = new Style(new Font("Arial", 16, FontStyle.Bold), Brushes.Black);
-        protected static Style subTitleStyle = new Style(new Font("Arial", 10, FontStyle.Bold), Brushes.Black);
-        protected static Style valueStyle = new Style(new Font("Arial", 8f), Brushes.Black);
-        protected static Style typeStyle = new Style(new Font("Arial", 8, FontStyle.Bold), Brushes.Black);
-        protected static Style channelStyle = new Style(new Font("Arial", 8, FontStyle.Underline), Brushes.Black);
-        protected static Style tableTitleStyle = new Style(new Font("Arial", 7, FontStyle.Bold), Brushes.White);
+        protected static Style headerStyle = new Style(new Fonts.Arial(8f), Brushes.Black);
+        protected static Style titleStyle = new Style(new Fonts.ArialBold(16), Brushes.Black);
+        protected static Style subTitleStyle = new Style(new Fonts.ArialBold(10), Brushes.Black);
+        protected static Style valueStyle = new Style(new Fonts.Arial(8f), Brushes.Black);
+        protected static Style typeStyle = new Style(new Fonts.ArialBold(8), Brushes.Black);
+        protected static Style channelStyle = new Style(new Fonts.Arial(8), Brushes.Black) { Underline = Pens.Black };
+        protected static Style tableTitleStyle = new Style(new Fonts.ArialBold(7), Brushes.White);
         protected static Brush tableHeaderBrush = Brushes.SaddleBrown;
-        protected static Style tableValueStyle = new Style(new Font("Arial", 7f), Brushes.Black);
-        protected static Style watermarkStyle = new Style(new Font("Arial", 60), Brushes.Gainsboro);
+        protected static Style tableValueStyle = new Style(new Fonts.Arial(7f), Brushes.Black);
+        protected static Style watermarkStyle = new Style(new Fonts.Arial(60), Brushes.Gainsboro);
 
         public DataReport(ReportParameters reportParams, string logoFileName)
         {
@@ -78,7 +77,7 @@ namespace Reporting
             // The page number is drawn in a footer repeated on every page, the first included, so
             // it stands at the bottom right of each page, counted from 1.
             var pageNumbering = section.AddFooter().AddPageNumber(0f, 0f);
-            pageNumbering.Style = new Style(new Obmevel.Graphics.Fonts.Arial(12f), Brushes.Black);
+            pageNumbering.Style = new Style(new Fonts.Arial(12f), Brushes.Black);
             pageNumbering.Template = Properties.Resources.ReportNumbering;
             pageNumbering.Alignment = NumberAlignment.Right;
             pageNumbering.Spacings.Right = 10f;
