@@ -1,6 +1,6 @@
 using System;
 
-namespace Obmevel.Sparkle.Utils
+namespace Obmevel.Utils
 {
 	/// <summary>
 	/// Four-level trie keyed by the 16-bit char, one 4-bit nibble per level. Each 16-slot node
