@@ -10,7 +10,7 @@ namespace Obmevel.PDF
         private string _name;           // = Name of the attachment as it appears in the document. Can be more than a filename. (e.g. filepath).
         private string _mimeType;       // = Subtype MIME type of the attachment.
         private string _description;    // = Allows to give an optional description of the attached file.
-        private Stream _content;
+        private System.IO.Stream _content;
         private FileSpecification _fs;
 
         /// <summary>
@@ -21,7 +21,7 @@ namespace Obmevel.PDF
         /// <param name="description">Allows to give an optional description of the attached file.</param>
         /// <param name="content">file data.</param>
         /// <exception cref="System.ArgumentNullException">name or content is null</exception>
-        public Attachment(int index, string name, string mimeType, string description, Stream content)
+        public Attachment(int index, string name, string mimeType, string description, System.IO.Stream content)
         {
             if (name == null)
                 throw new ArgumentNullException("name");

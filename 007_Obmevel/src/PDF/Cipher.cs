@@ -14,7 +14,7 @@ namespace Obmevel.PDF
             return output;
         }
 
-        public MemoryStream Encrypt(Stream stream, byte[] key)
+        public MemoryStream Encrypt(System.IO.Stream stream, byte[] key)
         {
             MemoryStream output = new MemoryStream();
 
@@ -25,7 +25,7 @@ namespace Obmevel.PDF
 
         // http://www.codeproject.com/csharp/arcfour.asp
 
-        public static void Encrypt(Stream input, Stream output, byte[] key)
+        public static void Encrypt(System.IO.Stream input, System.IO.Stream output, byte[] key)
         {
             byte[] s = new byte[256];
             int length = key.Length;

@@ -433,7 +433,7 @@ namespace Obmevel.PDF
         /// Generates document as data stream.
         /// </summary>
         /// <param name="stream">Data stream</param>
-        public void Generate(Stream stream)
+        public void Generate(System.IO.Stream stream)
         {
             // Font data is embedded before any object is written, because each font's output
             // depends on the glyphs the pages used.

@@ -111,7 +111,7 @@ namespace Obmevel.PDF
                 // The previous result must be rewound, or the cipher would read from its end and
                 // get no input.
                 stream.Position = 0;
-                stream = encryptor.Cipher.Encrypt((Stream)stream, key);
+                stream = encryptor.Cipher.Encrypt((System.IO.Stream)stream, key);
             }
             encryptor.OwnerKey = stream.ToArray();
 
@@ -172,7 +172,7 @@ namespace Obmevel.PDF
                     keyA[i] = (byte)(key2[i] ^ n);
                 }
                 stream.Position = 0;
-                stream = encryptor.Cipher.Encrypt((Stream)stream, keyA);
+                stream = encryptor.Cipher.Encrypt((System.IO.Stream)stream, keyA);
             }
             // Sixteen random bytes are appended, so the user key is 32 bytes: 16 cipher bytes plus
             // 16 random ones.
@@ -472,14 +472,14 @@ namespace Obmevel.PDF
                 // The content is compressed first and encrypted second, so a reader decrypts
                 // before inflating. Swapping the order would break the FlateDecode filter.
                 _content.Position = 0;
-                _content = _document.Compressor.Deflate((Stream)_content);
+                _content = _document.Compressor.Deflate((System.IO.Stream)_content);
                 Encryptor encryptor = writer.Encryptor;
                 if (encryptor != null)
                 {
                     _content.Position = 0;
                     // Uses whatever key the latest UpdateKey call set, so that call must have been
                     // made with this object's id.
-                    _content = encryptor.Cipher.Encrypt((Stream)_content, encryptor.Key);
+                    _content = encryptor.Cipher.Encrypt((System.IO.Stream)_content, encryptor.Key);
                 }
                 // Length is taken after compression and encryption, because it must count the
                 // bytes actually written.

@@ -1,6 +1,5 @@
 using System;
 using System.IO;
-using Obmevel.Compression.Flate;
 
 namespace Obmevel.Utils
 {

@@ -12,7 +12,7 @@ namespace Obmevel.PDF.Atoms
 
         private string _value;
 
-        private Boolean _encode;
+        private bool _encode;
 
         #endregion
         #region Constructor
@@ -21,7 +21,7 @@ namespace Obmevel.PDF.Atoms
         {
         }
 
-        public Name(string value, Boolean encode)
+        public Name(string value, bool encode)
         {
             _value = value;
             _encode = encode;

@@ -23,7 +23,7 @@ namespace Obmevel.Wrappers.GDIPlus
 
         internal override Object ToNative(Obmevel.Graphics.Native.Platform platform)
         {
-            if (platform == Obmevel.Graphics.Native.Platform.Managed)
+            if (platform == Obmevel.Graphics.Native.Platform.GDIPlus)
             {
                 // Once the reference is retargeted, the cached managed object is reused until it
                 // is collected, and is then rebuilt from the base class.

@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 using gdi = System.Drawing;
-using Obmevel.Graphics.Native;
+using static Obmevel.Graphics.Native;
 
 namespace Obmevel.Wrappers.GDIPlus
 {

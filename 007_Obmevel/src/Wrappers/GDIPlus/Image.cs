@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 using Obmevel.Graphics;
-using Obmevel.Graphics.Native;
+using static Obmevel.Graphics.Native;
 using gdi = System.Drawing;
 
 namespace Obmevel.Wrappers.GDIPlus

@@ -1,6 +1,6 @@
 using System;
 using System.Drawing.Drawing2D;
-using Obmevel.Graphics.Native;
+using static Obmevel.Graphics.Native;
 
 namespace Obmevel.Wrappers.GDIPlus
 {

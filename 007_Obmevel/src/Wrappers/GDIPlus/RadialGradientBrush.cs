@@ -20,7 +20,7 @@ namespace Obmevel.Wrappers.GDIPlus
 
         internal override Object ToNative(Obmevel.Graphics.Native.Platform platform)
         {
-            if (platform == Obmevel.Graphics.Native.Platform.Managed)
+            if (platform == Obmevel.Graphics.Native.Platform.GDIPlus)
             {
                 // Weak cache of the managed native object, rebuilt through the base class if it is
                 // collected.

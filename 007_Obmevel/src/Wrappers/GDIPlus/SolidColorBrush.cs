@@ -1,5 +1,5 @@
 using System;
-using Obmevel.Graphics.Native;
+using static Obmevel.Graphics.Native;
 
 namespace Obmevel.Wrappers.GDIPlus
 {

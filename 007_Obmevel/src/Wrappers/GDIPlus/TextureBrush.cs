@@ -18,7 +18,7 @@ namespace Obmevel.Wrappers.GDIPlus
 
         internal override Object ToNative(Obmevel.Graphics.Native.Platform platform)
         {
-            if (platform == Obmevel.Graphics.Native.Platform.Managed)
+            if (platform == Obmevel.Graphics.Native.Platform.GDIPlus)
             {
                 // Same weak caching as the other wrappers: the slot starts out holding the source
                 // brush and afterwards holds the rebuilt native object.
