@@ -1,5 +1,7 @@
 using Obmevel.Graphics;
 using Obmevel.PDF.Atoms;
+using Rectangle = Obmevel.Graphics.Rectangle;
+using String = System.String;
 using Obmevel.Utils.Deflater;
 using System;
 using System.Collections.Generic;
@@ -104,7 +106,7 @@ namespace Obmevel.PDF
         /// Constructs document with fonts.
         /// </summary>
         /// <param name="ttfm">Font manager</param>
-        public Document(FontManager ttfm)
+        public Document(Obmevel.TTF.FontManager ttfm)
         {
             _ttfm = ttfm;
 

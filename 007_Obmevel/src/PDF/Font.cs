@@ -2,6 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using Obmevel.PDF.Atoms;
+using String = System.String;
+using Name = Obmevel.PDF.Atoms.Name;
 using Obmevel.TTF;
 using Obmevel.Graphics;
 

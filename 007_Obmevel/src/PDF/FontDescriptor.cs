@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using Obmevel.PDF.Atoms;
+using String = System.String;
 using Obmevel.Graphics;
 
 namespace Obmevel.PDF

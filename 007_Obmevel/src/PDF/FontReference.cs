@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using Obmevel.PDF.Atoms;
+using String = System.String;
 
 namespace Obmevel.PDF
 {

@@ -6,6 +6,7 @@ using System.Security;
 using d = System.Drawing;
 using Obmevel.Graphics;
 using Obmevel.PDF.Atoms;
+using Rectangle = Obmevel.Graphics.Rectangle;
 using Obmevel.PDF.Operators;
 using Obmevel.Utils;
 

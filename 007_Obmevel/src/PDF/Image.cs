@@ -15,7 +15,7 @@ namespace Obmevel.PDF
       _index = index;
       _image = image;
 
-      Stream stream = _image.Stream;
+      System.IO.Stream stream = _image.Stream;
       // The stream is shared with other users of the same picture, so its position is only moved
       // while the lock is held.
       lock( stream )
@@ -60,7 +60,7 @@ namespace Obmevel.PDF
       dictionary.Add( new Name( "Width" ), new Integer( _image.Width ) );
       dictionary.Add( new Name( "Height" ), new Integer( _image.Height ) );
 
-      Stream stream = _image.Stream;
+      System.IO.Stream stream = _image.Stream;
 
       byte[] content = null;
 

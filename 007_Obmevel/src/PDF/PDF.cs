@@ -42,7 +42,7 @@ namespace Obmevel.PDF
         {
             // ASCII gives one byte per character, so the string length equals the byte count used
             // in the copies below.
-            Encoding encoding = Encoding.ASCII;
+            System.Text.Encoding encoding = System.Text.Encoding.ASCII;
             int length;
             byte[] encryptedUser = new byte[32];
             if (_user != null)

@@ -28,7 +28,7 @@ namespace Obmevel.TTF
         private CharMap<int> _glyphLsbs;
         private CharMap<GlyphBox> _glyphBoxes;
         private CharMap<ushort> _glyphIds;
-        private HashSet<ushort> _activeGlyphs;
+        private Utils.HashSet<ushort> _activeGlyphs;
         private Descriptor _descriptor;
         private bool _restricted;
         private bool _symbolic;
@@ -42,7 +42,7 @@ namespace Obmevel.TTF
                 _glyphLsbs = new CharMap<int>(256);
                 _glyphBoxes = new CharMap<GlyphBox>(256);
                 _glyphIds = new CharMap<ushort>(256);
-                _activeGlyphs = new HashSet<ushort>(256);
+                _activeGlyphs = new Utils.HashSet<ushort>(256);
                 _descriptor = new Descriptor();
 
                 Reader reader = new Reader(_stream);
@@ -397,7 +397,7 @@ namespace Obmevel.TTF
             get { return (_glyphIds); }
         }
 
-        public HashSet<ushort> ActiveGlyphs
+        public Utils.HashSet<ushort> ActiveGlyphs
         {
             get { return (_activeGlyphs); }
         }
@@ -444,19 +444,19 @@ namespace Obmevel.TTF
             return (result);
         }
 
-        public void Subset(bool regular, bool extended)
+        public MemoryStream Subset(Utils.HashSet<ushort> activeGlyphs, bool regular, bool extended)
         {
             lock (_stream)
             {
                 uint tagGlyf = _directories[Defs.TagGlyf].Offset;
                 uint glyfLength = _directories[Defs.TagGlyf].Length;
 
-                List<ushort> glyphs = _activeGlyphs.Items;
+                List<ushort> glyphs = activeGlyphs.Items;
 
                 ushort zero = 0;
-                if (!_activeGlyphs.Contains(zero))
+                if (!activeGlyphs.Contains(zero))
                 {
-                    _activeGlyphs.Add(zero);
+                    activeGlyphs.Add(zero);
                     glyphs.Add(zero);
                 }
 
@@ -482,13 +482,13 @@ namespace Obmevel.TTF
                                 uint flags = reader.ReadUShort();
                                 ushort glyphId = reader.ReadUShort();
 
-                                if (glyphId + 1 < _tableLoca.Length && !_activeGlyphs.Contains(glyphId))
+                                if (glyphId + 1 < _tableLoca.Length && !activeGlyphs.Contains(glyphId))
                                 {
-                                    _activeGlyphs.Add(glyphId);
+                                    activeGlyphs.Add(glyphId);
                                     glyphs.Add(glyphId);
                                 }
 
-                                if ((flags & (uint)GlyphFlag.ARGS_ARE_WORDS) != 0)
+                                if ((flags & (uint)Defs.Arg1And2AreWords) != 0)
                                 {
                                     _stream.Position += 4;
                                 }
@@ -497,20 +497,20 @@ namespace Obmevel.TTF
                                     _stream.Position += 2;
                                 }
 
-                                if ((flags & (uint)GlyphFlag.WE_HAVE_A_SCALE) != 0)
+                                if ((flags & (uint)Defs.WeHaveAScale) != 0)
                                 {
                                     _stream.Position += 2;
                                 }
-                                else if ((flags & (uint)GlyphFlag.WE_HAVE_AN_XY_SCALE) != 0)
+                                else if ((flags & (uint)Defs.WeHaveAnXAndYScale) != 0)
                                 {
                                     _stream.Position += 4;
                                 }
-                                else if ((flags & (uint)GlyphFlag.WE_HAVE_A_TWO_BY_TWO) != 0)
+                                else if ((flags & (uint)Defs.WeHaveATwoByTwo) != 0)
                                 {
                                     _stream.Position += 8;
                                 }
 
-                                if ((flags & (uint)GlyphFlag.MORE_COMPONENTS) == 0)
+                                if ((flags & (uint)Defs.MoreComponents) == 0)
                                 {
                                     moreComponents = false;
                                 }
@@ -701,7 +701,7 @@ namespace Obmevel.TTF
                     }
                 }
 
-                _stream = msout;
+                return msout;
             }
         }
 

@@ -21,6 +21,25 @@ namespace Obmevel.Utils
     public static string[] RomanTens = new string[] { "", "x", "xx", "xxx", "xl", "l", "lx", "lxx", "lxxx", "xc" };
     public static string[] RomanHundreds = new string[] { "", "c", "cc", "ccc", "cd", "d", "dc", "dcc", "dccc", "cm" };
     public static string[] RomanThousands = new string[] { "", "m", "mm", "mmm", "mmmm", "mmmmm" };
+
+    /// <summary>
+    /// Glyph names of the printable ASCII characters from space (32) to tilde (126).
+    /// </summary>
+    private static string[] AsciiGlyphNames = ("space exclam quotedbl numbersign dollar percent ampersand quotesingle parenleft parenright " +
+      "asterisk plus comma hyphen period slash zero one two three four five six seven eight nine colon semicolon less equal greater " +
+      "question at A B C D E F G H I J K L M N O P Q R S T U V W X Y Z bracketleft backslash bracketright asciicircum underscore grave " +
+      "a b c d e f g h i j k l m n o p q r s t u v w x y z braceleft bar braceright asciitilde").Split(' ');
+
+    /// <summary>
+    /// Adobe glyph list name of a character: the standard name for printable ASCII, "uniXXXX"
+    /// for the rest, and null for control characters.
+    /// </summary>
+    public static string GetAGLName(char ch)
+    {
+      if (ch >= 32 && ch <= 126) return AsciiGlyphNames[ch - 32];
+      if (ch < 32 || (ch >= 127 && ch < 160)) return null;
+      return "uni" + ((int)ch).ToString("X4");
+    }
   }
 
   /// <summary>
