@@ -156,5 +156,29 @@ namespace Obmevel.Graphics
     }
 
     #endregion
+
+    #region ToNative
+
+    /// <summary>
+    /// Gets the blend as a System.Drawing.Drawing2D.ColorBlend for GDI+; null for other
+    /// platforms.
+    /// </summary>
+    internal virtual object ToNative(Native.Platform platform)
+    {
+      if (platform == Native.Platform.GDIPlus)
+      {
+        System.Drawing.Drawing2D.ColorBlend blend = new System.Drawing.Drawing2D.ColorBlend(Count);
+        for (int i = 0; i < Count; i++)
+        {
+          blend.Colors[i] = (System.Drawing.Color)this[i].Color.ToNative(platform);
+          blend.Positions[i] = this[i].Offset;
+        }
+        return blend;
+      }
+
+      return null;
+    }
+
+    #endregion
   }
 }

@@ -23,7 +23,7 @@ namespace Obmevel.Graphics
 		/// Font manager that turns font streams into parsed TrueType fonts; supplied at
 		/// construction and never replaced.
 		/// </summary>
-		FontManager _ttfm;
+		Obmevel.TTF.FontManager _ttfm;
 		/// <summary>
 		/// Parsed font for _font; null whenever _font is null, which makes CharWidth return zero.
 		/// </summary>
@@ -54,14 +54,14 @@ namespace Obmevel.Graphics
 		/// <summary>
 		/// Initializes a new instance of the Graphics class
 		/// </summary>
-		public Graphics() : this(new FontManager())
+		public Graphics() : this(new Obmevel.TTF.FontManager())
 		{
 		}
 
 		/// <summary>
 		/// Initializes a new instance of the Graphics class
 		/// </summary>
-		internal Graphics(FontManager ttfm)
+		internal Graphics(Obmevel.TTF.FontManager ttfm)
 		{
 			// No null check here; a null manager only fails once a non-null font is set.
 			_ttfm = ttfm;

@@ -53,7 +53,7 @@ public class LinearGradientDirectBrush: DirectBrush
 					native = new S3D2D.LinearGradientBrush(
 							(S3D.RectangleF)(Rectangle.ToNative(platform)),
 							(S3D.Color)(Blend[0].Color.ToNative(platform)),
-							(S3D.Color)(Blend[1].Color.ToNative(platform)), 0)
+							(S3D.Color)(Blend[1].Color.ToNative(platform)), 0f)
 					{
 						InterpolationColors = (S3D2D.ColorBlend)(Blend.Complete().ToNative(platform)),
 						Transform = (S3D2D.Matrix)(Transform.ToNative(platform))

@@ -104,7 +104,7 @@ namespace Obmevel.Graphics
 
         #region Save RAW
 
-        public static unsafe MemoryStream GetData(Image image, PixelFormat format, Boolean compressed)
+        public static unsafe MemoryStream GetData(System.Drawing.Image image, PixelFormat format, Boolean compressed)
         {
             Bmp srcImage = new Bmp(image);
             Int32 width = srcImage.Width;

@@ -275,6 +275,23 @@ namespace Obmevel.Graphics
 
     #endregion
 
+    #region ToNative
+
+    /// <summary>
+    /// Gets the rectangle as a System.Drawing.RectangleF for GDI+; null for other platforms.
+    /// </summary>
+    internal object ToNative(Native.Platform platform)
+    {
+      if (platform == Native.Platform.GDIPlus)
+      {
+        return new System.Drawing.RectangleF(_x, _y, _width, _height);
+      }
+
+      return null;
+    }
+
+    #endregion
+
     // fields
 
     private float _x;

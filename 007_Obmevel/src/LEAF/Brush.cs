@@ -12,14 +12,14 @@ namespace Obmevel.LEAF
         #region Fields
 
         private int _index;
-        private Graphics.Brush _brush;
+        private Obmevel.Graphics.Brush _brush;
         private bool _published;
 
         #endregion
 
         #region Constructor
 
-        public Brush(int index, Graphics.Brush brush)
+        public Brush(int index, Obmevel.Graphics.Brush brush)
         {
             _index = index;
             _brush = brush;
@@ -46,7 +46,7 @@ namespace Obmevel.LEAF
         {
             if (!_published)
             {
-                writer.Write(SectionType.Brush);
+                writer.Write(Elements.Brush);
                 writer.Write(_index);
                 // The type byte tells a reader which field layout follows; the cases below must
                 // write fields in the same order the reader expects.

@@ -31,25 +31,25 @@ namespace Obmevel.LEAF
         #region Font
 
         private List<Font> _fonts;
-        private Dictionary<Graphics.Font, Font> _fontHash;
+        private Dictionary<Obmevel.Graphics.Font, Font> _fontHash;
 
         #endregion
 
         #region Brush
 
-        private Dictionary<Graphics.Brush, Brush> _brushHash;
+        private Dictionary<Obmevel.Graphics.Brush, Brush> _brushHash;
 
         #endregion
 
         #region Pen
 
-        private Dictionary<Graphics.Pen, Pen> _penHash;
+        private Dictionary<Obmevel.Graphics.Pen, Pen> _penHash;
 
         #endregion
 
         #region Image
 
-        private Dictionary<Graphics.Image, Image> _imageHash;
+        private Dictionary<Obmevel.Graphics.Image, Image> _imageHash;
 
         #endregion
 
@@ -78,10 +78,10 @@ namespace Obmevel.LEAF
             _indexes = new int[4]; // Font, Brush, Pen, Image
 
             _fonts = new List<Font>(25);
-            _fontHash = new Dictionary<Graphics.Font, Font>(100);
-            _brushHash = new Dictionary<Graphics.Brush, Brush>(100);
-            _penHash = new Dictionary<Graphics.Pen, Pen>(100);
-            _imageHash = new Dictionary<Graphics.Image, Image>(100);
+            _fontHash = new Dictionary<Obmevel.Graphics.Font, Font>(100);
+            _brushHash = new Dictionary<Obmevel.Graphics.Brush, Brush>(100);
+            _penHash = new Dictionary<Obmevel.Graphics.Pen, Pen>(100);
+            _imageHash = new Dictionary<Obmevel.Graphics.Image, Image>(100);
 
             _info = new Info();
             _bookmarks = new Bookmark();
@@ -158,7 +158,7 @@ namespace Obmevel.LEAF
         /// Fonts are unique by the source font and also by name: two sources with the same font
         /// name share one entry.
         /// </summary>
-        public Font GetFont(Graphics.Font font)
+        public Font GetFont(Obmevel.Graphics.Font font)
         {
             if (_fontHash.ContainsKey(font))
             {
@@ -190,7 +190,7 @@ namespace Obmevel.LEAF
         /// Brushes, pens and images are matched by dictionary key equality on the graphics object,
         /// so equal keys share one index.
         /// </summary>
-        public Brush GetBrush(Graphics.Brush brush)
+        public Brush GetBrush(Obmevel.Graphics.Brush brush)
         {
             if (_brushHash.ContainsKey(brush))
             {
@@ -203,7 +203,7 @@ namespace Obmevel.LEAF
                 return leafBrush;
             }
         }
-        public Pen GetPen(Graphics.Pen pen)
+        public Pen GetPen(Obmevel.Graphics.Pen pen)
         {
             if (_penHash.ContainsKey(pen))
             {
@@ -216,7 +216,7 @@ namespace Obmevel.LEAF
                 return leafPen;
             }
         }
-        public Image GetImage(Graphics.Image image)
+        public Image GetImage(Obmevel.Graphics.Image image)
         {
             if (_imageHash.ContainsKey(image))
             {
@@ -268,7 +268,7 @@ namespace Obmevel.LEAF
             // Bookmarks
             if (_bookmarks.Content.Count > 0)
             {
-                writer.Write(SectionType.Bookmarks);
+                writer.Write(Elements.Bookmarks);
                 writer.Write(_bookmarks.Content.Count);
                 foreach (Bookmark bookmark in _bookmarks.Content)
                 {
@@ -283,7 +283,7 @@ namespace Obmevel.LEAF
             }
 
             // Finish - EOF(3)
-            writer.Write(SectionType.Finish);
+            writer.Write(Elements.EOF);
             byte[] endOfFile = new byte[] { 0x45, 0x4F, 0x46 };
             writer.Write(endOfFile);
 

@@ -118,7 +118,7 @@ namespace Obmevel.LEAF
                 }
 
                 // Prepare stream
-                writer.Write(SectionType.Font);
+                writer.Write(Elements.Font);
                 writer.Write(_index);
 
                 // Write font data into temp stream

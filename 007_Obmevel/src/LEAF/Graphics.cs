@@ -526,7 +526,7 @@ namespace Obmevel.LEAF
 
         public void DrawRectangle(float x, float y, float width, float height)
         {
-            DrawRectangle(x, y, width, height, PaintMode.Draw);
+            DrawRectangle(x, y, width, height, PaintMode.Stroke);
         }
 
         public void FillRectangle(float x, float y, float width, float height)
@@ -553,7 +553,7 @@ namespace Obmevel.LEAF
 
         public void DrawRoundRect(float x, float y, float width, float height, float ew, float eh)
         {
-            DrawRoundRect(x, y, width, height, ew, eh, PaintMode.Draw);
+            DrawRoundRect(x, y, width, height, ew, eh, PaintMode.Stroke);
         }
 
         public void FillRoundRect(float x, float y, float width, float height, float ew, float eh)
@@ -610,7 +610,7 @@ namespace Obmevel.LEAF
 
         public void DrawPolygon(PointCollection points)
         {
-            DrawPolygon(points, PaintMode.Draw);
+            DrawPolygon(points, PaintMode.Stroke);
         }
 
         public void FillPolygon(PointCollection points)
@@ -643,7 +643,7 @@ namespace Obmevel.LEAF
 
         public void DrawEllipse(float x, float y, float width, float height)
         {
-            DrawEllipse(x, y, width, height, PaintMode.Draw);
+            DrawEllipse(x, y, width, height, PaintMode.Stroke);
         }
 
         public void FillEllipse(float x, float y, float width, float height)
@@ -670,7 +670,7 @@ namespace Obmevel.LEAF
 
         public void DrawArc(float x, float y, float width, float height, float startAngle, float endAngle)
         {
-            DrawArc(x, y, width, height, startAngle, endAngle, PaintMode.Draw);
+            DrawArc(x, y, width, height, startAngle, endAngle, PaintMode.Stroke);
         }
 
         public void FillArc(float x, float y, float width, float height, float startAngle, float endAngle)
@@ -699,7 +699,7 @@ namespace Obmevel.LEAF
 
         public void DrawPie(float x, float y, float width, float height, float startAngle, float endAngle)
         {
-            DrawPie(x, y, width, height, startAngle, endAngle, PaintMode.Draw);
+            DrawPie(x, y, width, height, startAngle, endAngle, PaintMode.Stroke);
         }
 
         public void FillPie(float x, float y, float width, float height, float startAngle, float endAngle)
@@ -728,7 +728,7 @@ namespace Obmevel.LEAF
 
         public void DrawChord(float x, float y, float width, float height, float startAngle, float endAngle)
         {
-            DrawChord(x, y, width, height, startAngle, endAngle, PaintMode.Draw);
+            DrawChord(x, y, width, height, startAngle, endAngle, PaintMode.Stroke);
         }
 
         public void FillChord(float x, float y, float width, float height, float startAngle, float endAngle)
@@ -775,7 +775,7 @@ namespace Obmevel.LEAF
 
         public void DrawClosedCurve(PointCollection points, float tension)
         {
-            DrawClosedCurve(points, tension, PaintMode.Draw);
+            DrawClosedCurve(points, tension, PaintMode.Stroke);
         }
 
         public void FillClosedCurve(PointCollection points, float tension)
@@ -824,7 +824,7 @@ namespace Obmevel.LEAF
 
         public void DrawBeziers(PointCollection points)
         {
-            DrawBeziers(points, PaintMode.Draw);
+            DrawBeziers(points, PaintMode.Stroke);
         }
 
         public void FillBeziers(PointCollection points)

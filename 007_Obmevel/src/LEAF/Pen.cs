@@ -10,14 +10,14 @@ namespace Obmevel.LEAF
         #region Fields
 
         private int _index;
-        private Graphics.Pen _pen;
+        private Obmevel.Graphics.Pen _pen;
         private bool _published;
 
         #endregion
 
         #region Constructor
 
-        public Pen(int index, Graphics.Pen pen)
+        public Pen(int index, Obmevel.Graphics.Pen pen)
         {
             _index = index;
             _pen = pen;
@@ -44,7 +44,7 @@ namespace Obmevel.LEAF
         {
             if (!_published)
             {
-                writer.Write(SectionType.Pen);
+                writer.Write(Elements.Pen);
                 writer.Write(_index);
                 writer.Write(_pen.Color);
                 writer.Write(_pen.Width);

@@ -38,12 +38,12 @@ namespace Obmevel.Utils
       return 0;
     }
 
-    public static byte[] ToByteArray(int value)
+    public static byte[] ToByteArray(this int value)
     {
       return new byte[] { (byte)(value >> 24), (byte)(value >> 16), (byte)(value >> 8), (byte)value };
     }
 
-    public static int ToInt(byte[] buffer)
+    public static int ToInt(this byte[] buffer)
     {
       int v1 = buffer[0] << 24;
       int v2 = buffer[1] << 16;

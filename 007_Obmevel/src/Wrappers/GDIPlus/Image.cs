@@ -22,7 +22,7 @@ namespace Obmevel.Wrappers.GDIPlus
 
 		public Image(gdi.Image image, PixelFormat format) : base(GetData(image, format, true))
 		{
-			if (format == PixelFormat.BGR || format == PixelFormat.RGB) {
+			if (format == PixelFormat.ARGB || format == PixelFormat.RGB) {
 				_image = new WeakReference(image);
 			} else {
 				_image = new WeakReference(null);
