@@ -5,7 +5,7 @@ using System.Drawing;
 
 using Obmevel.Utils;
 
-namespace Obmevel.RTF
+namespace Obmevel.Readers.RTF
 {
 	public class Reader
 	{
