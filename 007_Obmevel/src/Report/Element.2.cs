@@ -13,7 +13,7 @@ namespace Obmevel.Report
 	/// </summary>
 	abstract class Element : IElement
 	{
-		protected class ElementState : IElementState
+		internal class ElementState : IElementState
 		{
 			protected Area _area;
 

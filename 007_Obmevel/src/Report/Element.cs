@@ -282,7 +282,7 @@ namespace Obmevel.Report
     /// </summary>
     internal class Metafile : Element, IMetafile
     {
-        private Graphics.Metafile _value;
+        private Obmevel.Graphics.Metafile _value;
         private Location _location;
         private Data.DataBinding _binding;
         private Width _width;
@@ -293,7 +293,7 @@ namespace Obmevel.Report
         {
         }
 
-        public Metafile(Report report, IElement parent, Graphics.Metafile value)
+        public Metafile(Report report, IElement parent, Obmevel.Graphics.Metafile value)
             : base(report, parent)
         {
             _value = value;
@@ -301,7 +301,7 @@ namespace Obmevel.Report
             _spacings = DefaultSpacings;
         }
 
-        public Metafile(Report report, IElement parent, Graphics.Metafile value, Location location)
+        public Metafile(Report report, IElement parent, Obmevel.Graphics.Metafile value, Location location)
             : this(report, parent, value)
         {
             _location = location;
@@ -315,7 +315,7 @@ namespace Obmevel.Report
             }
         }
 
-        public Graphics.Metafile Value
+        public Obmevel.Graphics.Metafile Value
         {
             get
             {
@@ -411,7 +411,7 @@ namespace Obmevel.Report
 
         public override MeasureResult Measure(Composition composition, IGraphics graphics, bool breakApart)
         {
-            Graphics.Metafile metafile = _value;
+            Obmevel.Graphics.Metafile metafile = _value;
             // A binding takes precedence over Value, and its result may be null.
             if (_binding != null)
             {
@@ -972,18 +972,18 @@ namespace Obmevel.Report
     /// </summary>
     public class Border
     {
-        private Graphics.Pen _pen;
+        private Obmevel.Graphics.Pen _pen;
 
         public Border()
         {
         }
 
-        public Border(Graphics.Pen pen)
+        public Border(Obmevel.Graphics.Pen pen)
         {
             _pen = pen;
         }
 
-        public Graphics.Pen Pen
+        public Obmevel.Graphics.Pen Pen
         {
             get
             {
@@ -1001,7 +1001,7 @@ namespace Obmevel.Report
         /// </summary>
         public static Border Parse(string s)
         {
-            return new Border(Graphics.Pen.Parse(s));
+            return new Border(Obmevel.Graphics.Pen.Parse(s));
         }
     }
 }

@@ -1,8 +1,5 @@
 using System;
-using Obmevel.Ast;
 using Obmevel.Graphics;
-using Obmevel.Reader.Json;
-using Obmevel.Reader.Xml;
 using Obmevel.Report.Data;
 using Obmevel.Report.Grid;
 using Obmevel.Report.List;

@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
-using Obmevel.Reader.Json;
-using Obmevel.Reader.Xml;
 using Obmevel.Report;
 using Obmevel.Report.Data;
 using Obmevel.Report.Section;

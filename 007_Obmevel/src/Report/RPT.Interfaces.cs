@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using Obmevel.Graphics;
-using Obmevel.Reader.Json;
-using Obmevel.Reader.Xml;
 using Obmevel.Report.Data;
 using Obmevel.Report.Flow;
 using Obmevel.Report.Grid;

@@ -6,6 +6,9 @@ using Obmevel.Graphics;
 using Obmevel.Report.Data;
 using Obmevel.Report.Text.Blocks;
 
+using Image = Obmevel.Graphics.Image;
+using Metafile = Obmevel.Graphics.Metafile;
+
 namespace Obmevel.Report.Text
 {
     /// <summary>

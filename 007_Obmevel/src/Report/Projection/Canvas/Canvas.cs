@@ -9,7 +9,7 @@ namespace Obmevel.Report.Projection.Canvas
 	/// <summary>
 	/// Projects a report canvas by replaying its recorded command stream.
 	/// </summary>
-	internal class Canvas : Projection.Area
+	internal class Canvas : Area
 	{
 		private R.Canvas _canvas;
 

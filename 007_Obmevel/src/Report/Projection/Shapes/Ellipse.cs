@@ -6,7 +6,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// <summary>
 	/// Projects a report ellipse that may be rotated about its centre.
 	/// </summary>
-	internal class Ellipse : Projection.Area
+	internal class Ellipse : Area
 	{
 		private R.Ellipse _ellipse;
 

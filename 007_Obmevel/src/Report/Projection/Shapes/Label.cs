@@ -6,7 +6,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// <summary>
 	/// Projects a report label, which may be rotated about its own origin.
 	/// </summary>
-	internal class Label : Projection.Area
+	internal class Label : Area
 	{
 		private readonly R.Label _label;
 		

@@ -6,7 +6,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// <summary>
 	/// Projects a report line between two endpoints relative to the area origin.
 	/// </summary>
-	internal class Line : Projection.Area
+	internal class Line : Area
 	{
 		private R.Line _line;
 

@@ -9,7 +9,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// Projects a report path onto the page, replaying its recorded move, line, curve and close
 	/// commands as one filled and stroked shape.
 	/// </summary>
-	internal class Path : Projection.Area
+	internal class Path : Area
 	{
 		private R.Path _path;
 

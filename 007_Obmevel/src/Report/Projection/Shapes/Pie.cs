@@ -6,7 +6,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// <summary>
 	/// Projects a report pie that may be rotated about its centre.
 	/// </summary>
-	internal class Pie : Projection.Area
+	internal class Pie : Area
 	{
 		private R.Pie _pie;
 

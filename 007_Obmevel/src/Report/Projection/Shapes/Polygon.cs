@@ -7,7 +7,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// <summary>
 	/// Projects a report polygon given by its vertices relative to the area origin.
 	/// </summary>
-	internal class Polygon : Projection.Area
+	internal class Polygon : Area
 	{
 		private R.Polygon _polygon;
 

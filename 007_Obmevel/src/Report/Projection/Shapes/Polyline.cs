@@ -7,7 +7,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// <summary>
 	/// Projects an open report polyline; it is only stroked, so no brush is set.
 	/// </summary>
-	internal class Polyline : Projection.Area
+	internal class Polyline : Area
 	{
 		private R.Polyline _polyline;
 

@@ -6,7 +6,7 @@ namespace Obmevel.Report.Projection.Shapes
 	/// <summary>
 	/// Projects a report rectangle that may have rounded corners and be rotated about its centre.
 	/// </summary>
-	internal class Rectangle : Projection.Area
+	internal class Rectangle : Area
 	{
 		private R.Rectangle _rectangle;
 

@@ -7,7 +7,7 @@ namespace Obmevel.Report.Projection.Tree
 	/// Projects a tree node. It draws its children and the connector lines from its own anchor to
 	/// each child node, the same way as the tree root.
 	/// </summary>
-	internal class Node : Projection.Composition
+	internal class Node : Composition
 	{
 		private Obmevel.Report.Tree.Node _node;
 

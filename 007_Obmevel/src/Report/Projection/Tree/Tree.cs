@@ -6,7 +6,7 @@ namespace Obmevel.Report.Projection.Tree
 	/// <summary>
 	/// Projects the tree root and draws the connector lines from its own anchor to each child node.
 	/// </summary>
-	internal class Tree : Projection.Composition
+	internal class Tree : Composition
 	{
 		private R.Tree _tree;
 

@@ -1,0 +1,8 @@
+using System.Collections.Generic;
+
+namespace Obmevel.Report.Grid
+{
+	internal class ColumnCollection: List<Column>
+	{
+	}
+}
