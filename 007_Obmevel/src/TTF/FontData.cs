@@ -31,6 +31,10 @@ namespace Obmevel.TTF
 		[SecurityCritical]
 		public static MemoryStream GetData(System.Drawing.Font font)
 		{
+			// Mono has no gdi32/user32, and its ToHfont gives no handle that a replacement of
+			// GetFontData could map back to a font, so there the family's file is read whole.
+			if (Type.GetType("Mono.Runtime") != null)
+				return GetDataFromFile(font);
 			MemoryStream stream = null;
 			int hWnd = 0;
 			int hDC = GetDC(hWnd);
@@ -116,6 +120,29 @@ namespace Obmevel.TTF
 			SelectObject(hDC, hFont);
 			DeleteObject(hGDIObj);
 			ReleaseDC(hWnd, hDC);
+			return stream;
+		}
+
+		/// <summary>
+		/// Finds the file of the font's family and style through fontconfig (fc-match) and reads
+		/// it; a collection (.ttc) gives the face fontconfig names.
+		/// </summary>
+		private static MemoryStream GetDataFromFile(System.Drawing.Font font)
+		{
+			string style = font.Bold ? (font.Italic ? "Bold Italic" : "Bold") : (font.Italic ? "Italic" : "Regular");
+			var info = new System.Diagnostics.ProcessStartInfo("fc-match", "-f \"%{file}|%{index}\" \"" + font.Name + ":style=" + style + "\"");
+			info.UseShellExecute = false;
+			info.RedirectStandardOutput = true;
+			string[] match;
+			using (var process = System.Diagnostics.Process.Start(info))
+			{
+				match = process.StandardOutput.ReadToEnd().Split('|');
+				process.WaitForExit();
+			}
+			var stream = new MemoryStream(File.ReadAllBytes(match[0]));
+			if (new Reader(stream).ReadUInt() == 0x74746366) // "ttcf"
+				return GetDataFromTTC(stream, int.Parse(match[1]));
+			stream.Position = 0;
 			return stream;
 		}
 
