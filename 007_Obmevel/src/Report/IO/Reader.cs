@@ -7,7 +7,7 @@ using Obmevel.Report.Text;
 
 namespace Obmevel.Report.IO
 {
-    internal partial class Reader
+    internal partial class Reader : ReaderBase
     {
 
         /// <summary>
@@ -91,7 +91,6 @@ namespace Obmevel.Report.IO
         /// </summary>
         private Report _report;
         private Group _group;
-        private System.Xml.XmlTextReader _reader;
         /// <summary>
         /// Resource streams are kept by name so later references within the same load can reach
         /// them.
