@@ -39,6 +39,23 @@ namespace Obmevel.Graphics
         public static readonly SolidColorBrush WhiteSmoke = new SolidColorBrush(Colors.WhiteSmoke);
         public static readonly SolidColorBrush SaddleBrown = new SolidColorBrush(Colors.SaddleBrown);
         public static readonly SolidColorBrush LightGoldenrodYellow = new SolidColorBrush(Colors.LightGoldenrodYellow);
+
+        private static readonly SolidColorBrush[] All = { Black, White, Red, Green, Blue, DarkBlue, Gray, DarkGray, LightGray, Gainsboro, WhiteSmoke, SaddleBrown, LightGoldenrodYellow };
+
+        /// <summary>
+        /// The predefined brush whose color has this string form, or null.
+        /// </summary>
+        public static SolidColorBrush GetBrush(string color)
+        {
+            foreach (SolidColorBrush brush in All)
+            {
+                if (brush.Color.ToString() == color)
+                {
+                    return brush;
+                }
+            }
+            return null;
+        }
     }
 
     /// <summary>
