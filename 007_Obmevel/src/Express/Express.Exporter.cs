@@ -6,8 +6,11 @@ namespace Obmevel.Express
 	using Obmevel.Graphics.Fonts;
 	using Obmevel.Utils;
 	using Obmevel.Utils.Deflater;
-	using Obmevel.Express.PDF;
-	using Obmevel.Express.XPS;
+	using PDF = Obmevel.Report.Preferences.PDF;
+	using XPS = Obmevel.Report.Preferences.XPS;
+	using FontVariant = Obmevel.Report.FontVariant;
+	using Orientation = Obmevel.Report.Orientation;
+	using TextAlignment = Obmevel.Report.TextAlignment;
 
 	/// <summary>
 	/// Writes a report as an indented XML description in this order: info, export preferences,
@@ -656,17 +659,17 @@ namespace Obmevel.Express
 				this.SetAttribute("Width", Converter.ToString(pen.Width, 3));
 			}
 
-			if (pen.Style != PenStyle.Solid)
+			if (pen.Style != DashStyle.Solid)
 			{
 				this.SetAttribute("Style", pen.Style.ToString());
 			}
 
-			if (pen.Cap != PenCap.Flat)
+			if (pen.Cap != LineCap.Flat)
 			{
 				this.SetAttribute("Cap", pen.Cap.ToString());
 			}
 
-			if (pen.Join != PenJoin.Miter)
+			if (pen.Join != LineJoin.Miter)
 			{
 				this.SetAttribute("Join", pen.Join.ToString());
 			}

@@ -3,6 +3,11 @@ using System.IO;
 
 namespace Obmevel.Express
 {
+    using PDF = Obmevel.Report.Preferences.PDF;
+    using XPS = Obmevel.Report.Preferences.XPS;
+    using FileFormat = Obmevel.Report.FileFormat;
+    using Orientation = Obmevel.Report.Orientation;
+
 	/// <summary>
 	/// One page of a report: a size, an orientation and an ordered list of elements.
 	/// </summary>
@@ -231,7 +236,7 @@ namespace Obmevel.Express
 			// A format other than PDF or XPS writes nothing to the stream.
 			switch (format) {
 				case FileFormat.PDF: {
-					Obmevel.PDF.Document document = new Obmevel.PDF.Document();
+					Obmevel.PDF.Document document = new Obmevel.PDF.Document(_report.TTFonts);
 					document.Partial                         = true;
 					
 					document.Info.Title                      = _report.Info.Title;
@@ -300,7 +305,7 @@ namespace Obmevel.Express
 					break;
 				}
 				case FileFormat.XPS: {
-					Obmevel.XPS.Document document = new Obmevel.XPS.Document();
+					Obmevel.XPS.Document document = new Obmevel.XPS.Document(_report.TTFonts);
 					document.Partial                         = true;
 					
 					// XPS also takes Category. CreatorType picks which report field becomes the

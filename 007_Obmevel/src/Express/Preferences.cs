@@ -1,5 +1,8 @@
 namespace Obmevel.Express
 {
+    using PDF = Obmevel.Report.Preferences.PDF;
+    using XPS = Obmevel.Report.Preferences.XPS;
+
 	/// <summary>
 	/// Output settings for each format. Both groups are created here and never replaced.
 	/// </summary>

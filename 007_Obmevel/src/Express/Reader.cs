@@ -10,6 +10,12 @@ using Obmevel.Utils.Inflater;
 
 namespace Obmevel.Express
 {
+    using PDF = Obmevel.Report.Preferences.PDF;
+    using XPS = Obmevel.Report.Preferences.XPS;
+    using FontVariant = Obmevel.Report.FontVariant;
+    using TextAlignment = Obmevel.Report.TextAlignment;
+    using Orientation = Obmevel.Report.Orientation;
+
 	internal class Reader : Obmevel.Report.IO.ReaderBase
 	{
         private static Dictionary<string, short> _resourceFonts;
@@ -45,7 +51,7 @@ namespace Obmevel.Express
         private Dictionary<string, MemoryStream> _resources;
         private Dictionary<string, Style> _styles;
         private Dictionary<string, Font> _fonts;
-        private Dictionary<string, Image> _images;
+        private Dictionary<string, Obmevel.Graphics.Image> _images;
         private Dictionary<Brush, Brush> _brushes;
         private Dictionary<Pen, Pen> _pens;
         private Engine _compressor;
@@ -253,7 +259,7 @@ namespace Obmevel.Express
             _resources = new Dictionary<string, MemoryStream>(25);
             _styles = new Dictionary<string, Style>(25);
             _fonts = new Dictionary<string, Font>(25);
-            _images = new Dictionary<string, Image>(25);
+            _images = new Dictionary<string, Obmevel.Graphics.Image>(25);
             _brushes = new Dictionary<Brush, Brush>(25);
             _pens = new Dictionary<Pen, Pen>(25);
 
@@ -370,9 +376,9 @@ namespace Obmevel.Express
 			}
         }
 
-        private void LoadPreferences(Obmevel.Express.PDF.IPreferences preferences)
+        private void LoadPreferences(PDF.IPreferences preferences)
 		{
-			preferences.ColorSpace = (Obmevel.Express.PDF.ColorSpace) Enum.Parse(typeof(Obmevel.Express.PDF.ColorSpace), GetAttribute("ColorSpace", "RGB"));
+			preferences.ColorSpace = (PDF.ColorSpace) Enum.Parse(typeof(PDF.ColorSpace), GetAttribute("ColorSpace", "RGB"));
 			
 			if (_reader.IsEmptyElement) 
 				return;
@@ -401,13 +407,13 @@ namespace Obmevel.Express
 			}
 		}
 
-		private void LoadInfo(Obmevel.Express.PDF.IInfo info)
+		private void LoadInfo(PDF.IInfo info)
 		{
-            info.AuthorType = (Obmevel.Express.PDF.AuthorType)Enum.Parse(typeof(Obmevel.Express.PDF.AuthorType), GetAttribute("AuthorType", "Author"));
+            info.AuthorType = (PDF.AuthorType)Enum.Parse(typeof(PDF.AuthorType), GetAttribute("AuthorType", "Author"));
 			info.ShowCreator = GetAttribute("ShowCreator", info.ShowCreator);
 		}
 
-		private void LoadViewer(Obmevel.Express.PDF.IViewer viewer)
+		private void LoadViewer(PDF.IViewer viewer)
 		{
 			viewer.HideToolbar = GetAttribute("HideToolbar", viewer.HideToolbar);
 			viewer.HideMenubar = GetAttribute("HideMenubar", viewer.HideMenubar);
@@ -417,7 +423,7 @@ namespace Obmevel.Express
 			viewer.DisplayDocTitle = GetAttribute("DisplayDocTitle", viewer.DisplayDocTitle);
 		}
 
-		private void LoadEncryptor(Obmevel.Express.PDF.IEncryptor encryptor)
+		private void LoadEncryptor(PDF.IEncryptor encryptor)
 		{
 			if (_reader.IsEmptyElement) 
 				return;
@@ -445,13 +451,13 @@ namespace Obmevel.Express
 			}
 		}
 
-		private void LoadPassword(Obmevel.Express.PDF.IPassword password)
+		private void LoadPassword(PDF.IPassword password)
 		{
 			password.Owner = GetAttribute("Owner", password.Owner);
 			password.User = GetAttribute("User", password.User);
 		}
 
-		private void LoadPermissions(Obmevel.Express.PDF.IPermissions permissions)
+		private void LoadPermissions(PDF.IPermissions permissions)
 		{
 			permissions.Add = GetAttribute("Add", permissions.Add);
 			permissions.Copy = GetAttribute("Copy", permissions.Copy);
@@ -459,7 +465,7 @@ namespace Obmevel.Express
 			permissions.Print = GetAttribute("Print", permissions.Print);
 		}
 
-        private void LoadPreferences(Obmevel.Express.XPS.IPreferences preferences)
+        private void LoadPreferences(XPS.IPreferences preferences)
         {
             if (_reader.IsEmptyElement)
                 return;
@@ -484,9 +490,9 @@ namespace Obmevel.Express
             }
         }
 
-        private void LoadInfo(Obmevel.Express.XPS.IInfo info)
+        private void LoadInfo(XPS.IInfo info)
         {
-            info.CreatorType = (Obmevel.Express.XPS.CreatorType)Enum.Parse(typeof(Obmevel.Express.XPS.CreatorType), GetAttribute("CreatorType", "Creator"));
+            info.CreatorType = (XPS.CreatorType)Enum.Parse(typeof(XPS.CreatorType), GetAttribute("CreatorType", "Creator"));
         }
 
         private void LoadResources()
@@ -776,19 +782,19 @@ namespace Obmevel.Express
 			return font;
 		}
 
-        private Image GetImage(string source)
+        private Obmevel.Graphics.Image GetImage(string source)
         {
 			if (_images.ContainsKey(source))
 				return _images[source];			
 				
-			Image image = null;
+			Obmevel.Graphics.Image image = null;
 
             if (_resources.ContainsKey(source)) // resources
-                image = new Image(_resources[source]);
+                image = new Obmevel.Graphics.Image(_resources[source]);
 			else if (_report.Callback != null) // callback
-				image = new Image(_report.Callback.ResolvePath(source));			
+				image = new Obmevel.Graphics.Image(_report.Callback.ResolvePath(source));			
 			else // file
-				image = new Image(source);
+				image = new Obmevel.Graphics.Image(source);
 				
 			_images.Add(source, image);
 			
@@ -972,7 +978,7 @@ namespace Obmevel.Express
                         ColorBlend blend2 = (ColorBlend) properties.GetValue(category + "Blend", (object)null);
                         if (blend2 != null)
                         {
-                            Rectangle rectangle = GetRectangle(category + "Rectangle", properties);
+                            Obmevel.Graphics.Rectangle rectangle = GetRectangle(category + "Rectangle", properties);
                             Matrix matrix = GetMatrix(category + "Transform", properties);
                             return new LinearGradientDirectBrush(blend2, rectangle, matrix);
                         }
@@ -1008,7 +1014,7 @@ namespace Obmevel.Express
                     case BrushType.Texture:
                         // Texture Brush
                         string source6 = properties.GetValue(category + "Source", (string)null);
-                        Image image6 = GetImage(source6);                        
+                        Obmevel.Graphics.Image image6 = GetImage(source6);                        
                         float angle6 = properties.GetValue(category + "Angle", 0F);
                         float scale6 = properties.GetValue(category + "Scale", 1F);
                         Point offset6 = GetPoint(category + "Offset", properties);
@@ -1016,7 +1022,7 @@ namespace Obmevel.Express
                     case BrushType.TextureDirect:
                         // Direct texture brush
                         string source7 = properties.GetValue(category + "Source", (string)null);
-                        Image image7 = GetImage(source7);                        
+                        Obmevel.Graphics.Image image7 = GetImage(source7);                        
                         Matrix matrix7 = GetMatrix(category + "Transform", properties);
                         return new TextureDirectBrush(image7, matrix7);
                 }

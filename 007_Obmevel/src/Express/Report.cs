@@ -8,6 +8,11 @@ using TTF = Obmevel.TTF;
 
 namespace Obmevel.Express
 {
+    using PDF = Obmevel.Report.Preferences.PDF;
+    using XPS = Obmevel.Report.Preferences.XPS;
+    using FileFormat = Obmevel.Report.FileFormat;
+    using Orientation = Obmevel.Report.Orientation;
+
     /// <summary>
     /// Represents a report document.
     /// </summary>
@@ -24,10 +29,10 @@ namespace Obmevel.Express
         /// </summary>
         private Dictionary<string, Element> _ids;   //保存一些关键的对象
         /// <summary>
-        /// This keeps one TTF font per Graphics.Font so that a font shared by many elements is read
+        /// This keeps one TTF font per font stream so that a font shared by many elements is read
         /// once.
         /// </summary>
-        private Dictionary<Graphics.Font, TTF.Font> _ttFonts; //很多地方都是公用的同一字体，保存一下避免重复读取
+        private TTF.FontManager _ttFonts; //很多地方都是公用的同一字体，保存一下避免重复读取
         /// <summary>
         /// 构造一个Report类实例
         /// </summary>
@@ -39,7 +44,7 @@ namespace Obmevel.Express
             _pages = new PageCollection();
             // The capacity of 100 is only an initial size. Both dictionaries grow as needed.
             _ids = new Dictionary<string, Element>(100);
-            _ttFonts = new Dictionary<Graphics.Font, TTF.Font>(100);
+            _ttFonts = new TTF.FontManager();
         }
 
         /// <summary>
@@ -56,7 +61,7 @@ namespace Obmevel.Express
         /// <summary>
         /// Useful fast access.
         /// </summary>
-        internal Dictionary<Graphics.Font, TTF.Font> TTFonts { get { return _ttFonts; } }
+        internal TTF.FontManager TTFonts { get { return _ttFonts; } }
         /// <summary>
         /// Useful fast access.
         /// </summary>
@@ -303,7 +308,7 @@ namespace Obmevel.Express
             {
                 case FileFormat.PDF:
                     {
-                        Obmevel.PDF.Document document = new Obmevel.PDF.Document();
+                        Obmevel.PDF.Document document = new Obmevel.PDF.Document(_ttFonts);
 
                         // Set document info.
                         document.Info.Title = _info.Title;
@@ -470,7 +475,7 @@ namespace Obmevel.Express
 
                 case FileFormat.XPS:
                     {
-                        Obmevel.XPS.Document document = new Obmevel.XPS.Document();
+                        Obmevel.XPS.Document document = new Obmevel.XPS.Document(_ttFonts);
 
                         // Set document properties.
                         document.Info.Category = _info.Category;

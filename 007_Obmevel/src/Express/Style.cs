@@ -3,6 +3,8 @@ using Obmevel.Graphics;
 
 namespace Obmevel.Express
 {
+    using FontVariant = Obmevel.Report.FontVariant;
+
     /// <summary>
     /// Represents a style class. Instead of setting each formatted string separately you
     /// can use predefined definitions for the most frequenly used format value combinations.

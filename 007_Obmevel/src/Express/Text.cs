@@ -1,8 +1,12 @@
 using System;
 using System.Collections.Generic;
+using Obmevel.Graphics;
 
 namespace Obmevel.Express
 {
+    using FontVariant = Obmevel.Report.FontVariant;
+    using TextAlignment = Obmevel.Report.TextAlignment;
+
     //--------------------------------------------------------------------------------------------------------------------
     internal class Text : Element, IText
     {

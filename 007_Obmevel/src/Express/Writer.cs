@@ -10,6 +10,12 @@ using Obmevel.Utils.Deflater;
 
 namespace Obmevel.Express
 {
+    using PDF = Obmevel.Report.Preferences.PDF;
+    using XPS = Obmevel.Report.Preferences.XPS;
+    using FontVariant = Obmevel.Report.FontVariant;
+    using TextAlignment = Obmevel.Report.TextAlignment;
+    using Orientation = Obmevel.Report.Orientation;
+
     /// <summary>
     /// Writes the report as one XML document in two passes. Collector first gives ids to shared
     /// fonts, images and styles. Then each part is written, and page content refers to those ids.
@@ -498,7 +504,7 @@ namespace Obmevel.Express
         }
 
         /// <summary>
-        /// Only colour is always written. Width 1, Solid style, Butt cap, Miter join and miter
+        /// Only colour is always written. Width 1, Solid style, Flat cap, Miter join and miter
         /// limit 10 are left out, so a reader must assume those values when an attribute is absent.
         /// </summary>
         void SavePen(Pen pen)
@@ -511,13 +517,13 @@ namespace Obmevel.Express
             if (pen.Width != (float)1.0)
                 SetAttribute("Width", Converter.ToString(pen.Width, 3));
 
-            if (pen.Style != PenStyle.Solid)
+            if (pen.Style != DashStyle.Solid)
                 SetAttribute("Style", pen.Style.ToString());
 
-            if (pen.Cap != PenCap.Butt)
+            if (pen.Cap != LineCap.Flat)
                 SetAttribute("Cap", pen.Cap.ToString());
 
-            if (pen.Join != PenJoin.Miter)
+            if (pen.Join != LineJoin.Miter)
                 SetAttribute("Join", pen.Join.ToString());
 
             if (pen.MiterLimit != (float)10.0)
@@ -594,7 +600,7 @@ namespace Obmevel.Express
 
             SetAttribute("Size", page.Size.ToString());
 
-            if (page.Orientation != PageOrientation.Auto)
+            if (page.Orientation != Orientation.Portrait)
                 SetAttribute("Orientation", page.Orientation.ToString());
         }
 

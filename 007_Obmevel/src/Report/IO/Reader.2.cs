@@ -14,6 +14,9 @@ using ColorSpace = Obmevel.Report.Preferences.PDF.ColorSpace;
 
 namespace Obmevel.Report.IO
 {
+    using Image = Obmevel.Graphics.Image;
+    using Metafile = Obmevel.Graphics.Metafile;
+
     internal partial class Reader
     {
         public Reader(Report report)

@@ -289,7 +289,7 @@ namespace Obmevel.Report.IO
 
         private void LoadBlendEntry(ColorBlend blend)
         {
-            var color = GetAttribute<Color>("Color", Colors.Black);
+            var color = GetAttribute("Color", Colors.Black);
             var offset = GetAttribute("Offset", 0.0f);
             // Entries are added in document order, and offsets are neither sorted nor
             // range-checked here.

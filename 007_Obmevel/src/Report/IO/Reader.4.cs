@@ -3,12 +3,9 @@ using System.Xml;
 
 using Obmevel.Report;
 using Obmevel.Report.Data;
-using Obmevel.Report.Drawing;
 using Obmevel.Report.IO;
 using Obmevel.Report.Section;
-using Obmevel.Report.Shape;
 using Obmevel.Report.Text;
-using Obmevel.Report.Visual;
 using Obmevel.Utils;
 
 namespace Obmevel.Report.IO

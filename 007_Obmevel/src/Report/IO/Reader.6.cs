@@ -10,8 +10,6 @@ using Obmevel.Report.Data;
 using Obmevel.Report.List;
 using Obmevel.Report.Tree;
 using Obmevel.Report.Flow;
-using Obmevel.Report.Site;
-using Obmevel.Report.Canvas;
 using System.Xml;
 
 
@@ -621,7 +619,7 @@ namespace Obmevel.Report.IO
                 // BulletType name, and it is case-sensitive in this overload.
                 BulletType type = (BulletType)Enum.Parse(typeof(BulletType), properties.GetValue(category + "Type", "Circle"));
                 string template = properties.GetValue(category + "Template", "{0}");
-                Obmevel.Report.Text.Style style = GetStyle(properties.GetValue(category + "Style", null));
+                Obmevel.Report.Text.Style style = GetStyle(properties.GetValue(category + "Style", (string)null));
                 return new Bullets(type, template, style);
             }
             return null;

@@ -3,10 +3,7 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Xml;
 using Obmevel.Graphics;
-using Obmevel.Report.BarCode;
 using Obmevel.Report.Data;
-using Obmevel.Report.Filters;
-using Obmevel.Report.Files;
 using Obmevel.Report.Flow;
 using Obmevel.Report.Tree;
 using Obmevel.Utils;
@@ -90,7 +87,7 @@ namespace Obmevel.Report.IO {
                   LoadSpacings("Spacings", "", properties);
                   break;
                   case 3: //lines
-                  LoadListBullets("Lines", "", properties);
+                  LoadTreeLines("Lines", "", properties);
                   break;
                   case 4: //text
                   LoadText(tree.AddText());

@@ -10,6 +10,8 @@ using Obmevel.Report.Repeater;
 
 namespace Obmevel.Report.IO
 {
+    using Image = Obmevel.Graphics.Image;
+
     internal partial class Reader
     {
         #region "Load"
@@ -1006,6 +1008,446 @@ namespace Obmevel.Report.IO
             polygon.Brush = GetBrush("Brush", properties);
 
             OnLoadEnd(polygon);
+        }
+
+        /// <summary>
+        /// Loading the rectangle from XML
+        /// </summary>
+        /// <param name="rectangle">IRectangle</param>
+        private void LoadRectangle(IRectangle rectangle)
+        {
+            rectangle.Id = GetAttribute("Id");
+            OnLoadStart(rectangle);
+
+            IDataContext dataContext = LoadDataContext();
+            if (dataContext != null)
+            {
+                rectangle.DataContext = dataContext;
+            }
+
+            // Every attribute is read before the child loop, because the reader is still on the
+            // opening element here. Once Next() moves on, these attributes are no longer
+            // reachable.
+            rectangle.X = GetAttribute("X", 0.0f);
+            rectangle.Y = GetAttribute("Y", 0.0f);
+            rectangle.Width = GetAttribute("Width", 0.0f);
+            rectangle.Height = GetAttribute("Height", 0.0f);
+            rectangle.Radius = GetAttribute("Radius", 0.0f);
+            rectangle.Angle = GetAttribute("Angle", 0.0f);
+
+            // Collects pen and brush settings from all three sources below. They share one
+            // collection, so GetPen and GetBrush see the combined result after the child loop
+            // ends.
+            PropertyCollection Properties = new PropertyCollection();
+
+            // The compact form comes first: a single "Pen" attribute whose value is split into
+            // parts. The prefixed attributes on the next line and any child elements are loaded
+            // into the same collection after it.
+            LoadPen("Pen", Properties, Converter.Split(GetAttribute("Pen", (string)null), Converter.SplitOptions.Groups));
+            // The second argument is the attribute prefix. Child elements are loaded with an empty
+            // prefix instead, because there the attributes sit on the Pen element itself.
+            LoadPen("Pen", "Pen", Properties);
+
+            LoadBrush("Brush", Properties, Converter.Split(GetAttribute("Brush", (string)null)));
+            LoadBrush("Brush", "Brush", Properties);
+
+            // A self-closing element has no end tag to wait for. Entering the loop here would read
+            // past this element into the content of its siblings.
+            if (!_reader.IsEmptyElement)
+            {
+                bool Loop = true;
+
+                while (Loop)
+                {
+                    // When the input ends before the closing tag, the method returns at once. Pen
+                    // and brush are then not assigned, and the shape keeps whatever it had.
+                    if (Next())
+                    {
+                        // Names not in the symbol table are skipped silently, including unrelated
+                        // nested elements. The numeric codes in the cases below must match the
+                        // values stored in _rectangleSymbols.
+                        if (_rectangleSymbols.ContainsKey(_reader.Name))
+                        {
+                            switch (_reader.NodeType)
+                            {
+                                case XmlNodeType.Element:
+                                    switch (_rectangleSymbols[_reader.Name])
+                                    {
+                                        case 2: //Pen
+                                            LoadPen("Pen", string.Empty, Properties);
+                                            break;
+
+                                        case 3: //Brush
+                                            LoadBrush("Brush", string.Empty, Properties);
+                                            break;
+                                    }
+                                    break;
+
+                                // Only the end tag mapped to 1 stops the loop. End tags of Pen or
+                                // Brush children map to other codes and fall through the switch.
+                                case XmlNodeType.EndElement:
+                                    switch (_rectangleSymbols[_reader.Name])
+                                    {
+                                        case 1: //Rectangle
+                                            Loop = false;
+                                            break;
+                                    }
+                                    break;
+                            }
+                        }
+                    }
+                    else return;
+                }
+            }
+
+            // Built only after the whole element is consumed, so settings from child elements take
+            // part as well as attributes.
+            rectangle.Pen = GetPen("Pen", Properties);
+            rectangle.Brush = GetBrush("Brush", Properties);
+
+            OnLoadEnd(rectangle);
+        }
+
+        /// <summary>
+        /// Loading the ellipse from XML
+        /// </summary>
+        /// <param name="ellipse">IEllipse</param>
+        private void LoadEllipse(IEllipse ellipse)
+        {
+            ellipse.Id = GetAttribute("Id");
+            OnLoadStart(ellipse);
+
+            IDataContext dataContext = LoadDataContext();
+            if (dataContext != null)
+            {
+                ellipse.DataContext = dataContext;
+            }
+
+            ellipse.X = GetAttribute("X", 0.0f);
+            ellipse.Y = GetAttribute("Y", 0.0f);
+            ellipse.Width = GetAttribute("Width", 0.0f);
+            ellipse.Height = GetAttribute("Height", 0.0f);
+            ellipse.Angle = GetAttribute("Angle", 0.0f);
+
+            PropertyCollection Properties = new PropertyCollection();
+
+            LoadPen("Pen", Properties, Converter.Split(GetAttribute("Pen", (string)null), Converter.SplitOptions.Groups));
+            LoadPen("Pen", "Pen", Properties);
+
+            LoadBrush("Brush", Properties, Converter.Split(GetAttribute("Brush", (string)null)));
+            LoadBrush("Brush", "Brush", Properties);
+
+            // A self-closing element has no end tag. Without this check the loop would consume
+            // content beyond the ellipse.
+            if (!_reader.IsEmptyElement)
+            {
+                bool Loop = true;
+
+                while (Loop)
+                {
+                    // End of input before the closing tag returns early, and the pen and brush are
+                    // left unassigned.
+                    if (Next())
+                    {
+                        if (_ellipseSymbols.ContainsKey(_reader.Name))
+                        {
+                            switch (_reader.NodeType)
+                            {
+                                case XmlNodeType.Element:
+                                    switch (_ellipseSymbols[_reader.Name])
+                                    {
+                                        case 2: //Pen
+                                            LoadPen("Pen", string.Empty, Properties);
+                                            break;
+
+                                        case 3: //Brush
+                                            LoadBrush("Brush", string.Empty, Properties);
+                                            break;
+                                    }
+                                    break;
+
+                                case XmlNodeType.EndElement:
+                                    switch (_ellipseSymbols[_reader.Name])
+                                    {
+                                        case 1: //Ellipse
+                                            Loop = false;
+                                            break;
+                                    }
+                                    break;
+                            }
+                        }
+                    }
+                    else return;
+                }
+            }
+
+            // Assigned after the loop so that child Pen and Brush elements are included.
+            ellipse.Pen = GetPen("Pen", Properties);
+            ellipse.Brush = GetBrush("Brush", Properties);
+
+            OnLoadEnd(ellipse);
+        }
+
+        /// <summary>
+        /// Loading the arc from XML
+        /// </summary>
+        /// <param name="arc">IArc</param>
+        private void LoadArc(IArc arc)
+        {
+            arc.Id = GetAttribute("Id");
+            OnLoadStart(arc);
+
+            IDataContext dataContext = LoadDataContext();
+            if (dataContext != null)
+            {
+                arc.DataContext = dataContext;
+            }
+
+            arc.X = GetAttribute("X", 0.0f);
+            arc.Y = GetAttribute("Y", 0.0f);
+            arc.Width = GetAttribute("Width", 0.0f);
+            arc.Height = GetAttribute("Height", 0.0f);
+            // Both angles default to 0 when absent, so an arc given without angles gets equal
+            // start and end values.
+            arc.StartAngle = GetAttribute("StartAngle", 0.0f);
+            arc.EndAngle = GetAttribute("EndAngle", 0.0f);
+            arc.Angle = GetAttribute("Angle", 0.0f);
+
+            PropertyCollection Properties = new PropertyCollection();
+
+            LoadPen("Pen", Properties, Converter.Split(GetAttribute("Pen", (string)null), Converter.SplitOptions.Groups));
+            LoadPen("Pen", "Pen", Properties);
+
+            // A self-closing element has no end tag. Without this check the loop would read into
+            // sibling content.
+            if (!_reader.IsEmptyElement)
+            {
+                bool Loop = true;
+
+                while (Loop)
+                {
+                    // End of input returns early, and the pen is left unassigned.
+                    if (Next())
+                    {
+                        if (_arcSymbols.ContainsKey(_reader.Name))
+                        {
+                            switch (_reader.NodeType)
+                            {
+                                case XmlNodeType.Element:
+                                    switch (_arcSymbols[_reader.Name])
+                                    {
+                                        case 2: //Pen
+                                            LoadPen("Pen", string.Empty, Properties);
+                                            break;
+                                    }
+                                    break;
+
+                                case XmlNodeType.EndElement:
+                                    switch (_arcSymbols[_reader.Name])
+                                    {
+                                        case 1: //Arc
+                                            Loop = false;
+                                            break;
+                                    }
+                                    break;
+                            }
+                        }
+                    }
+                    else return;
+                }
+            }
+
+            // Built after the loop so that child Pen elements take part.
+            arc.Pen = GetPen("Pen", Properties);
+
+            OnLoadEnd(arc);
+        }
+
+        /// <summary>
+        /// Loading the pie from XML
+        /// </summary>
+        /// <param name="pie">IPie</param>
+        private void LoadPie(IPie pie)
+        {
+            pie.Id = GetAttribute("Id");
+            OnLoadStart(pie);
+
+            IDataContext dataContext = LoadDataContext();
+            if (dataContext != null)
+            {
+                pie.DataContext = dataContext;
+            }
+
+            pie.X = GetAttribute("X", 0.0f);
+            pie.Y = GetAttribute("Y", 0.0f);
+            pie.Width = GetAttribute("Width", 0.0f);
+            pie.Height = GetAttribute("Height", 0.0f);
+            pie.StartAngle = GetAttribute("StartAngle", 0.0f);
+            pie.EndAngle = GetAttribute("EndAngle", 0.0f);
+            pie.Angle = GetAttribute("Angle", 0.0f);
+
+            PropertyCollection Properties = new PropertyCollection();
+
+            LoadPen("Pen", Properties, Converter.Split(GetAttribute("Pen", (string)null), Converter.SplitOptions.Groups));
+            LoadPen("Pen", "Pen", Properties);
+
+            LoadBrush("Brush", Properties, Converter.Split(GetAttribute("Brush", (string)null)));
+            LoadBrush("Brush", "Brush", Properties);
+
+            // A self-closing element has no end tag. Without this check the loop would read past
+            // the pie.
+            if (!_reader.IsEmptyElement)
+            {
+                bool Loop = true;
+
+                while (Loop)
+                {
+                    // End of input returns early, and the pen and brush are left unassigned.
+                    if (Next())
+                    {
+                        if (_pieSymbols.ContainsKey(_reader.Name))
+                        {
+                            switch (_reader.NodeType)
+                            {
+                                case XmlNodeType.Element:
+                                    switch (_pieSymbols[_reader.Name])
+                                    {
+                                        case 2: //Pen
+                                            LoadPen("Pen", string.Empty, Properties);
+                                            break;
+
+                                        case 3: //Brush
+                                            LoadBrush("Brush", string.Empty, Properties);
+                                            break;
+                                    }
+                                    break;
+
+                                case XmlNodeType.EndElement:
+                                    switch (_pieSymbols[_reader.Name])
+                                    {
+                                        case 1: //Pie
+                                            Loop = false;
+                                            break;
+                                    }
+                                    break;
+                            }
+                        }
+                    }
+                    else return;
+                }
+            }
+
+            // Assigned after the loop so that child Pen and Brush elements are included.
+            pie.Pen = GetPen("Pen", Properties);
+            pie.Brush = GetBrush("Brush", Properties);
+
+            OnLoadEnd(pie);
+        }
+
+        /// <summary>
+        /// Loading the path from XML
+        /// </summary>
+        /// <param name="path">IPath</param>
+        private void LoadPath(IPath path)
+        {
+            path.Id = GetAttribute("Id");
+            OnLoadStart(path);
+
+            IDataContext dataContext = LoadDataContext();
+            if (dataContext != null)
+            {
+                path.DataContext = dataContext;
+            }
+
+            PropertyCollection Properties = new PropertyCollection();
+
+            LoadPen("Pen", Properties, Converter.Split(GetAttribute("Pen", (string)null), Converter.SplitOptions.Groups));
+            LoadPen("Pen", "Pen", Properties);
+
+            LoadBrush("Brush", Properties, Converter.Split(GetAttribute("Brush", (string)null)));
+            LoadBrush("Brush", "Brush", Properties);
+
+            // A self-closing Path produces no segments, only a pen and a brush.
+            if (!_reader.IsEmptyElement)
+            {
+                bool Loop = true;
+
+                while (Loop)
+                {
+                    // End of input returns early: segments added so far stay on the path, but the
+                    // pen and brush are not assigned.
+                    if (Next())
+                    {
+                        if (_pathSymbols.ContainsKey(_reader.Name))
+                        {
+                            switch (_reader.NodeType)
+                            {
+                                case XmlNodeType.Element:
+                                    switch (_pathSymbols[_reader.Name])
+                                    {
+                                        case 2: //Pen
+                                            LoadPen("Pen", string.Empty, Properties);
+                                            break;
+
+                                        case 3: //Brush
+                                            LoadBrush("Brush", string.Empty, Properties);
+                                            break;
+
+                                        // Coordinates are read from the MoveTo element itself
+                                        // while the reader is on it. A missing X or Y becomes 0.
+                                        case 4: //MoveTo
+                                            float MoveToX = GetAttribute("X", 0.0f);
+                                            float MoveToY = GetAttribute("Y", 0.0f);
+                                            path.MoveTo(MoveToX, MoveToY);
+                                            break;
+
+                                        case 5: //LineTo
+                                            float LineToX = GetAttribute("X", 0.0f);
+                                            float LineToY = GetAttribute("Y", 0.0f);
+                                            path.LineTo(LineToX, LineToY);
+                                            break;
+
+                                        // The three point pairs are passed through in order. Any
+                                        // pair that is missing becomes (0, 0) rather than causing
+                                        // an error.
+                                        case 6: //CurveTo
+                                            float CurveToX1 = GetAttribute("X1", 0.0f);
+                                            float CurveToY1 = GetAttribute("Y1", 0.0f);
+                                            float CurveToX2 = GetAttribute("X2", 0.0f);
+                                            float CurveToY2 = GetAttribute("Y2", 0.0f);
+                                            float CurveToX3 = GetAttribute("X3", 0.0f);
+                                            float CurveToY3 = GetAttribute("Y3", 0.0f);
+                                            path.CurveTo(CurveToX1, CurveToY1, CurveToX2, CurveToY2, CurveToX3, CurveToY3);
+                                            break;
+
+                                        // ClosePath carries no attributes.
+                                        case 7: //ClosePath
+                                            path.ClosePath();
+                                            break;
+                                    }
+                                    break;
+
+                                case XmlNodeType.EndElement:
+                                    switch (_pathSymbols[_reader.Name])
+                                    {
+                                        case 1: //Path
+                                            Loop = false;
+                                            break;
+                                    }
+                                    break;
+                            }
+                        }
+                    }
+                    else return;
+                }
+            }
+
+            // Assigned after all segments, so Pen and Brush children may appear before or after
+            // the drawing commands.
+            path.Pen = GetPen("Pen", Properties);
+            path.Brush = GetBrush("Brush", Properties);
+
+            OnLoadEnd(path);
         }
 
         #endregion

@@ -7,6 +7,9 @@ using Obmevel.Report.Text;
 
 namespace Obmevel.Report.IO
 {
+    using Image = Obmevel.Graphics.Image;
+    using Metafile = Obmevel.Graphics.Metafile;
+
     internal partial class Reader : ReaderBase
     {
 
@@ -84,6 +87,124 @@ namespace Obmevel.Report.IO
         private static Dictionary<string, short> _pathSymbols;
         private static Dictionary<string, short> _bordersSymbols;
         private static Dictionary<string, short> _cornersSymbols;
+
+        /// <summary>
+        /// The numbers are the ones the loaders switch on: 1 is the element itself, and its
+        /// children follow in the order each loader's cases list them.
+        /// </summary>
+        static Reader()
+        {
+            _resourceFonts = Symbols("Arial", "ArialBold", "ArialBoldItalic", "ArialItalic", "CourierNew",
+                "CourierNewBold", "CourierNewBoldItalic", "CourierNewItalic", "Garamond", "GaramondBold",
+                "GaramondItalic", "Impact", "MonotypeCorsiva", "SansSerif", "Symbol", "Tahoma", "TahomaBold",
+                "TimesNewRoman", "TimesNewRomanBold", "TimesNewRomanBoldItalic", "TimesNewRomanItalic", "Verdana",
+                "VerdanaBold", "VerdanaBoldItalic", "VerdanaItalic", "Webdings", "Wingding");
+
+            _reportSymbols = Symbols("Report", "Info", "Preferences", "Resources", "Styles", "Bookmarks", "Sections");
+            _fragmentSymbols = Symbols("Fragment", "Resources", "Styles", "Body");
+            _infoSymbols = Symbols("Info", "Property");
+            _preferencesSymbols = Symbols("Preferences", "PDF", "XPS");
+            _pdfSymbols = Symbols("PDF", "Info", "Viewer", "Encryptor");
+            _encryptorSymbols = Symbols("Encryptor", "Password", "Permissions");
+            _xpsSymbols = Symbols("XPS", "Info");
+            _resourcesSymbols = Symbols("Resources", "Font", "Image", "Metafile");
+            _stylesSymbols = Symbols("Styles", "Style");
+            _styleSymbols = Symbols("Style", "Font", "Brush", "Highlight", "Strikeout", "Underline");
+            // Every element read as a brush ends on its own tag.
+            _brushSymbols = Symbols("Brush", "Blend", "Center", "Radius", "Focus", "Rectangle", "Transform");
+            _brushSymbols.Add("Highlight", 1);
+            _brushSymbols.Add("Background", 1);
+            _blendSymbols = Symbols("Blend", "Entry");
+            _bookmarksSymbols = Symbols("Bookmarks", "Bookmark");
+            _metadataSymbols = Symbols("Metadata", "Property");
+            _bodySymbols = Symbols("Body", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "Metafile", "Frame", "Gap", "Injector", "Metadata");
+            _sectionsSymbols = Symbols("Sections", "Section");
+            _sectionSymbols = Symbols("Section", "Size", "Alignment", "Borders", "Spacings", "Paddings", "Background",
+                "Header", "Footer", "Watermark", "Decoration", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree",
+                "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "Metafile", "Frame",
+                "Gap", "Injector", "Foreground", "Metadata");
+            _headerSymbols = Symbols("Header", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "Label", "Line", "Polyline", "Polygon", "Rectangle", "Ellipse", "Arc", "Pie", "Path", "Metafile", "Frame", "Injector", "Metadata");
+            _footerSymbols = Symbols("Footer", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "Label", "Line", "Polyline", "Polygon", "Rectangle", "Ellipse", "Arc", "Pie", "Path", "Metafile", "Frame", "Injector", "Metadata");
+            _watermarkSymbols = Symbols("Watermark", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "Label", "Line", "Polyline", "Polygon", "Rectangle", "Ellipse", "Arc", "Pie", "Path", "Metafile", "Frame", "Injector", "Metadata");
+            _decorationSymbols = Symbols("Decoration", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "Label", "Line", "Polyline", "Polygon", "Rectangle", "Ellipse", "Arc", "Pie", "Path", "Metafile", "Frame", "Injector", "Metadata");
+            _textSymbols = Symbols("Text", "Binding", "Spacings", "DropCap", "Leader", "Block", "Binder", "Spacer",
+                "Image", "Metafile", "Plot", "LRM", "RLM", "LRE", "RLE", "PDF", "LRO", "RLO", "MergeCode", "DateTime",
+                "Injector", "Metadata");
+            _textDropCapSymbols = Symbols("DropCap", "Spacings");
+            _textBlockSymbols = Symbols("Block", "Binder", "Spacer", "Image", "Metafile", "Plot", "LRM", "RLM", "LRE",
+                "RLE", "PDF", "LRO", "RLO", "MergeCode", "DateTime", "Injector");
+            _textBinderSymbols = Symbols("Binder", "Binding");
+            _textImageSymbols = Symbols("Image", "Binding", "Spacings");
+            _textMetafileSymbols = Symbols("Metafile", "Binding", "Spacings");
+            _textPlotSymbols = Symbols("Plot", "Spacings");
+            _imageSymbols = Symbols("Image", "Binding", "Spacings", "Metadata");
+            _metafileSymbols = Symbols("Metafile", "Binding", "Spacings", "Metadata");
+            _frameSymbols = Symbols("Frame", "Spacings", "Data", "Metadata");
+            _groupSymbols = Symbols("Group", "Alignment", "Borders", "Spacings", "Paddings", "Background", "Text",
+                "Image", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber",
+                "PageReference", "PageBreak", "Metafile", "Frame", "Gap", "Injector", "Foreground", "Metadata");
+            _gridSymbols = Symbols("Grid", "Binding", "Borders", "Spacings", "Paddings", "Background", "Column", "Header",
+                "Footer", "RowTemplate", "Row", "Injector", "Foreground", "Metadata");
+            _gridColumnSymbols = Symbols("Column", "Spacings", "Metadata");
+            _gridHeaderSymbols = Symbols("Header", "Row", "Metadata");
+            _gridFooterSymbols = Symbols("Footer", "Row", "Metadata");
+            _gridRowTemplateSymbols = Symbols("RowTemplate", "Spacings", "Cell", "Metadata");
+            _gridRowSymbols = Symbols("Row", "Spacings", "Cell", "Metadata");
+            _gridCellSymbols = Symbols("Cell", "Alignment", "Borders", "Paddings", "Background", "Text", "Image", "Group",
+                "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference",
+                "PageBreak", "Metafile", "Frame", "Gap", "Injector", "Foreground", "Metadata");
+            _slotSymbols = Symbols("Slot", "Borders", "Spacings", "Paddings", "Background", "Cell", "Injector",
+                "Foreground", "Metadata");
+            _slotCellSymbols = Symbols("Cell", "Alignment", "Borders", "Spacings", "Paddings", "Background", "Text",
+                "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber",
+                "PageReference", "PageBreak", "Metafile", "Frame", "Gap", "Injector", "Foreground", "Metadata");
+            _listSymbols = Symbols("List", "Binding", "Spacings", "Bullets", "ItemTemplate", "Item", "Injector", "Metadata");
+            _listItemTemplateSymbols = Symbols("ItemTemplate", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "Metafile", "Frame", "Gap", "Injector", "Metadata");
+            _listItemSymbols = Symbols("Item", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "Metafile", "Frame", "Gap", "Injector", "Metadata");
+            _treeSymbols = Symbols("Tree", "Spacings", "Lines", "Text", "Image", "Group", "Grid", "Slot", "List", "Flow",
+                "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "Node", "Metafile", "Frame",
+                "Gap", "Injector", "Metadata");
+            _treeNodeSymbols = Symbols("Node", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site",
+                "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "Metafile", "Frame", "Gap", "Injector",
+                "Metadata");
+            _flowSymbols = Symbols("Flow", "Spacings", "Column", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree",
+                "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "ColumnBreak", "Metafile",
+                "Frame", "Gap", "Injector", "Metadata");
+            _flowColumnSymbols = Symbols("Column", "Alignment", "Borders", "Spacings", "Paddings", "Background",
+                "Foreground", "Metadata");
+            _siteSymbols = Symbols("Site", "Borders", "Spacings", "Paddings", "Background", "Text", "Image", "Group",
+                "Grid", "Slot", "List", "Tree", "Flow", "Canvas", "Repeater", "PageNumber", "PageReference", "Label",
+                "Line", "Polyline", "Polygon", "Rectangle", "Ellipse", "Arc", "Pie", "Path", "Metafile", "Frame",
+                "Injector", "Foreground", "Metadata");
+            _canvasSymbols = Symbols("Canvas", "Spacings", "Font", "ResetFont", "Brush", "ResetBrush", "Pen", "ResetPen",
+                "CharSpacing", "AlternateFill", "SaveClip", "RestoreClip", "SaveState", "RestoreState", "Transform",
+                "StartHyperlink", "EndHyperlink", "HyperlinkArea", "String", "Rectangle", "RoundRect", "Line", "Lines",
+                "Polygon", "Ellipse", "Arc", "Pie", "Chord", "Curve", "ClosedCurve", "Bezier", "Beziers", "StartShape",
+                "MoveTo", "LineTo", "CurveTo", "ClosePath", "EndShape", "Image", "Injector", "Metadata");
+            _repeaterSymbols = Symbols("Repeater", "Binding", "Spacings", "ItemTemplate", "Injector", "Metadata");
+            _repeaterItemTemplateSymbols = Symbols("ItemTemplate", "Text", "Image", "Group", "Grid", "Slot", "List", "Tree", "Flow", "Site", "Canvas", "Repeater", "PageNumber", "PageReference", "PageBreak", "Metafile", "Frame", "Gap", "Injector", "Metadata");
+            _pageNumberSymbols = Symbols("PageNumber", "Spacings", "Metadata");
+            _pageReferenceSymbols = Symbols("PageReference", "Spacings", "Metadata");
+            _labelSymbols = Symbols("Label", "Font", "Brush", "Metadata");
+            _lineSymbols = Symbols("Line", "Pen", "Metadata");
+            _polylineSymbols = Symbols("Polyline", "Pen", "Metadata");
+            _polygonSymbols = Symbols("Polygon", "Pen", "Brush", "Metadata");
+            _rectangleSymbols = Symbols("Rectangle", "Pen", "Brush");
+            _ellipseSymbols = Symbols("Ellipse", "Pen", "Brush");
+            _arcSymbols = Symbols("Arc", "Pen");
+            _pieSymbols = Symbols("Pie", "Pen", "Brush");
+            _pathSymbols = Symbols("Path", "Pen", "Brush", "MoveTo", "LineTo", "CurveTo", "ClosePath");
+            _bordersSymbols = Symbols("Borders", "Left", "Right", "Top", "Bottom", "Corners");
+            _cornersSymbols = Symbols("Corners", "TopLeft", "TopRight", "BottomLeft", "BottomRight");
+        }
+
+        private static Dictionary<string, short> Symbols(params string[] names)
+        {
+            var symbols = new Dictionary<string, short>(names.Length);
+            for (short i = 0; i < names.Length; i++)
+                symbols.Add(names[i], (short)(i + 1));
+            return symbols;
+        }
 
         /// <summary>
         /// Per-load state starts here. These fields belong to one reader instance, unlike the
