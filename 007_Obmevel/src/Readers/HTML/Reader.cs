@@ -12,7 +12,7 @@ namespace Obmevel.Readers.HTML {
 	/// </summary>
 	class Reader {
 
-		private TextReader _reader;
+		private System.IO.TextReader _reader;
 
 		private ScannerCollection _escapes;
 
@@ -24,7 +24,7 @@ namespace Obmevel.Readers.HTML {
 		private int _capacity;
 		private int _position;
 
-		public Reader(TextReader reader) {
+		public Reader(System.IO.TextReader reader) {
 			_reader = reader;
 
 			_escapes = new ScannerCollection();

@@ -6,6 +6,7 @@ using Obmevel.Graphics;
 using Obmevel.Utils;
 using Obmevel.Report;
 using Obmevel.Report.Text;
+using Image = Obmevel.Graphics.Image;
 
 namespace Obmevel.Readers.HTML
 {
@@ -50,7 +51,7 @@ namespace Obmevel.Readers.HTML
             bool bold = false;
             bool italic = false;
             bool underline = false;
-            Color color = Colors.Black;
+            Color color = Obmevel.Graphics.Colors.Black;
 
             Font font = GetFont(name, size, bold, italic);
             Brush brush = GetBrush(color);

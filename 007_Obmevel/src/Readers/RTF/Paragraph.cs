@@ -12,6 +12,7 @@ namespace Obmevel.Readers.RTF
         private int _leftIndent;
         private int _rightIndent;
         private bool _changed;
+        private bool _isRightToLeft;
 
         public Paragraph()
         {
@@ -31,6 +32,7 @@ namespace Obmevel.Readers.RTF
                 _leftIndent = value.LeftIndent;
                 _rightIndent = value.RightIndent;
                 _changed = value.Changed;
+                _isRightToLeft = value._isRightToLeft;
             }
             else
             {
@@ -49,6 +51,7 @@ namespace Obmevel.Readers.RTF
             _leftIndent = 0;
             _rightIndent = 0;
             _changed = false;
+            _isRightToLeft = false;
         }
 
         public bool InTable
@@ -121,6 +124,12 @@ namespace Obmevel.Readers.RTF
             {
                 _changed = value;
             }
+        }
+
+        public bool IsRightToLeft
+        {
+            get { return _isRightToLeft; }
+            set { _isRightToLeft = value; }
         }
     }
 }

@@ -14,6 +14,14 @@ namespace Obmevel.Readers.RTF
         void OnKeyword (Keyword keyword);
         void OnChar (Char ch);
         /// <summary>
+        /// A character of right-to-left text.
+        /// </summary>
+        void OnCharRTL (Char ch);
+        /// <summary>
+        /// One byte of a double-byte character set text, passed with its code page.
+        /// </summary>
+        void OnCharDBCS (Byte value, TextEncoding encoding);
+        /// <summary>
         /// Width and height are passed as Int32 beside the image.
         /// </summary>
         void OnImage (Image image, Int32 width, Int32 height);

@@ -4,10 +4,11 @@ using System.Collections.Generic;
 using System.Drawing;
 
 using Obmevel.Utils;
+using Obmevel.RTF;
 
 namespace Obmevel.Readers.RTF
 {
-	public class Reader
+	internal class Reader
 	{
         private static Dictionary<string, Keyword> _keywords;
 
@@ -580,12 +581,12 @@ namespace Obmevel.Readers.RTF
 
                                     micrtfEx.FormatRangeABmp( false, parsedImage, 0, micrtfEx.TextLength );
 
-                                    obmevelImage = new Obmevel.Graphics.Image( parsedImage );
+                                    obmevelImage = new Obmevel.Wrappers.GDIPlus.Image( parsedImage );
                                 }
                             }
                             else
                             {
-                                obmevelImage = new Obmevel.Graphics.Image( image );
+                                obmevelImage = new Obmevel.Wrappers.GDIPlus.Image( image );
                             }
 
                             _callback.OnImage(obmevelImage, imageWidth, imageHeight);

@@ -19,6 +19,8 @@ namespace Obmevel.Readers.RTF
         private Reader _reader;
         private IText _text;
         private Style _style;
+        private System.Text.Decoder _decoder;
+        private TextEncoding _decoderEncoding;
 
         /// <summary>
         /// Keys are built after the -1 defaults and font name substitution are applied, so settings
@@ -83,6 +85,34 @@ namespace Obmevel.Readers.RTF
             // previous character.
             CheckState();
             _text.AddContent(char.ToString(ch), _style);
+        }
+
+        /// <summary>
+        /// Right-to-left characters go into the text like any other; the text orders them when it
+        /// is laid out.
+        /// </summary>
+        public void OnCharRTL(char ch)
+        {
+            OnChar(ch);
+        }
+
+        /// <summary>
+        /// Lead and trail bytes arrive one at a time; the decoder keeps a lead byte until its
+        /// character is complete.
+        /// </summary>
+        public void OnCharDBCS(byte value, TextEncoding encoding)
+        {
+            if (_decoder == null || _decoderEncoding != encoding)
+            {
+                _decoderEncoding = encoding;
+                _decoder = encoding.Encoding.GetDecoder();
+            }
+            char[] chars = new char[2];
+            int count = _decoder.GetChars(new byte[] { value }, 0, 1, chars, 0);
+            for (int i = 0; i < count; i++)
+            {
+                OnChar(chars[i]);
+            }
         }
 
         public void OnImage(Obmevel.Graphics.Image image, int width, int height)
