@@ -4,7 +4,7 @@ using System.IO;
 using System.Xml;
 using Obmevel.Graphics;
 using Obmevel.Graphics.Fonts;
-using Obmevel.Graphics.Path;
+using static Obmevel.Graphics.Path;
 using Obmevel.Report.Bookmarks;
 using Obmevel.Report.Data;
 using Obmevel.Report.Flow;
