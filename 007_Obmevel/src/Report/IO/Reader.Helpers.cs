@@ -650,12 +650,10 @@ namespace Obmevel.Report.IO
                 !properties.ContainsKey(category + "Format") && !properties.ContainsKey(category + "Formatter"))
                 return null;
 
-            DataBinding binding = new DataBinding();
-            binding.Source = GetDataContext(properties.GetValue<string>(category + "Source", null));
-            binding.Path = properties.GetValue<string>(category + "Path", null);
-            binding.Format = properties.GetValue<string>(category + "Format", null);
-            binding.Formatter = GetValueFormatter(properties.GetValue<string>(category + "Formatter", null));
-            return binding;
+            return new DataBinding(GetDataContext(properties.GetValue<string>(category + "Source", null)),
+                properties.GetValue<string>(category + "Path", null),
+                properties.GetValue<string>(category + "Format", null),
+                GetValueFormatter(properties.GetValue<string>(category + "Formatter", null)));
         }
 
         #endregion
