@@ -702,7 +702,7 @@ namespace Obmevel.Report
 				_canvas.EndShape();
 			}
 
-			public void DrawImage(Image image, float x, float y, float width, float height)
+			public void DrawImage(Obmevel.Graphics.Image image, float x, float y, float width, float height)
 			{
 				_canvas.DrawImage(image, x, y, width, height);
 			}
@@ -1672,7 +1672,7 @@ namespace Obmevel.Report
 		}
 
 
-		public void DrawImage(Image image, float x, float y, float width, float height)
+		public void DrawImage(Obmevel.Graphics.Image image, float x, float y, float width, float height)
 		{
 			// Here is only Adding to report. Normal Output is part of serialize
 			if (image == null) return;

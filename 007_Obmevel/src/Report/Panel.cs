@@ -11,6 +11,7 @@ namespace Obmevel.Report
     using Obmevel.Report.Flow;
     using Obmevel.Report.Tree;
     using Obmevel.Report.Repeater;
+    using Rectangle = Obmevel.Report.Shapes.Rectangle;
 
     /// <summary>
     /// Base for every container: each Add method creates the element with this panel as parent,

@@ -280,9 +280,9 @@ namespace Obmevel.Report
         /// </summary>
         Text.IText AddText();
         IImage AddImage();
-        IImage AddImage(Image image);
+        IImage AddImage(Obmevel.Graphics.Image image);
         IMetafile AddMetafile();
-        IMetafile AddMetafile(Metafile metafile);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile);
         IFrame AddFrame(String factoryId, String extensionId);
         IGroup AddGroup();
         IGrid AddGrid();
@@ -398,12 +398,12 @@ namespace Obmevel.Report
         Text.IText AddText(Single left, Single top, Single angle);
         IImage AddImage(Single left, Single top);
         IImage AddImage(Single left, Single top, Single angle);
-        IImage AddImage(Image image, Single left, Single top);
-        IImage AddImage(Image image, Single left, Single top, Single angle);
+        IImage AddImage(Obmevel.Graphics.Image image, Single left, Single top);
+        IImage AddImage(Obmevel.Graphics.Image image, Single left, Single top, Single angle);
         IMetafile AddMetafile(Single left, Single top);
         IMetafile AddMetafile(Single left, Single top, Single angle);
-        IMetafile AddMetafile(Metafile metafile, Single left, Single top);
-        IMetafile AddMetafile(Metafile metafile, Single left, Single top, Single angle);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, Single left, Single top);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, Single left, Single top, Single angle);
         IFrame AddFrame(String factoryId, String extensionId, Single left, Single top);
         IFrame AddFrame(String factoryId, String extensionId, Single left, Single top, Single angle);
         IGroup AddGroup(Single left, Single top);
@@ -444,7 +444,7 @@ namespace Obmevel.Report
     /// </summary>
     public interface IImage : IElement
     {
-        Image Value { get; set; }
+        Obmevel.Graphics.Image Value { get; set; }
 
         DataBinding Binding { get; set; }
 
@@ -477,7 +477,7 @@ namespace Obmevel.Report
     /// </summary>
     public interface IMetafile : IElement
     {
-        Metafile Value { get; set; }
+        Obmevel.Graphics.Metafile Value { get; set; }
 
         DataBinding Binding { get; set; }
 
@@ -825,7 +825,7 @@ namespace Obmevel.Report
         /// NEW R160. Draw image at canvas with automatic scaling to specified area
         /// Warning!!! Note that the aspect ratio may be broken.
         /// </summary>
-        void DrawImage(Image image, Single x, Single y, Single width, Single height);
+        void DrawImage(Obmevel.Graphics.Image image, Single x, Single y, Single width, Single height);
 
         /// <summary>
         /// Exposes the canvas through the IGraphics drawing interface that extensions and drawings

@@ -13,6 +13,7 @@ using Obmevel.Report.IO;
 using Obmevel.Report.Preferences;
 using Obmevel.Report.Section;
 using Obmevel.Report.Text;
+using SectionCollection = Obmevel.Report.Section.SectionCollection;
 
 namespace Obmevel.Report {
 
@@ -39,7 +40,7 @@ namespace Obmevel.Report {
 
         private readonly Dictionary<Pen, int> _penIndexes;
 
-        private readonly Dictionary<Image, int> _imageIndexes;
+        private readonly Dictionary<Obmevel.Graphics.Image, int> _imageIndexes;
 
         private Dictionary<Style, int> _styleIndexes;
 
@@ -51,7 +52,7 @@ namespace Obmevel.Report {
 
         private readonly List<Pen> _pens;
 
-        private readonly List<Image> _images;
+        private readonly List<Obmevel.Graphics.Image> _images;
 
         private readonly Dictionary<string, IExtensionFactory> _factories;
 
@@ -79,13 +80,13 @@ namespace Obmevel.Report {
             this._fontIndexes = new Dictionary<Font, int>(100);
             this._brushIndexes = new Dictionary<Brush, int>(100);
             this._penIndexes = new Dictionary<Pen, int>(100);
-            this._imageIndexes = new Dictionary<Image, int>(100);
+            this._imageIndexes = new Dictionary<Obmevel.Graphics.Image, int>(100);
             this._styleIndexes = new Dictionary<Style, int>(100);
             this._hyperlinkIndexes = new Dictionary<Hyperlink, int>(100);
             this._fonts = new List<Font>();
             this._brushes = new List<Brush>();
             this._pens = new List<Pen>();
-            this._images = new List<Image>();
+            this._images = new List<Obmevel.Graphics.Image>();
             this._factories = new Dictionary<string, IExtensionFactory>(5);
             this._ttfm = new TTF.FontManager();
         }
@@ -153,7 +154,7 @@ namespace Obmevel.Report {
         /// <summary>
         /// Internal use only.
         /// </summary>
-        internal Dictionary<Image, int> ImageIndexes {
+        internal Dictionary<Obmevel.Graphics.Image, int> ImageIndexes {
             get { return this._imageIndexes; }
         }
 
@@ -181,7 +182,7 @@ namespace Obmevel.Report {
         /// <summary>
         /// Internal use only.
         /// </summary>
-        internal List<Image> Images {
+        internal List<Obmevel.Graphics.Image> Images {
             get { return this._images; }
         }
 

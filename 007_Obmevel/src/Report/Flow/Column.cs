@@ -1,7 +1,7 @@
 using System;
 using Obmevel.Report.Projection;
-using Size=Obmevel.Graphics.SizeF;
-using Point=Obmevel.Graphics.PointF;
+using Size=Obmevel.Graphics.Size;
+using Point=Obmevel.Graphics.Point;
 
 namespace Obmevel.Report.Flow
 {

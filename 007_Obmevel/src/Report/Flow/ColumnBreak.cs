@@ -1,6 +1,6 @@
 using System;
 using Obmevel.Report.Projection;
-using Size=Obmevel.Graphics.SizeF;
+using Size=Obmevel.Graphics.Size;
 
 namespace Obmevel.Report.Flow
 {

@@ -3,10 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using Obmevel.Utils;
 using Obmevel.Graphics;
-using Obmevel.Graphics.Text;
-using Obmevel.Report.Shape;
-using Obmevel.Report.Image;
-using Obmevel.Report.Expression;
 using Obmevel.Report.Projection;
 using Obmevel.Report.Data;
 

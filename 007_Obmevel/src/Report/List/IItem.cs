@@ -27,9 +27,9 @@ namespace Obmevel.Report.List
         /// </summary>
         Text.IText AddText();
         IImage AddImage();
-        IImage AddImage(Image image);
+        IImage AddImage(Obmevel.Graphics.Image image);
         IMetafile AddMetafile();
-        IMetafile AddMetafile(Metafile metafile);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile);
         IFrame AddFrame(string factoryId, string extensionId);
         IGroup AddGroup();
 

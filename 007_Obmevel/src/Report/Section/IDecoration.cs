@@ -31,12 +31,12 @@ namespace Obmevel.Report.Section
         /// <summary>
         /// Overloads taking an existing image or metafile use it as the content.
         /// </summary>
-        IImage AddImage(Image image, float left, float top);
-        IImage AddImage(Image image, float left, float top, float angle);
+        IImage AddImage(Obmevel.Graphics.Image image, float left, float top);
+        IImage AddImage(Obmevel.Graphics.Image image, float left, float top, float angle);
         IMetafile AddMetafile(float left, float top);
         IMetafile AddMetafile(float left, float top, float angle);
-        IMetafile AddMetafile(Metafile metafile, float left, float top);
-        IMetafile AddMetafile(Metafile metafile, float left, float top, float angle);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float left, float top);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float left, float top, float angle);
         /// <summary>
         /// Frames are created from a factory id and an extension id.
         /// </summary>

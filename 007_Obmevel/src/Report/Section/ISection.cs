@@ -124,7 +124,7 @@ namespace Obmevel.Report.Section
         /// </summary>
         /// <param name="image">Source image.</param>
         /// <returns>Added element.</returns>
-        IImage AddImage(Image image);
+        IImage AddImage(Obmevel.Graphics.Image image);
 
         /// <summary>
         /// Adds element to section.
@@ -137,7 +137,7 @@ namespace Obmevel.Report.Section
         /// </summary>
         /// <param name="metafile">Source vector image.</param>
         /// <returns>Added element.</returns>
-        IMetafile AddMetafile(Metafile metafile);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile);
 
         /// <summary>
         /// Adds element to section.

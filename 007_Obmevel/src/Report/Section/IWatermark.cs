@@ -51,8 +51,8 @@ namespace Obmevel.Report.Section
         /// <summary>
         /// Overloads taking an Image add the element with that source already set.
         /// </summary>
-        IImage AddImage(Image image, float left, float top);
-        IImage AddImage(Image image, float left, float top, float angle);
+        IImage AddImage(Obmevel.Graphics.Image image, float left, float top);
+        IImage AddImage(Obmevel.Graphics.Image image, float left, float top, float angle);
 
         /// <summary>
         /// Metafile overloads mirror the image overloads: without a Metafile the element starts
@@ -60,8 +60,8 @@ namespace Obmevel.Report.Section
         /// </summary>
         IMetafile AddMetafile(float left, float top);
         IMetafile AddMetafile(float left, float top, float angle);
-        IMetafile AddMetafile(Metafile metafile, float left, float top);
-        IMetafile AddMetafile(Metafile metafile, float left, float top, float angle);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float left, float top);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float left, float top, float angle);
 
         /// <summary>
         /// The factory and extension identifiers together select the frame's content provider.

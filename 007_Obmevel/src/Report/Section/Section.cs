@@ -9,6 +9,7 @@ using Obmevel.Report.List;
 using Obmevel.Report.Slot;
 using Obmevel.Report.Text;
 using Obmevel.Report.Tree;
+using static Obmevel.Report.Element;
 
 namespace Obmevel.Report.Section
 {
@@ -16,7 +17,7 @@ namespace Obmevel.Report.Section
 	/// A section lays out its content onto successive pages, assigning headers, footers, watermarks
 	/// and decorations by page index.
 	/// </summary>
-	internal class Section:ISection
+	internal class Section:ISection,IElement
 	{
 		private Report					_report;
 		private string					_id;

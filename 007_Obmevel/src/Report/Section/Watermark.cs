@@ -1,7 +1,7 @@
 using System;
 using Obmevel.Graphics;
 using Obmevel.Report.Projection;
-using Size = Obmevel.Graphics.SizeF;
+using Size = Obmevel.Graphics.Size;
 using Rectangle = Obmevel.Graphics.Rectangle;
 
 namespace Obmevel.Report.Section

@@ -6,9 +6,6 @@ using Obmevel.Graphics;
 using Obmevel.Report.Data;
 using Obmevel.Report.Text.Blocks;
 
-using Image = Obmevel.Graphics.Image;
-using Metafile = Obmevel.Graphics.Metafile;
-
 namespace Obmevel.Report.Text
 {
     /// <summary>
@@ -221,7 +218,7 @@ namespace Obmevel.Report.Text
         /// </summary>
         /// <param name="image">Source image.</param>
         /// <returns>Added element.</returns>
-        Blocks.IImage AddImage(Image image);
+        Blocks.IImage AddImage(Obmevel.Graphics.Image image);
 
         /// <summary>
         /// Adds image content block to text content.
@@ -229,16 +226,7 @@ namespace Obmevel.Report.Text
         /// <param name="image">Source image.</param>
         /// <param name="hyperlink">Hyperlink override.</param>
         /// <returns>Added element.</returns>
-        Blocks.IImage AddImage(Image image, Hyperlink hyperlink);
-
-        /// <summary>
-        /// Adds image content block to text content.
-        /// </summary>
-        /// <param name="image">Source image.</param>
-        /// <param name="width">Scaled width.</param>
-        /// <param name="height">Scaled height.</param>
-        /// <returns>Added element.</returns>
-        Blocks.IImage AddImage(Image image, float? width, float? height);
+        Blocks.IImage AddImage(Obmevel.Graphics.Image image, Hyperlink hyperlink);
 
         /// <summary>
         /// Adds image content block to text content.
@@ -246,9 +234,18 @@ namespace Obmevel.Report.Text
         /// <param name="image">Source image.</param>
         /// <param name="width">Scaled width.</param>
         /// <param name="height">Scaled height.</param>
+        /// <returns>Added element.</returns>
+        Blocks.IImage AddImage(Obmevel.Graphics.Image image, float? width, float? height);
+
+        /// <summary>
+        /// Adds image content block to text content.
+        /// </summary>
+        /// <param name="image">Source image.</param>
+        /// <param name="width">Scaled width.</param>
+        /// <param name="height">Scaled height.</param>
         /// <param name="hyperlink">Hyperlink override.</param>
         /// <returns>Added element.</returns>
-        Blocks.IImage AddImage(Image image, float? width, float? height, Hyperlink hyperlink);
+        Blocks.IImage AddImage(Obmevel.Graphics.Image image, float? width, float? height, Hyperlink hyperlink);
 
 
         /// <summary>
@@ -256,7 +253,7 @@ namespace Obmevel.Report.Text
         /// </summary>
         /// <param name="metafile">Source vector image.</param>
         /// <returns>Added element.</returns>
-        Blocks.IMetafile AddMetafile(Metafile metafile);
+        Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile);
 
         /// <summary>
         /// Adds vector image content block to text content.
@@ -264,7 +261,7 @@ namespace Obmevel.Report.Text
         /// <param name="metafile">Source vector image.</param>
         /// <param name="hyperlink">Hyperlink override.</param>
         /// <returns>Added element.</returns>
-        Blocks.IMetafile AddMetafile(Metafile metafile, Hyperlink hyperlink);
+        Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, Hyperlink hyperlink);
 
         /// <summary>
         /// Adds vector image content block to text content.
@@ -272,7 +269,7 @@ namespace Obmevel.Report.Text
         /// <param name="metafile">Source vector image.</param>
         /// <param name="width">Scaled width.</param>
         /// <returns>Added element.</returns>
-        Blocks.IMetafile AddMetafile(Metafile metafile, float? width);
+        Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float? width);
 
         /// <summary>
         /// Adds vector image content block to text content.
@@ -281,7 +278,7 @@ namespace Obmevel.Report.Text
         /// <param name="width">Scaled width.</param>
         /// <param name="hyperlink">Hyperlink override.</param>
         /// <returns>Added element.</returns>
-        Blocks.IMetafile AddMetafile(Metafile metafile, float? width, Hyperlink hyperlink);
+        Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float? width, Hyperlink hyperlink);
 
 
         /// <summary>

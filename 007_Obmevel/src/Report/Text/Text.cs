@@ -7,9 +7,6 @@ using Obmevel.Report.Data;
 using Obmevel.Report.Projection;
 using Obmevel.Report.Text.Blocks;
 
-using Block = Obmevel.Report.Text.Blocks.Block;
-using Image = Obmevel.Graphics.Image;
-using Metafile = Obmevel.Graphics.Metafile;
 using P = Obmevel.Report.Projection.Text;
 
 namespace Obmevel.Report.Text
@@ -324,44 +321,44 @@ namespace Obmevel.Report.Text
 			return spacer;
 		}
 
-		public Blocks.IImage AddImage(Image image)
+		public Blocks.IImage AddImage(Obmevel.Graphics.Image image)
 		{
 			return AddImage(image, null, null, null);
 		}
 
-		public Blocks.IImage AddImage(Image image, Hyperlink hyperlink)
+		public Blocks.IImage AddImage(Obmevel.Graphics.Image image, Hyperlink hyperlink)
 		{
 			return AddImage(image, null, null, hyperlink);
 		}
 
-		public Blocks.IImage AddImage(Image image, float? width, float? height)
+		public Blocks.IImage AddImage(Obmevel.Graphics.Image image, float? width, float? height)
 		{
 			return AddImage(image, width, height, null);
 		}
 
-		public Blocks.IImage AddImage(Image image, float? width, float? height, Hyperlink hyperlink)
+		public Blocks.IImage AddImage(Obmevel.Graphics.Image image, float? width, float? height, Hyperlink hyperlink)
 		{
 			var block = new Blocks.Image(this, image, width, height, hyperlink);
 			_blocks.Add(block);
 			return block;
 		}
 
-		public Blocks.IMetafile AddMetafile(Metafile metafile)
+		public Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile)
 		{
 			return AddMetafile(metafile, null, null);
 		}
 
-		public Blocks.IMetafile AddMetafile(Metafile metafile, Hyperlink hyperlink)
+		public Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, Hyperlink hyperlink)
 		{
 			return AddMetafile(metafile, null, hyperlink);
 		}
 
-		public Blocks.IMetafile AddMetafile(Metafile metafile, float? width)
+		public Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float? width)
 		{
 			return AddMetafile(metafile, width, null);
 		}
 
-		public Blocks.IMetafile AddMetafile(Metafile metafile, float? width, Hyperlink hyperlink)
+		public Blocks.IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile, float? width, Hyperlink hyperlink)
 		{
 			var block = new Blocks.Metafile(this, metafile, width, hyperlink);
 			_blocks.Add(block);

@@ -48,7 +48,7 @@ namespace Obmevel.Report.Tree
         /// </summary>
         /// <param name="image">Source image.</param>
         /// <returns>Added element.</returns>
-        IImage AddImage(Image image);
+        IImage AddImage(Obmevel.Graphics.Image image);
 
         /// <summary>
         /// Adds element to tree node.
@@ -61,7 +61,7 @@ namespace Obmevel.Report.Tree
         /// </summary>
         /// <param name="metafile">Source vector image.</param>
         /// <returns>Added element.</returns>
-        IMetafile AddMetafile(Metafile metafile);
+        IMetafile AddMetafile(Obmevel.Graphics.Metafile metafile);
 
         /// <summary>
         /// Adds element to tree node.

@@ -8,5 +8,5 @@ namespace Obmevel.Report.Preferences.PDF
  /// <summary>
  /// Called with a PDF document; returns a string.
  /// </summary>
- public delegate string DocumentEventHandler(Document document);
+ internal delegate string DocumentEventHandler(Document document);
 }

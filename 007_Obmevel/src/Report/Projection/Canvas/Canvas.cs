@@ -420,7 +420,7 @@ namespace Obmevel.Report.Projection.Canvas
 					// Image
 					case 37:
 					{
-						Image image = report.Images[crb.ReadInt()];
+						Obmevel.Graphics.Image image = report.Images[crb.ReadInt()];
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
 						float width = crb.ReadFloat();

@@ -64,7 +64,7 @@ namespace Obmevel.Report.Projection.List
 					string str = "";
 					switch (bullets.Type)
 					{
-						case BulletType.Unordered:
+						case BulletType.Circle:
 							str = string.Format(bullets.Template, "\u2022");
 							break;
 

@@ -1,6 +1,6 @@
 using System;
 using Obmevel.Graphics;
-using Obmevel.Graphics.Path;
+using static Obmevel.Graphics.Path;
 using R = Obmevel.Report.Shapes;
 
 namespace Obmevel.Report.Projection.Shapes

@@ -13,7 +13,7 @@ namespace Obmevel.Report.Text.Blocks
         /// <summary>
         /// Gets or sets image value, or null
         /// </summary>
-        Image Value { get; set; }
+        Obmevel.Graphics.Image Value { get; set; }
 
 
         /// <summary>

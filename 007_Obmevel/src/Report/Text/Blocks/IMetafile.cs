@@ -13,7 +13,7 @@ namespace Obmevel.Report.Text.Blocks
         /// <summary>
         /// Gets or sets metafile value, or null
         /// </summary>
-        Metafile Value { get; set; }
+        Obmevel.Graphics.Metafile Value { get; set; }
 
         /// <summary>
         /// Gets or sets data binding object

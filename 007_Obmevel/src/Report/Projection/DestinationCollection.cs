@@ -1,0 +1,11 @@
+using System.Collections.Generic;
+
+namespace Obmevel.Report.Projection
+{
+	internal class DestinationCollection : List<Destination>
+	{
+		public DestinationCollection()
+		{
+		}
+	}
+}
