@@ -315,7 +315,7 @@ namespace Obmevel.Express
             info.Keywords = GetAttribute("Keywords", info.Keywords);
             info.Comments = GetAttribute("Comments", info.Comments);
             info.Created = GetAttribute("Created", info.Created);
-            info.Modified = GetAttribute("Modified", info.Modified);
+            info.Modified = GetAttribute("Modified", info.Created);
 
             if (_reader.IsEmptyElement)
                 return;

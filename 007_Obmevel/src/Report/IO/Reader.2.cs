@@ -163,7 +163,7 @@ namespace Obmevel.Report.IO
             info.Keywords = this.GetAttribute("Keywords", info.Keywords);
             info.Comments = this.GetAttribute("Comments", info.Comments);
             info.Created = this.GetAttribute("Created", info.Created);
-            info.Modified = this.GetAttribute("Modified", info.Modified);
+            info.Modified = this.GetAttribute("Modified", info.Created);
 
             if (this._reader.IsEmptyElement)
             {
