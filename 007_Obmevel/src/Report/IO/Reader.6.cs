@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Obmevel.Report.Slot;
-using Obmevel.Report.Style;
 using Obmevel.Report.Text;
 using Obmevel.Utils;
 using System.Collections.Generic;

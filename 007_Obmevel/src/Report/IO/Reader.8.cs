@@ -625,7 +625,7 @@ namespace Obmevel.Report.IO
                 pageNumber.DataContext = dataContext;
             }
 
-            pageNumber.Style = LoadStyle();
+            pageNumber.Style = LoadStyle(null);
 
             // The default template "{0}" shows just the number, for example "3" for page 3.
             pageNumber.Template = GetAttribute("Template", "{0}");
@@ -692,7 +692,7 @@ namespace Obmevel.Report.IO
                 pageReference.DataContext = dataContext;
             }
 
-            pageReference.Style = LoadStyle();
+            pageReference.Style = LoadStyle(null);
 
             pageReference.Template = GetAttribute("Template", "{0}");
             pageReference.Format = (NumberFormat)Enum.Parse(typeof(NumberFormat), GetAttribute("Format", "Decimal"));

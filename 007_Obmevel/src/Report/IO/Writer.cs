@@ -898,7 +898,7 @@ namespace Obmevel.Report.IO
 
 			// The default alignment depends on the flow. It is Left for the default flow and Right
 			// for any other flow, so only a value that differs from its flow's default is written.
-			if(text.Flow == TextFlow.Default)
+			if(text.Flow == TextFlow.LTR)
 				{
 				if(text.Alignment != TextAlignment.Left) 
 					{ SetAttribute("Alignment", text.Alignment.ToString()); }
@@ -2402,7 +2402,7 @@ namespace Obmevel.Report.IO
 
 			SetAttribute("Spacings", pageNumber.GetSpacings().ToString());
 			
-			if(pageNumber.Format    != NumberFormat.Latin) 
+			if(pageNumber.Format    != NumberFormat.Decimal) 
 				{ SetAttribute("Format", pageNumber.Format.ToString()); }
 
 			if(pageNumber.Alignment != NumberAlignment.Right) 
@@ -2431,7 +2431,7 @@ namespace Obmevel.Report.IO
 
 			SetAttribute("Spacings", pageReference.GetSpacings().ToString());
 
-			if(pageReference.Format    != NumberFormat.Latin) 
+			if(pageReference.Format    != NumberFormat.Decimal) 
 				{ SetAttribute("Format", pageReference.Format.ToString()); }
 
 			if(pageReference.Alignment != NumberAlignment.Right) 
@@ -2450,7 +2450,7 @@ namespace Obmevel.Report.IO
 			SetAttribute("Id", pageBreak.Id);
 			SaveDataContext(pageBreak.GetDataContext());
 
-			if(pageBreak.Range != BreakRange.All)
+			if(pageBreak.Range != MasterRange.All)
 				{ SetAttribute("Range", pageBreak.Range.ToString()); }
 			}
 
