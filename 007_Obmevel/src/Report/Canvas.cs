@@ -11,7 +11,7 @@ using TTFont = Obmevel.TTF.Font;
 
 namespace Obmevel.Report
 {
-	internal class Canvas : Element, ICanvas
+	internal class Canvas : Element, ICanvas, IChain
 	{
 		public static class Functions
 		{

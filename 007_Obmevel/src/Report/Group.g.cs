@@ -23,7 +23,7 @@ namespace Obmevel.Report
 	/// </summary>
 	internal class Group
 		:
-			Element, IGroup
+			Element, IGroup, IChain
 	{
 		/**
 		 * @private

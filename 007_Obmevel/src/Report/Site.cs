@@ -8,7 +8,7 @@ namespace Obmevel.Report
     /// <summary>
     /// 容器节点
     /// </summary>
-    internal class Site : Panel, ISite
+    internal class Site : Panel, ISite, IChain
     {
         #region *** Field Defines ***
         private Location _location = null;

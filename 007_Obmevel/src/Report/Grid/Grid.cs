@@ -12,7 +12,7 @@ namespace Obmevel.Report.Grid
 	/// Table element that lays out on a page and can break across pages, resuming on the next
 	/// Measure call from _marker, _bodyCounter and _spanManager.
 	/// </summary>
-	internal class Grid : Element, IGrid
+	internal class Grid : Element, IGrid, IChain
 	{
 		private Location					_location;
 		private DataBinding					_binding;

@@ -9,7 +9,7 @@ namespace Obmevel.Report.Repeater {
     using Composition = Projection.Composition;
 
     // 重复区域
-    internal class Repeater : Element, IRepeater {
+    internal class Repeater : Element, IRepeater, IChain {
         #region 字段
         private Location _location;
         private DataBinding _binding;

@@ -10,7 +10,7 @@ namespace Obmevel.Report.Slot
   /// <summary>
   /// Слот.
   /// </summary>
-  internal class Slot : Element, ISlot
+  internal class Slot : Element, ISlot, IChain
   {
     /// <summary>
     /// Местоположение.

@@ -4,7 +4,7 @@ namespace Obmevel.Report.Tree
     /// Root of a tree. It is measured like a Node but adds width, spacings and an optional fixed
     /// location. Every Node below it uses its Indent and Interval.
     /// </summary>
-    class Tree : Node, ITree
+    class Tree : Node, ITree, IChain
     {
         #region DefaultLines Property
         public static Lines DefaultLines
