@@ -43,8 +43,10 @@ namespace Obmevel.Tests
         {
             var report = new Report.Report();
             var section = report.AddSection();
+            // Page margins keep the content clear of the evaluation notice in the top corner.
+            section.Spacings = new Spacings(36);
 
-            section.AddHeader().AddText(0, 0).AddContent("Quarterly summary");
+            section.AddHeader().AddText(36, 18).AddContent("Quarterly summary");
             // A page number placed at a point is anchored there by its alignment; it takes no
             // room, so the footer is given its height.
             var footer = section.AddFooter();
@@ -77,6 +79,7 @@ namespace Obmevel.Tests
             File.Delete(file);
 
             Assert.Contains("Sales by region", pages[0]);
+            Assert.Contains("[evaluation version]", pages[0]);
             foreach (var word in new[] { "Region", "Total", "North", "1200", "South", "950", "Quarterly summary", "Page 1 of 1", "DRAFT" })
                 Assert.Contains(word, pages[0]);
         }
@@ -85,7 +88,9 @@ namespace Obmevel.Tests
         public void GridBrokenAcrossPagesRepeatsItsHeaderAndPlacesEachRowOnce()
         {
             var report = new Report.Report();
-            var grid = report.AddSection().AddGrid();
+            var section = report.AddSection();
+            section.Spacings = new Spacings(36);
+            var grid = section.AddGrid();
             grid.AddColumn();
             grid.AddColumn();
             var header = grid.AddHeader().AddRow();

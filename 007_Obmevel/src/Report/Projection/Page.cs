@@ -70,6 +70,8 @@ namespace Obmevel.Report.Projection
 			foreach (var item in _compositions) {
 				item.Draw(graphics);
 			}
+			// Every drawn page carries the evaluation notice, whatever the output.
+			Obmevel.Misc.Eval.Draw(graphics);
 		}
 	}
 }
