@@ -358,7 +358,7 @@ namespace Obmevel.Report.Tree
 
                 MeasureResult result = element.Measure(area, graphics, currentBreakApart);
 
-                if (result != MeasureResult.None)
+                if (result != MeasureResult.All)
                 {
                     // A solid node is never split unless breakApart forces it. Every element
                     // placed in this pass is reset and the whole node is tried again elsewhere.
@@ -455,7 +455,7 @@ namespace Obmevel.Report.Tree
             {
                 MeasureResult result = _nodes[i].Measure(area, graphics, workingBreakApart);
 
-                if (result != MeasureResult.None)
+                if (result != MeasureResult.All)
                 {
                     // Rolling back a solid node also undoes the caption placed in this pass and
                     // restores _marker1.

@@ -217,7 +217,7 @@ namespace Obmevel.Report.Tree
 
                 MeasureResult result = element.Measure(area, graphics, currentBreakApart);
 
-                if (result != MeasureResult.None)
+                if (result != MeasureResult.All)
                 {
                     if (_keepSolid && !breakApart)
                     {
@@ -294,7 +294,7 @@ namespace Obmevel.Report.Tree
             {
                 MeasureResult result = _nodes[i].Measure(area, graphics, workingBreakApart);
 
-                if (result != MeasureResult.None)
+                if (result != MeasureResult.All)
                 {
                     if (_keepSolid && !breakApart)
                     {
