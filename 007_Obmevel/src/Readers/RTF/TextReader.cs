@@ -226,7 +226,9 @@ namespace Obmevel.Readers.RTF
                 return _penHash[key];
             }
 
-            Color color = _reader.Colors[index];
+            // An index missing from the colour table, as with no table at all, is the automatic
+            // colour, black.
+            Color color = _reader.Colors.ContainsKey(index) ? _reader.Colors[index] : new Color();
             Pen pen = new Pen(
                 new Obmevel.Graphics.Color(color.R, color.G, color.B),
                 size,
@@ -254,7 +256,9 @@ namespace Obmevel.Readers.RTF
                 return _brushHash[index];
             }
 
-            Color color = _reader.Colors[index];
+            // An index missing from the colour table, as with no table at all, is the automatic
+            // colour, black.
+            Color color = _reader.Colors.ContainsKey(index) ? _reader.Colors[index] : new Color();
             SolidColorBrush brush = new SolidColorBrush(
                 new Obmevel.Graphics.Color(color.R, color.G, color.B));
 
