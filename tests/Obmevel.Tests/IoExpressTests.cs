@@ -74,16 +74,30 @@ namespace Obmevel.Tests
         }
 
         [Fact]
-        public void ExpressReportExportsAsReportXml()
+        public void ExpressReportExportsAsReportXmlThatLoads()
         {
             var writer = new StringWriter();
             SamplePage().Export(writer);
             string xml = writer.ToString();
 
             Assert.Contains("<Section Size=\"612, 792\">", xml);
-            Assert.Contains("<Site Width=\"100%\" Height=\"100%\">", xml);
             Assert.Contains(">Plain words and <Block Style=\"Style2\">bold words.</Block></Text>", xml);
-            Assert.Contains("<Label X=\"72\" Y=\"300\" Text=\"A label\"", xml);
+
+            // The report writer reads it, fonts embedded as resources included.
+            var report = new Report.Report();
+            report.Load(new StringReader(xml));
+            string file = System.IO.Path.GetTempFileName();
+            try
+            {
+                report.Publish(file, FileFormat.PDF);
+                string text = CoreOutputTests.PdfText(file);
+                Assert.Contains("Plain words and bold words.", text);
+                Assert.Contains("A label", text);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
         }
 
         [Fact]
