@@ -258,10 +258,13 @@ namespace Obmevel.Report.Text
 			return AddContent(text, null, hyperlink);
 		}
 
+		/// <summary>
+		/// A null text adds nothing: the reader passes an absent Content attribute on as null.
+		/// </summary>
 		public IRun AddContent(string text, Style style, Hyperlink hyperlink)
 		{
 			if (text == null)
-				throw new ArgumentNullException("text");
+				return null;
 			var run = new Run(this, text, style, hyperlink);
 			_blocks.Add(run);
 			return run;
