@@ -237,6 +237,16 @@ namespace Obmevel.Graphics
       return new Rectangle(ax, ay, aex - ax, aey - ay);
     }
 
+    /// <summary>
+    /// Calculates union of current rectangle and specified point.
+    /// </summary>
+    /// <param name="point">point</param>
+    /// <returns>rectangle</returns>
+    public Rectangle Union(Point point)
+    {
+      return Union(point.X, point.Y);
+    }
+
     #endregion
 
     #region PointInside
