@@ -38,7 +38,7 @@ namespace Obmevel.Report.Printing
         private SD2D.GraphicsPath _shape;
         private PaintMode _shapeMode;
         private SD.PointF _current;
-        private Dictionary<Font, SD.Font> _installedFonts = new Dictionary<Font, SD.Font>();
+        private Dictionary<Font, SD.Font> _nativeFonts = new Dictionary<Font, SD.Font>();
 
         private class State
         {
@@ -54,7 +54,10 @@ namespace Obmevel.Report.Printing
         public Graphics(SD.Graphics graphics, TTF.FontManager ttfm)
         {
             _graphics = graphics;
-            _graphics.PageUnit = SD.GraphicsUnit.Point;
+            // Device pixels scaled to points by the world transform, which text follows too
+            // (libgdiplus draws text in pixels whatever the page unit).
+            _graphics.PageUnit = SD.GraphicsUnit.Pixel;
+            _graphics.ScaleTransform(_graphics.DpiX / 72.0f, _graphics.DpiY / 72.0f);
             _graphics.SmoothingMode = SD2D.SmoothingMode.AntiAlias;
             _ttfm = ttfm;
             _matrix = new Matrix();
@@ -255,23 +258,30 @@ namespace Obmevel.Report.Printing
         }
 
         /// <summary>
-        /// libgdiplus draws the fonts of a private collection as empty boxes, so under Mono the
-        /// family is taken from the installed fonts (where the font data came from), in the style
-        /// the font file declares (OS/2 bold and italic bits, as in the descriptor flags).
+        /// The font at its size in world units (points). libgdiplus draws the fonts of a private
+        /// collection as empty boxes, so under Mono the family is taken from the installed fonts
+        /// (where the font data came from), in the style the font file declares (OS/2 bold and
+        /// italic bits, as in the descriptor flags).
         /// </summary>
         private SD.Font GetNativeFont()
         {
-            SD.Font font = (SD.Font)_font.ToNative(Native.Platform.GDIPlus);
-            if (Type.GetType("Mono.Runtime") == null) return font;
-            SD.Font installed;
-            if (!_installedFonts.TryGetValue(_font, out installed))
+            SD.Font font;
+            if (!_nativeFonts.TryGetValue(_font, out font))
             {
-                ulong flags = _ttFont.Descriptor.FontFlags;
-                SD.FontStyle style = ((flags & 0x40000) != 0 ? SD.FontStyle.Bold : SD.FontStyle.Regular) | ((flags & 0x40) != 0 ? SD.FontStyle.Italic : SD.FontStyle.Regular);
-                installed = new SD.Font(font.FontFamily.Name, _font.Size, style);
-                _installedFonts.Add(_font, installed);
+                SD.Font native = (SD.Font)_font.ToNative(Native.Platform.GDIPlus);
+                if (Type.GetType("Mono.Runtime") == null)
+                {
+                    font = new SD.Font(native.FontFamily, _font.Size, native.Style, SD.GraphicsUnit.Pixel);
+                }
+                else
+                {
+                    ulong flags = _ttFont.Descriptor.FontFlags;
+                    SD.FontStyle style = ((flags & 0x40000) != 0 ? SD.FontStyle.Bold : SD.FontStyle.Regular) | ((flags & 0x40) != 0 ? SD.FontStyle.Italic : SD.FontStyle.Regular);
+                    font = new SD.Font(native.FontFamily.Name, _font.Size, style, SD.GraphicsUnit.Pixel);
+                }
+                _nativeFonts.Add(_font, font);
             }
-            return installed;
+            return font;
         }
 
         #endregion
