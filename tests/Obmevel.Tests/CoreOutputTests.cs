@@ -18,8 +18,13 @@ namespace Obmevel.Tests
         {
             var report = new Report.Report();
             report.Info.Title = "Core output";
-            report.AddSection().AddText().AddContent(first);
-            report.AddSection().AddText().AddContent(second);
+            foreach (var content in new[] { first, second })
+            {
+                // The margins keep the text clear of the evaluation notice at the page corner.
+                var section = report.AddSection();
+                section.Spacings = new Spacings(36);
+                section.AddText().AddContent(content);
+            }
             return report;
         }
 
@@ -97,15 +102,21 @@ namespace Obmevel.Tests
 
             TwoPageReport("First printed page", "Second printed page").Print("PDF");
 
+            // The printer writes the file some time after the job is sent; it is read once it
+            // has stopped growing.
             string printed = null;
-            for (int i = 0; i < 60 && printed == null; i++)
+            long length = -1;
+            for (int i = 0; i < 120; i++)
             {
                 Thread.Sleep(500);
-                if (Directory.Exists(folder))
-                    printed = Directory.GetFiles(folder).Except(before).FirstOrDefault(f => new FileInfo(f).Length > 0);
+                if (printed == null && Directory.Exists(folder))
+                    printed = Directory.GetFiles(folder).Except(before).FirstOrDefault();
+                if (printed == null) continue;
+                long now = new FileInfo(printed).Length;
+                if (now > 0 && now == length) break;
+                length = now;
             }
             Assert.NotNull(printed);
-            Thread.Sleep(500);
             string text = PdfText(printed);
             Assert.Contains("First printed page", text);
             Assert.Contains("Second printed page", text);

@@ -54,10 +54,7 @@ namespace Obmevel.Report.Printing
         public Graphics(SD.Graphics graphics, TTF.FontManager ttfm)
         {
             _graphics = graphics;
-            // Device pixels scaled to points by the world transform, which text follows too
-            // (libgdiplus draws text in pixels whatever the page unit).
-            _graphics.PageUnit = SD.GraphicsUnit.Pixel;
-            _graphics.ScaleTransform(_graphics.DpiX / 72.0f, _graphics.DpiY / 72.0f);
+            _graphics.PageUnit = SD.GraphicsUnit.Point;
             _graphics.SmoothingMode = SD2D.SmoothingMode.AntiAlias;
             _ttfm = ttfm;
             _matrix = new Matrix();
@@ -258,7 +255,7 @@ namespace Obmevel.Report.Printing
         }
 
         /// <summary>
-        /// The font at its size in world units (points). libgdiplus draws the fonts of a private
+        /// The font at its size in world units, which are points here. libgdiplus draws the fonts of a private
         /// collection as empty boxes, so under Mono the family is taken from the installed fonts
         /// (where the font data came from), in the style the font file declares (OS/2 bold and
         /// italic bits, as in the descriptor flags).
@@ -271,13 +268,13 @@ namespace Obmevel.Report.Printing
                 SD.Font native = (SD.Font)_font.ToNative(Native.Platform.GDIPlus);
                 if (Type.GetType("Mono.Runtime") == null)
                 {
-                    font = new SD.Font(native.FontFamily, _font.Size, native.Style, SD.GraphicsUnit.Pixel);
+                    font = new SD.Font(native.FontFamily, _font.Size, native.Style, SD.GraphicsUnit.World);
                 }
                 else
                 {
                     ulong flags = _ttFont.Descriptor.FontFlags;
                     SD.FontStyle style = ((flags & 0x40000) != 0 ? SD.FontStyle.Bold : SD.FontStyle.Regular) | ((flags & 0x40) != 0 ? SD.FontStyle.Italic : SD.FontStyle.Regular);
-                    font = new SD.Font(native.FontFamily.Name, _font.Size, style, SD.GraphicsUnit.Pixel);
+                    font = new SD.Font(native.FontFamily.Name, _font.Size, style, SD.GraphicsUnit.World);
                 }
                 _nativeFonts.Add(_font, font);
             }
