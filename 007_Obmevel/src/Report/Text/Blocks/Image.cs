@@ -8,23 +8,19 @@ namespace Obmevel.Report.Text.Blocks
 	/// Picture inside a line. With no width or height it takes the picture's own size; with one
 	/// of them the other keeps the aspect ratio.
 	/// </summary>
-	internal class Image : Block, IImage
+	internal class Image : BoxBlock, IImage
 	{
 		private Obmevel.Graphics.Image _value;
 		private DataBinding _binding;
 		private float? _width;
 		private float? _height;
-		private Spacings _spacings;
-		private BaselineAlignment _alignment;
 
 		public Image(Text text, Obmevel.Graphics.Image value, float? width, float? height, Hyperlink hyperlink)
-			: base(text, null, hyperlink)
+			: base(text, hyperlink)
 		{
 			_value = value;
 			_width = width;
 			_height = height;
-			_spacings = Element.DefaultSpacings;
-			_alignment = BaselineAlignment.Baseline;
 		}
 
 		public override BlockType Type
@@ -54,34 +50,6 @@ namespace Obmevel.Report.Text.Blocks
 		{
 			get { return _height; }
 			set { _height = value; }
-		}
-
-		public Spacings Spacings
-		{
-			get
-			{
-				if (_spacings == Element.DefaultSpacings)
-					_spacings = new Spacings();
-				return _spacings;
-			}
-			set
-			{
-				if (value != null)
-					_spacings = value;
-				else
-					_spacings = Element.DefaultSpacings;
-			}
-		}
-
-		public BaselineAlignment Alignment
-		{
-			get { return _alignment; }
-			set { _alignment = value; }
-		}
-
-		public Spacings GetSpacings()
-		{
-			return _spacings;
 		}
 
 		/// <summary>

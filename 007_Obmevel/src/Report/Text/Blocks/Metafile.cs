@@ -7,21 +7,17 @@ namespace Obmevel.Report.Text.Blocks
 	/// <summary>
 	/// Vector picture inside a line. Its height follows the width by the picture's aspect ratio.
 	/// </summary>
-	internal class Metafile : Block, IMetafile
+	internal class Metafile : BoxBlock, IMetafile
 	{
 		private Obmevel.Graphics.Metafile _value;
 		private DataBinding _binding;
 		private float? _width;
-		private Spacings _spacings;
-		private BaselineAlignment _alignment;
 
 		public Metafile(Text text, Obmevel.Graphics.Metafile value, float? width, Hyperlink hyperlink)
-			: base(text, null, hyperlink)
+			: base(text, hyperlink)
 		{
 			_value = value;
 			_width = width;
-			_spacings = Element.DefaultSpacings;
-			_alignment = BaselineAlignment.Baseline;
 		}
 
 		public override BlockType Type
@@ -45,34 +41,6 @@ namespace Obmevel.Report.Text.Blocks
 		{
 			get { return _width; }
 			set { _width = value; }
-		}
-
-		public Spacings Spacings
-		{
-			get
-			{
-				if (_spacings == Element.DefaultSpacings)
-					_spacings = new Spacings();
-				return _spacings;
-			}
-			set
-			{
-				if (value != null)
-					_spacings = value;
-				else
-					_spacings = Element.DefaultSpacings;
-			}
-		}
-
-		public BaselineAlignment Alignment
-		{
-			get { return _alignment; }
-			set { _alignment = value; }
-		}
-
-		public Spacings GetSpacings()
-		{
-			return _spacings;
 		}
 
 		public Obmevel.Graphics.Metafile GetValue()
