@@ -9,7 +9,7 @@ namespace Obmevel.Report.Projection.Canvas
 	/// <summary>
 	/// Projects a report canvas by replaying its recorded command stream.
 	/// </summary>
-	internal class Canvas : Projection.Area
+	internal class Canvas : Area
 	{
 		private R.Canvas _canvas;
 
@@ -420,7 +420,7 @@ namespace Obmevel.Report.Projection.Canvas
 					// Image
 					case 37:
 					{
-						Image image = report.Images[crb.ReadInt()];
+						Obmevel.Graphics.Image image = report.Images[crb.ReadInt()];
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
 						float width = crb.ReadFloat();
