@@ -74,13 +74,14 @@ namespace Reporting
             section = report.AddSection();
             section.Size = PageSize.A4;
             section.Spacings.All = 35;
-            // The page number is drawn in a footer repeated on every page, the first included, so
-            // it stands at the bottom right of each page, counted from 1.
-            var pageNumbering = section.AddFooter().AddPageNumber(0f, 0f);
+            // The page number stands in a footer repeated on every page, the first included, counted
+            // from 1; Right alignment ends it 10 points inside the right spacing.
+            var footer = section.AddFooter();
+            footer.Height = new DirectHeight(20);
+            var pageNumbering = footer.AddPageNumber(section.Size.Width - section.Spacings.Right - 10f, 0f);
             pageNumbering.Style = new Style(new Fonts.Arial(12f), Brushes.Black);
             pageNumbering.Template = Properties.Resources.ReportNumbering;
             pageNumbering.Alignment = NumberAlignment.Right;
-            pageNumbering.Spacings.Right = 10f;
 
             // A value of 1 marks the report as unapproved; any other value, including 0 when the
             // element is missing, gives no watermark.

@@ -839,7 +839,7 @@ namespace Reporting
                         {
                             case "ReferenceLane":
                                 laneSection = true;
-                                break;
+                                continue;
 
                             case "Lane":
                                 if (laneSection)
@@ -1375,7 +1375,7 @@ namespace Reporting
                         {
                             case "ReferenceLane":
                                 laneSection = true;
-                                break;
+                                continue;
 
                             case "Lane":
                                 if (laneSection)
