@@ -49,10 +49,14 @@ namespace Reporting.Tests
                 var pdf = Path.Combine(folder.Folder, "run1_AllLanes.pdf");
                 Assert.Equal(pdf, opened);
                 Assert.Equal(3, ReportFolder.PdfPages(pdf));
-                Assert.Contains("Gel Data Report: run1.tif", ReportFolder.PdfText(pdf, 1));
+                var overview = ReportFolder.PdfText(pdf, 1);
+                Assert.Contains("Gel Data Report: run1.tif", overview);
+                // The lane table lists the lanes, not the reference lane.
+                Assert.Contains("Lane One", overview);
+                Assert.DoesNotContain("Ref ", overview);
                 var lane1 = ReportFolder.PdfText(pdf, 2);
                 Assert.Contains("Lane Data Report: run1.tif - Lane 1", lane1);
-                Assert.Contains("Rolling Disc", lane1);
+                Assert.Contains("Rolling Ball", lane1);
                 Assert.Contains("b1", lane1);
                 Assert.Contains("Lane Data Report: run1.tif - Lane 2", ReportFolder.PdfText(pdf, 3));
             }
@@ -72,8 +76,9 @@ namespace Reporting.Tests
                 Assert.Equal(pdf, opened);
                 var text = ReportFolder.PdfText(pdf);
                 Assert.Contains("Quantity Calibration Curve Report: run1.tif", text);
-                Assert.Contains("Linear", text);
-                Assert.Contains("Calculated Volume", text);
+                // Linear fit y = 0.5 x + 1 of the raw volume 100.25, against the entered 51.00.
+                Assert.Contains("51.13", text);
+                Assert.Contains("-0.13", text);
             }
         }
 
@@ -92,7 +97,7 @@ namespace Reporting.Tests
                 var text = ReportFolder.PdfText(pdf);
                 Assert.Contains("Molecular Weight Report: run1.tif - Lane 1", text);
                 Assert.Contains("Calculated MW", text);
-                Assert.Contains("52.5", text);
+                Assert.Contains("52.500", text);
             }
         }
     }

@@ -3,7 +3,6 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
-using System.Reflection;
 using Xunit;
 
 namespace Reporting.Tests
@@ -14,7 +13,7 @@ namespace Reporting.Tests
     /// </summary>
     internal sealed class ReportFolder : IDisposable
     {
-        private static readonly string OutputFolder = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
+        private static readonly string OutputFolder = Path.GetDirectoryName(typeof(ReportFolder).Assembly.Location);
 
         public readonly string Folder = Path.Combine(Path.GetTempPath(), "Reporting.Tests." + Guid.NewGuid().ToString("N"));
 
@@ -77,11 +76,11 @@ namespace Reporting.Tests
             return File.Exists(opened) ? File.ReadAllText(opened).Trim() : null;
         }
 
-        /// <summary>The text of a PDF, or of one page of it (from 1), by pdftotext.</summary>
+        /// <summary>The text of a PDF, or of one page of it (from 1), by pdftotext, laid out as on the page.</summary>
         public static string PdfText(string pdf, int page = 0)
         {
             var pages = page > 0 ? "-f " + page + " -l " + page + " " : "";
-            return Run("pdftotext", pages + "\"" + pdf + "\" -", null);
+            return Run("pdftotext", "-layout " + pages + "\"" + pdf + "\" -", null);
         }
 
         public static int PdfPages(string pdf)

@@ -1,4 +1,5 @@
 using System.IO;
+using System.Text.RegularExpressions;
 using Xunit;
 
 namespace Reporting.Tests
@@ -23,12 +24,14 @@ namespace Reporting.Tests
 
                 var pdf = new LaneDataReport(parameters, ReportFolder.Logo).CreateReport();
 
-                var first = ReportFolder.PdfText(pdf, 1);
-                Assert.Contains("Unapproved", first.Replace("Approval Status:", "").Replace("Approval Status: Unapproved", ""));
-                Assert.Contains("Currenly Worked On By:", first);
-                for (var page = 1; page <= ReportFolder.PdfPages(pdf); page++)
+                Assert.Contains("Currently Worked On By:", ReportFolder.PdfText(pdf, 1));
+                Assert.Equal(3, ReportFolder.PdfPages(pdf));
+                for (var page = 1; page <= 3; page++)
                 {
-                    Assert.Equal(2, Count(ReportFolder.PdfText(pdf, page), "Unapproved") - (page == 1 ? 1 : 0) - (page > 1 ? 1 : 0));
+                    // Each page has the approval status line and the two watermark lines.
+                    var text = ReportFolder.PdfText(pdf, page);
+                    Assert.Matches("Approval Status: +Unapproved", text);
+                    Assert.Equal(3, Regex.Matches(text, "Unapproved").Count);
                 }
             }
         }
@@ -97,13 +100,6 @@ namespace Reporting.Tests
                 Assert.ThrowsAny<IOException>(() => new LaneDataReport(parameters, ReportFolder.Logo).CreateReport());
                 Assert.False(File.Exists(Path.Combine(folder.Folder, "run1_Lane2.pdf")));
             }
-        }
-
-        private static int Count(string text, string word)
-        {
-            var count = 0;
-            for (var i = text.IndexOf(word); i >= 0; i = text.IndexOf(word, i + 1)) count++;
-            return count;
         }
     }
 }
