@@ -179,6 +179,12 @@ Public Class Config
         System
         _Last = System
         _Count
+        ' Names the configuration pages use: the activity levels and below belong to the application,
+        ' and the defaults-off options are kept at the document level where their boxes show.
+        Application = ActivityBoth
+        [Default] = DocumentUser
+        Administrator = DocumentUser
+        Parent = DocumentUser
     End Enum
     Public Enum AccessMethods
         Both = 0
@@ -375,7 +381,7 @@ Public Class Config
                     Return "Font"
                 ' The head and tail style and angle share one fragment, so one setting covers all
                 ' four palettes.
-                Case Parameters.HeadStyle, Parameters.TailStyle, Parameters.HeadAngle, Parameters.TailAngle
+                Case Parameters.ArrowheadEndType, Parameters.ArrowheadStartType, Parameters.ArrowheadEndSize, Parameters.ArrowheadStartSize
                     Return "ArrowheadEndType"
                 Case Else
                     ' Unknown parameters give "ignore", which callers check for instead of

@@ -34,6 +34,9 @@ Public Enum FileMarkers As Byte
     WorksheetList = 245
     WorksheetPackage = 246
     ExportedUser = 247
+    E5_WorksheetFile = 241
+    ResourcesPackage = 248
+    DeltaFile = 249
     Undetermined = 255
 
 End Enum
@@ -67,6 +70,10 @@ Public Enum Parameters As Integer
     ArrowheadStartSize = 17
     FontStyle = 18
     FontFace = 19
+    TextFillPattern = 20
+    TextLineColour = 21
+    TextLinePattern = 22
+    Number = 23
     ''' <summary>
     ''' Toggles occupy 100 to 149. The number-grid toggles below take 100 to 103 and must not
     ''' collide with later toggles.
@@ -97,8 +104,10 @@ Public Enum Parameters As Integer
 End Enum
 
 Public Enum Users As Integer
+    Undefined = -1
     User = 0
     Teacher = 1
+    Administrator = 2
 End Enum
 #End Region
 
@@ -207,25 +216,25 @@ Public Interface IShapeParent
         Test = 1 << 15
     End Enum
 
-    Sub NotifyIndirectChange(ByVal objShape As Splash.Widgets.IShape, ByVal eAffected As ChangeAffects)
+    Sub NotifyIndirectChange(ByVal objShape As Shape, ByVal eAffected As ChangeAffects)
     ''' <summary>
     ''' This overload also passes the affected area, so only that rectangle needs handling
     ''' rather than the whole shape.
     ''' </summary>
-    Sub NotifyIndirectChange(ByVal objShape As Splash.Widgets.IShape, ByVal eAffected As ChangeAffects, ByVal rctArea As System.Drawing.RectangleF)
+    Sub NotifyIndirectChange(ByVal objShape As Shape, ByVal eAffected As ChangeAffects, ByVal rctArea As System.Drawing.RectangleF)
 End Interface
 
 Public Interface IShapeContainer
-    Inherits IEnumerable(Of Splash.Widgets.IShape)
+    Inherits IEnumerable(Of Shape)
 
 #Region "Properties"
-    Function MoveWithin(ByVal colShapes As List(Of Splash.Widgets.IShape), ByVal ptTarget As PointF, ByVal objMove As Splash.Widgets.IShape.GrabMovement, ByVal objTransaction As Splash.Widgets.Transaction) As Boolean
-    ReadOnly Property Reverse() As IEnumerable(Of Splash.Widgets.IShape)
-    ReadOnly Property Contents() As List(Of Splash.Widgets.IShape)
+    Function MoveWithin(ByVal colShapes As List(Of Shape), ByVal ptTarget As PointF, ByVal objMove As Shape.GrabMovement, ByVal objTransaction As Transaction) As Boolean
+    ReadOnly Property Reverse() As IEnumerable(Of Shape)
+    ReadOnly Property Contents() As List(Of Shape)
 #End Region
 
 #Region "IShapeContainer - Functions"
-    Sub FinishedModifyingContents(ByVal objTransaction As Splash.Widgets.Transaction, Optional ByVal objMove As Splash.Widgets.IShape.GrabMovement = Nothing)
+    Sub FinishedModifyingContents(ByVal objTransaction As Transaction, Optional ByVal objMove As Shape.GrabMovement = Nothing)
     Function AllowClick(ByVal ptTarget As PointF) As Boolean
 #End Region
 
@@ -247,14 +256,14 @@ End Interface
 
 Public Interface IShapeTarget
     Sub DrawHover(ByVal gr As Canvas, ByVal sngScale As Single, ByVal sngCoordScale As Single)
-    Function Accept(ByVal objShape As Splash.Widgets.IShape) As Boolean
-    Sub DropNotContainer(ByVal objShape As Splash.Widgets.IShape, ByVal objTransaction As Splash.Widgets.Transaction)
+    Function Accept(ByVal objShape As Shape) As Boolean
+    Sub DropNotContainer(ByVal objShape As Shape, ByVal objTransaction As Transaction)
 
 End Interface
 
 Public Interface IAutoSize
     Function AutoSize(ByVal szTarget As System.Drawing.SizeF) As System.Drawing.SizeF
-    Sub SetBounds(ByVal rctBounds As System.Drawing.RectangleF, Optional ByVal objTransaction As Splash.Widgets.Transaction = Nothing)
+    Sub SetBounds(ByVal rctBounds As System.Drawing.RectangleF, Optional ByVal objTransaction As Transaction = Nothing)
 
 End Interface
 

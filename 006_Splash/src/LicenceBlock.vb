@@ -8,6 +8,7 @@ Friend Structure LicenceBlock
     End Enum
 
     <Flags()> Public Enum FeatureFlags
+        None = 0
         Inclusive = 2 ^ 16
         FirstUnused = 2 ^ 17
         LastUnused = 2 ^ 23
@@ -30,6 +31,7 @@ Friend Structure LicenceBlock
         LastAge = 4
 
         NotRequired = &H1FFF
+        NonSplashStart = &H1FFF
 
         FirstResource = &H2000
         FreeResources = &H2000
@@ -44,6 +46,7 @@ Friend Structure LicenceBlock
         JuniorNumber2 = &H2202
         JuniorShapeMeasure = &H2203
         JuniorMisc = &H2204
+        LastProduct = &H2204
     End Enum
 #End Region
 

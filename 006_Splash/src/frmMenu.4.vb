@@ -65,10 +65,6 @@ Partial Public Class frmMenu
 
 #Region " Initialisation "
 
-    Private m_objTeacherRoot As StartRoot
-    Private m_objPage As StartPage
-    Private m_colHistory As List(Of StartPage)
-    Private m_bolAutoPage As Boolean
 #End Region
 
 #Region " Edit button panel "
@@ -76,7 +72,6 @@ Partial Public Class frmMenu
 #Region " Animate edit button panel "
 #Region " Variables "
     Private Const EDITOPENGAP As Integer = 96
-    Private m_bolEditOpen As Boolean
 #End Region
 
     Private Sub InitialiseEditInserts()
@@ -381,8 +376,6 @@ Partial Public Class frmMenu
             e.Graphics.DrawRectangle(objPen, 1, 1, pnlSender.Width, pnlSender.Height - 2)
         End Using
     End Sub
-    Private m_objPlacing As StartItem
-    Private m_colPlacingHistory As List(Of StartPage)
     Private Sub btnPlacingOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPlacingOK.Click
         If m_objPlacing Is Nothing Then
             pnlPlacing.Visible = False

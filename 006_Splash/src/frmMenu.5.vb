@@ -31,8 +31,6 @@ Partial Public Class frmMenu
         ChooseStart ' rather than one of the above
     End Enum
 
-    Private m_bolToggleEditHover As Boolean
-
     Private Sub mnuSequence_Click(sender As System.Object, e As System.EventArgs) Handles mnuSequence.Click
         ' Start a sequence of the files that are contained on this page
         Dim lstDocs As New List(Of Document)

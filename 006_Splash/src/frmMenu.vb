@@ -60,7 +60,7 @@ Partial Public Class frmMenu
         mnuTop.Items.Insert(mnuTop.Items.Count - 1, Menus.CreateHelpMenu())
 
         ' The support menu is shown only at Advanced licence level and above.
-        If Licence.CurrentLevel >= LicenceLevel.Advanced Then
+        If Licence.CurrentLevel >= LicenceBlock.Levels.PowerUser Then
             Menus.PopulateSupportMenu(mnuSupport)
             mnuSupport.Visible = True
         End If

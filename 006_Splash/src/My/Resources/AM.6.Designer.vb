@@ -1,11 +1,11 @@
 Namespace My.Resources
 
-    Partial Friend Module AM
+    Partial Friend Class AM
 
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_NUMBERLINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_NUMBERLINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_NUMBERLINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -15,7 +15,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_ORTHOGONAL() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_ORTHOGONAL() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_ORTHOGONAL", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -25,7 +25,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_ORTHOGONALRECTANGLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_ORTHOGONALRECTANGLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_ORTHOGONALRECTANGLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -35,7 +35,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_PARALLELOGRAM() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_PARALLELOGRAM() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_PARALLELOGRAM", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -45,7 +45,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_PENCIL() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_PENCIL() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_PENCIL", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -55,7 +55,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_PIE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_PIE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_PIE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -65,7 +65,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_POLYGON() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_POLYGON() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_POLYGON", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -75,7 +75,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_POLYLINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_POLYLINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_POLYLINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -85,7 +85,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_PROTRACTOR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_PROTRACTOR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_PROTRACTOR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -95,7 +95,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_RECTANGLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_RECTANGLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_RECTANGLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -105,7 +105,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_RULER() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_RULER() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_RULER", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -115,7 +115,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_SCISSORS() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_SCISSORS() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_SCISSORS", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -125,7 +125,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_SELECTIONBOX() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_SELECTIONBOX() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_SELECTIONBOX", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -135,7 +135,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_SELECTOR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_SELECTOR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_SELECTOR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -145,7 +145,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_SEMICIRCLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_SEMICIRCLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_SEMICIRCLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -155,7 +155,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_SPLATTER() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_SPLATTER() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_SPLATTER", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -165,7 +165,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_SPLATTERSHAPEONLY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_SPLATTERSHAPEONLY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_SPLATTERSHAPEONLY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -175,7 +175,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_SQUARE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_SQUARE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_SQUARE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -185,7 +185,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_STAMP() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_STAMP() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_STAMP", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -195,7 +195,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TALLY2() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TALLY2() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TALLY2", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -205,7 +205,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TALLYD() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TALLYD() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TALLYD", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -215,7 +215,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TALLYV() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TALLYV() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TALLYV", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -225,7 +225,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TEXTLINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TEXTLINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TEXTLINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -235,7 +235,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMCOPY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMCOPY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMCOPY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -245,7 +245,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMCOPYVH() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMCOPYVH() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMCOPYVH", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -255,7 +255,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMMIRROR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMMIRROR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMMIRROR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -265,7 +265,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMMIRRORCOPY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMMIRRORCOPY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMMIRRORCOPY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -275,7 +275,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMMOVE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMMOVE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMMOVE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -285,7 +285,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMMOVEVH() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMMOVEVH() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMMOVEVH", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -295,7 +295,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMROTATE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMROTATE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMROTATE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -305,7 +305,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMROTATECOPY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMROTATECOPY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMROTATECOPY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -315,7 +315,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRANSFORMSCALE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRANSFORMSCALE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRANSFORMSCALE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -325,7 +325,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_TRIANGLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_TRIANGLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_TRIANGLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -335,7 +335,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_48_USERSOCKET() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_48_USERSOCKET() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_48_USERSOCKET", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -345,7 +345,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ACRYLIC() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ACRYLIC() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ACRYLIC", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -355,7 +355,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ANGLELABEL() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ANGLELABEL() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ANGLELABEL", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -365,7 +365,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ANT() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ANT() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ANT", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -375,7 +375,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ARC() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ARC() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ARC", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -385,7 +385,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ARROW() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ARROW() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ARROW", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -395,7 +395,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_AXIS() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_AXIS() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_AXIS", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -405,7 +405,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_BUTTON() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_BUTTON() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_BUTTON", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -415,7 +415,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CHALK() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CHALK() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CHALK", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -425,7 +425,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CIRCLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CIRCLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CIRCLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -435,7 +435,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CLOCK() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CLOCK() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CLOCK", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -445,7 +445,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CLOSEDCURVE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CLOSEDCURVE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CLOSEDCURVE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -455,7 +455,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CONNECTOR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CONNECTOR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CONNECTOR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -465,7 +465,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CONTAINER() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CONTAINER() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CONTAINER", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -475,7 +475,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CRAYON() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CRAYON() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CRAYON", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -485,7 +485,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_CURVE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_CURVE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_CURVE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -495,7 +495,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ELLIPSE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ELLIPSE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ELLIPSE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -505,7 +505,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_EQUATION() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_EQUATION() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_EQUATION", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -515,7 +515,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_EQUILATERAL() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_EQUILATERAL() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_EQUILATERAL", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -525,7 +525,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ERASER() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ERASER() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ERASER", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -535,7 +535,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_FLOW() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_FLOW() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_FLOW", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -545,7 +545,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_FREETEXT() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_FREETEXT() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_FREETEXT", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -555,7 +555,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_HUNDREDGRID() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_HUNDREDGRID() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_HUNDREDGRID", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -565,7 +565,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_INFINITELINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_INFINITELINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_INFINITELINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -575,7 +575,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_IRREGULARPOLYGON() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_IRREGULARPOLYGON() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_IRREGULARPOLYGON", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -585,7 +585,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ISOSCELES() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ISOSCELES() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ISOSCELES", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -595,7 +595,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_JIGSAWSELECTOR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_JIGSAWSELECTOR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_JIGSAWSELECTOR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -605,7 +605,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_LABEL() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_LABEL() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_LABEL", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -615,7 +615,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_LINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_LINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_LINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -625,7 +625,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_MARKER() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_MARKER() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_MARKER", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -635,7 +635,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_NUMBERARCLINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_NUMBERARCLINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_NUMBERARCLINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -645,7 +645,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_NUMBERGRID() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_NUMBERGRID() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_NUMBERGRID", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -655,7 +655,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_NUMBERLINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_NUMBERLINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_NUMBERLINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -665,7 +665,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ORTHOGONAL() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ORTHOGONAL() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ORTHOGONAL", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -675,7 +675,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_ORTHOGONALRECTANGLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_ORTHOGONALRECTANGLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_ORTHOGONALRECTANGLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -685,7 +685,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_PARALLELOGRAM() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_PARALLELOGRAM() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_PARALLELOGRAM", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -695,7 +695,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_PENCIL() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_PENCIL() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_PENCIL", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -705,7 +705,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_PIE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_PIE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_PIE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -715,7 +715,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_POLYGON() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_POLYGON() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_POLYGON", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -725,7 +725,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_POLYLINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_POLYLINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_POLYLINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -735,7 +735,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_PROTRACTOR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_PROTRACTOR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_PROTRACTOR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -745,7 +745,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_RECTANGLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_RECTANGLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_RECTANGLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -755,7 +755,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_RULER() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_RULER() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_RULER", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -765,7 +765,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_SCISSORS() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_SCISSORS() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_SCISSORS", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -775,7 +775,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_SELECTIONBOX() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_SELECTIONBOX() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_SELECTIONBOX", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -785,7 +785,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_SELECTOR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_SELECTOR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_SELECTOR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -795,7 +795,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_SEMICIRCLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_SEMICIRCLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_SEMICIRCLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -805,7 +805,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_SPLATTER() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_SPLATTER() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_SPLATTER", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -815,7 +815,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_SPLATTERSHAPEONLY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_SPLATTERSHAPEONLY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_SPLATTERSHAPEONLY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -825,7 +825,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_SQUARE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_SQUARE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_SQUARE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -835,7 +835,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_STAMP() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_STAMP() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_STAMP", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -845,7 +845,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TALLY2() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TALLY2() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TALLY2", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -855,7 +855,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TALLYD() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TALLYD() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TALLYD", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -865,7 +865,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TALLYV() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TALLYV() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TALLYV", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -875,7 +875,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TEXTLINE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TEXTLINE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TEXTLINE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -885,7 +885,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMCOPY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMCOPY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMCOPY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -895,7 +895,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMCOPYVH() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMCOPYVH() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMCOPYVH", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -905,7 +905,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMMIRROR() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMMIRROR() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMMIRROR", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -915,7 +915,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMMIRRORCOPY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMMIRRORCOPY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMMIRRORCOPY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -925,7 +925,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMMOVE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMMOVE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMMOVE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -935,7 +935,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMMOVEVH() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMMOVEVH() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMMOVEVH", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -945,7 +945,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMROTATE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMROTATE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMROTATE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -955,7 +955,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMROTATECOPY() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMROTATECOPY() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMROTATECOPY", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -965,7 +965,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRANSFORMSCALE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRANSFORMSCALE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRANSFORMSCALE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -975,7 +975,7 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_TRIANGLE() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_TRIANGLE() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_TRIANGLE", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
@@ -985,11 +985,11 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property TOOLIMG_64_USERSOCKET() As System.Drawing.Bitmap
+        Friend Shared ReadOnly Property TOOLIMG_64_USERSOCKET() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("TOOLIMG_64_USERSOCKET", resourceCulture)
                 Return CType(obj, System.Drawing.Bitmap)
             End Get
         End Property
-    End Module
+    End Class
 End Namespace

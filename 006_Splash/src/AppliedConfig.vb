@@ -1,0 +1,2 @@
+Public Class AppliedConfig
+End Class

@@ -1,0 +1,2 @@
+Public Class CLogFile
+End Class

@@ -1,0 +1,2 @@
+Public Class DataReader
+End Class

@@ -1,0 +1,2 @@
+Public Class DataWriter
+End Class

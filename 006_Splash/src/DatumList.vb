@@ -1,0 +1,2 @@
+Public Class DatumList
+End Class

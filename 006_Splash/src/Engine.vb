@@ -1,0 +1,2 @@
+Public Module Engine
+End Module

@@ -1,0 +1,2 @@
+Public Module GUIUtilities
+End Module

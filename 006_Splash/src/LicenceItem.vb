@@ -1,0 +1,2 @@
+Public Class LicenceItem
+End Class

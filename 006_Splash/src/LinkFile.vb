@@ -1,0 +1,2 @@
+Public Module LinkFile
+End Module

@@ -1,0 +1,2 @@
+Public Class Mapping
+End Class

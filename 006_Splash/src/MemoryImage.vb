@@ -1,0 +1,2 @@
+Public Class MemoryImage
+End Class

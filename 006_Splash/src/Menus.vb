@@ -1,0 +1,2 @@
+Public Module Menus
+End Module

@@ -1,0 +1,2 @@
+Public Module Misc
+End Module

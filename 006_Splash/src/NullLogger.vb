@@ -1,0 +1,2 @@
+Public Class NullLogger
+End Class

@@ -1,0 +1,2 @@
+Public Class SharedImage
+End Class

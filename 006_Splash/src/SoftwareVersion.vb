@@ -1,0 +1,2 @@
+Public Module SoftwareVersion
+End Module

@@ -1,0 +1,2 @@
+Public Module Strings
+End Module

@@ -1,0 +1,2 @@
+Public Class Transaction
+End Class

@@ -1,0 +1,2 @@
+Public Class UserException
+End Class

@@ -1,0 +1,3 @@
+Public Class frmDownloadProgress
+    Inherits Form
+End Class

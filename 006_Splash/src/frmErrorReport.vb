@@ -1,0 +1,3 @@
+Public Class frmErrorReport
+    Inherits Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmLicenseNeeded
+    Inherits Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmPreview
+    Inherits Form
+End Class

@@ -1,0 +1,3 @@
+Public Class frmUpdate
+    Inherits Form
+End Class
