@@ -1640,6 +1640,13 @@ Public Class Config
 
         Public Shared Empty As New Action(Parameters.None, 0)
 
+        ''' <summary>
+        ''' The stored form which New(strConfig) reads back, e.g. "-2=Delete".
+        ''' </summary>
+        Public Overrides Function ToString() As String
+            Return CInt(Change).ToString & "=" & TextValue
+        End Function
+
 #Region " Save and load "
         ''' <summary>
         ''' Must stay in the same order as the reader constructor below.

@@ -20,6 +20,48 @@ Partial Friend Class Licence
     Private Sub New()
     End Sub
 
+    ''' <summary>
+    ''' Licence levels as the configuration pages name them; the values are LicenceBlock's.
+    ''' </summary>
+    Friend Enum Levels
+        Demo = LicenceBlock.Levels.Demo
+        User = LicenceBlock.Levels.User
+        Serious = LicenceBlock.Levels.PowerUser
+        Distributor = LicenceBlock.Levels.Distributor
+    End Enum
+
+    ''' <summary>
+    ''' Reads a licence text, "##name##block##signature##" with the block and its DSA signature in
+    ''' Base64, as GetText writes it. It is valid only if the block is well formed, matches the
+    ''' name, carries the signature of its key (checked with that key's public key resource) and
+    ''' has not expired. Otherwise ErrorMessage says why, or with bolThrowErrors the error is thrown.
+    ''' </summary>
+    Public Sub New(ByVal strText As String, ByVal bolThrowErrors As Boolean)
+        m_strOriginalText = If(strText, "").Trim
+        Try
+            Dim astrParts() As String = m_strOriginalText.Split(New String() {"##"}, StringSplitOptions.None)
+            If astrParts.Length <> 5 OrElse astrParts(0) <> "" OrElse astrParts(4) <> "" Then
+                Throw New FormatException(Item("License_Invalid_Format", False))
+            End If
+            Name = astrParts(1)
+            Dim aBlock() As Byte = Convert.FromBase64String(astrParts(2))
+            Dim aSignature() As Byte = Convert.FromBase64String(astrParts(3))
+            Data = New LicenceBlock(aBlock)
+            If Data.NameHash <> CRCCalc.Calc(Encoding.Default.GetBytes(Name)) Then
+                Throw New ArgumentException(Item("License_Name_Mismatch", False))
+            End If
+            Dim dsaPublic As DSA = GetPublicKey(Data.Key)
+            If Not dsaPublic.VerifySignature(aBlock, aSignature) Then
+                Throw New CryptographicException(Item("License_Signature_Invalid", False))
+            End If
+            If Data.Expired Then Throw New ArgumentException(Item("License_Expired", False).Replace("%0", Data.ExpiryDate.ToShortDateString))
+            m_bolValid = True
+        Catch ex As Exception When Not bolThrowErrors
+            ErrorMessage = ex.Message
+            m_bolValid = False
+        End Try
+    End Sub
+
     Friend Shared Function Startup() As Boolean
         Config.SystemConfig.SetAgeAndLicence(CType(-1, LicenceBlock.Products))
         If CurrentApplication.Valid Then Return True

@@ -704,6 +704,9 @@ Partial Public Class frmMenu
 
 #Region "Software"
 
+    Private Const CSIDL_COMMON_STARTMENU As Integer = &H16
+    Private Declare Auto Function SHGetSpecialFolderPath Lib "shell32.dll" (ByVal hwndOwner As IntPtr, ByVal lpszPath As StringBuilder, ByVal nFolder As Integer, ByVal fCreate As Boolean) As Boolean
+
     Private Sub PopulateSoftwareList()
         m_tmSoftware = Now
 
