@@ -1,0 +1,4 @@
+Public Class ColourPicker
+    Inherits System.Windows.Forms.Control
+
+End Class

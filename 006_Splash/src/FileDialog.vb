@@ -1,0 +1,3 @@
+Public Class FileDialog
+
+End Class

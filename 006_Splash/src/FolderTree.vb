@@ -1,0 +1,4 @@
+Public Class FolderTree
+    Inherits System.Windows.Forms.TreeView
+
+End Class

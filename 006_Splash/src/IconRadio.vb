@@ -1,0 +1,4 @@
+Public Class IconRadio
+    Inherits System.Windows.Forms.Control
+
+End Class

@@ -1,0 +1,4 @@
+Public Class PreviewPanel
+    Inherits System.Windows.Forms.Panel
+
+End Class

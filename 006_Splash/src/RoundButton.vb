@@ -1,0 +1,4 @@
+Public Class RoundButton
+    Inherits System.Windows.Forms.Control
+
+End Class

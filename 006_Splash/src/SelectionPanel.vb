@@ -1,0 +1,4 @@
+Public Class SelectionPanel
+    Inherits System.Windows.Forms.Panel
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Speech2
+
+End Class

@@ -1,0 +1,4 @@
+Public Class TileList
+    Inherits System.Windows.Forms.Panel
+
+End Class

@@ -1,0 +1,3 @@
+Public MustInherit Class WizardState
+
+End Class

@@ -1,0 +1,4 @@
+Public Class WizardWorksheetFull
+    Inherits WizardWorksheet
+
+End Class

@@ -1,0 +1,4 @@
+Public Class WrappingCheckBox
+    Inherits System.Windows.Forms.CheckBox
+
+End Class

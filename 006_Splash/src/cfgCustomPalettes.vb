@@ -1,0 +1,4 @@
+Public Class cfgCustomPalettes
+    Inherits ConfigPage
+
+End Class

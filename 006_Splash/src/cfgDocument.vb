@@ -1,0 +1,4 @@
+Public Class cfgDocument
+    Inherits ConfigPage
+
+End Class

@@ -1,0 +1,4 @@
+Public Class cfgIntroDocument
+    Inherits ConfigPage
+
+End Class

@@ -1,0 +1,4 @@
+Public Class cfgIntroSystem
+    Inherits ConfigPage
+
+End Class

@@ -1,0 +1,4 @@
+Public Class cfgKeys
+    Inherits ConfigPage
+
+End Class

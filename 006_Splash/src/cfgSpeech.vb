@@ -1,0 +1,4 @@
+Public Class cfgSpeech
+    Inherits ConfigPage
+
+End Class

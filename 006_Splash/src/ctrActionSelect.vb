@@ -1,0 +1,4 @@
+Public Class ctrActionSelect
+    Inherits System.Windows.Forms.TreeView
+
+End Class

@@ -1,0 +1,4 @@
+Public Class frmActivityRename
+    Inherits System.Windows.Forms.Form
+
+End Class

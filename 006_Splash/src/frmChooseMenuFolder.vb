@@ -1,0 +1,4 @@
+Public Class frmChooseMenuFolder
+    Inherits System.Windows.Forms.Form
+
+End Class

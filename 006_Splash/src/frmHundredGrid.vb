@@ -1,0 +1,4 @@
+Public Class frmHundredGrid
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Public Class frmImportUser
+    Inherits System.Windows.Forms.Form
+
+End Class

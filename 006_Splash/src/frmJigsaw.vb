@@ -1,0 +1,4 @@
+Public Class frmJigsaw
+    Inherits System.Windows.Forms.Form
+
+End Class

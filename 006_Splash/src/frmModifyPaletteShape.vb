@@ -1,0 +1,4 @@
+Public Class frmModifyPaletteShape
+    Inherits System.Windows.Forms.Form
+
+End Class

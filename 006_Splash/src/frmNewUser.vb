@@ -1,0 +1,4 @@
+Public Class frmNewUser
+    Inherits System.Windows.Forms.Form
+
+End Class

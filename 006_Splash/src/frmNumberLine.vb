@@ -1,0 +1,4 @@
+Public Class frmNumberLine
+    Inherits System.Windows.Forms.Form
+
+End Class

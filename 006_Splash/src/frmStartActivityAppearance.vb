@@ -1,0 +1,4 @@
+Public Class frmStartActivityAppearance
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Public Class frmStartFileAppearance
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Public Class frmStartFolderMethod
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,4 @@
+Public Class frmStartPageAppearance
+    Inherits System.Windows.Forms.Form
+
+End Class

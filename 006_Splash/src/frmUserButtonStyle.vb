@@ -1,0 +1,4 @@
+Public Class frmUserButtonStyle
+    Inherits System.Windows.Forms.Form
+
+End Class

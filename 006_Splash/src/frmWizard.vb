@@ -1,0 +1,4 @@
+Public Class frmWizard
+    Inherits System.Windows.Forms.Form
+
+End Class

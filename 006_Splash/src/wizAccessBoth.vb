@@ -1,0 +1,4 @@
+Public Class wizAccessBoth
+    Inherits System.Windows.Forms.UserControl
+
+End Class

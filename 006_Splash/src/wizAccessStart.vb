@@ -1,0 +1,4 @@
+Public Class wizAccessStart
+    Inherits System.Windows.Forms.UserControl
+
+End Class

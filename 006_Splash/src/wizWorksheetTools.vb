@@ -1,0 +1,4 @@
+Public Class wizWorksheetTools
+    Inherits System.Windows.Forms.UserControl
+
+End Class
