@@ -789,7 +789,7 @@ Class AMApplication
             For Each strFile As String In IO.Directory.GetFiles(SharedFolder & IO.Path.DirectorySeparatorChar & "packages", "*.splix")
                 Try
                     Dim objPackage As WorksheetList = WorksheetList.FromIndexFile(strFile)
-                    If objPackage.ResourceType = WorksheetList.PackageType.Resource Then
+                    If objPackage.ResourceType = WorksheetList.ResourceTypes.Worksheet Then
                         'Only load the language which we need
                         If objPackage.Language = Server.Language2 OrElse bolIgnoreLanguage Then ResourcePackages.Add(objPackage.ID, objPackage)
                     End If

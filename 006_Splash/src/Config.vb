@@ -1182,7 +1182,7 @@ Public Class Config
         End Try
 
         ' A preferred age that is licensed wins outright.
-        If ePreferredAge >= 0 AndAlso Licence.HasLicence(ePreferredAge, 0) Then
+        If ePreferredAge >= 0 AndAlso Licence.HasLicence(ePreferredAge, LicenceBlock.FeatureFlags.None) Then
             Misc.AM.NominalProduct = ePreferredAge
             Licence.CurrentApplication = Licences(ePreferredAge)
         Else
@@ -1557,7 +1557,7 @@ Public Class Config
                     ' A custom placeholder value shows a question mark. Any other value must parse
                     ' as an integer.
                     If TextValue = CUSTOMVALUE Then
-                        Return My.Resources.GreyQuestion_32
+                        Return My.Resources.AM.GreyQuestion_32
                     Else
                         Return ParameterSupport.CreateParameterSampleImage(Me.Change, CInt(TextValue))
                     End If
@@ -1639,14 +1639,6 @@ Public Class Config
         End Sub
 
         Public Shared Empty As New Action(Parameters.None, 0)
-
-        ''' <summary>
-        ''' The stored form which New(strConfig) reads back, e.g. "-2=Delete".
-        ''' </summary>
-        Public Overrides Function ToString() As String
-            Return CInt(Change).ToString & "=" & TextValue
-        End Function
-
 #Region " Save and load "
         ''' <summary>
         ''' Must stay in the same order as the reader constructor below.

@@ -54,7 +54,7 @@ Imports System.ComponentModel
 
     Private Sub ConfigCombo_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         If m_bolLocked Then
-            e.Graphics.DrawImage(My.Resources.lock_24, New Rectangle(0, 0, Me.Height, Me.Height))
+            e.Graphics.DrawImage(My.Resources.AM.lock_24, New Rectangle(0, 0, Me.Height, Me.Height))
         End If
     End Sub
 

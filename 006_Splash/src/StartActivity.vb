@@ -6,7 +6,7 @@ Public Class StartActivity
     ' Constructor
     Public Sub New(ByVal idActivity As System.Guid, ByVal objParent As StartPage)
         ' Activity items are drawn from a background image only, with no paper backing.
-        MyBase.New(Representations.BackImageOnly, objParent)
+        MyBase.New(Representations.Button_New, objParent)
         ActivityID = idActivity
     End Sub
 

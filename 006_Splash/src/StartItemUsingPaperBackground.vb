@@ -14,7 +14,7 @@ Public MustInherit Class StartItemUsingPaperBackground
     Protected Sub New(objParent As StartPage)
         ' New items start as Paper_And_Background. The overrides below act only when the
         ' representation is exactly Paper; any other value uses the base layout.
-        MyBase.New(Representations.Paper_And_Background, objParent)
+        MyBase.New(Representations.Paper, objParent)
     End Sub
 
 #Region "File Serialisation (should be implemented by sub-classes)"

@@ -18,7 +18,7 @@ Public Class StartResource
         ListID = objIndex.FromList.ID
         Index = objIndex
         ' "Maths\Fractions.ext" gives the name "Fractions".
-        Name = Path.GetFileNameWithoutExtension(Index.RelativeFilename)
+        Name = IO.Path.GetFileNameWithoutExtension(Index.RelativeFilename)
     End Sub
 
     ' Exposed values

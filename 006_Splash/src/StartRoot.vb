@@ -86,7 +86,7 @@ Public Class StartRoot
         If Licence.HasLicence(LicenceBlock.Products.InfantNumber) Then
           objRoot.Items.Add(New StartUserFile(AM.InternalFolder & IO.Path.DirectorySeparatorChar & "res\100 square grid.splat" _
             , objRoot, Nothing) With {.Representation = StartItem.Representations.Button_New,
-            .Text = Strings.Item("Shape_" & Shapes.HundredGrid.ToString)})
+            .Text = Strings.Item("Shape_" & w.Shapes.HundredGrid.ToString)})
         End If
         objRoot.Items.Add(New StartResourceFolder("", objRoot, False, LicenceBlock.Products.SplashInfant))
       Case LicenceBlock.Products.SplashJunior

@@ -53,7 +53,7 @@ Public Class StartUserFile
         Get
             If m_strCustomText <> "" Then Return m_strCustomText
             ' Without custom text, "C:\Work\Sums.txt" shows as "Sums".
-            Return Path.GetFileNameWithoutExtension([File])
+            Return IO.Path.GetFileNameWithoutExtension([File])
         End Get
         Set(ByVal value As String)
             m_strCustomText = value
@@ -185,9 +185,9 @@ Public Class StartUserFile
         If IsInMenu Then
             ' In-menu files are listed under the parent page's path using the item text, with
             ' invalid path characters replaced by '-'.
-            colMenu.Add(Me.Parent.Path & Path.DirectorySeparatorChar & ReplaceCharacters(Text, Path.GetInvalidPathChars, "-"c))
+            colMenu.Add(Me.Parent.Path & IO.Path.DirectorySeparatorChar & ReplaceCharacters(Text, IO.Path.GetInvalidPathChars, "-"c))
         Else
-            Dim strFilename As String = Path.GetFileName([File])
+            Dim strFilename As String = IO.Path.GetFileName([File])
             ' Entries are keyed by bare file name. "A\x.txt" and "B\x.txt" both give "x.txt",
             ' so only the first is listed.
             If Not colExternal.ContainsKey(strFilename) Then colExternal.Add(strFilename, [File])
@@ -202,7 +202,7 @@ Public Class StartUserFile
         If IsInMenu Then Return ' Is already present in the menu folder structure
 
         ' Is stored externally and has been remapped
-        Dim strNewFile As String = strFolder & Path.DirectorySeparatorChar & Path.GetFileName([File])
+        Dim strNewFile As String = strFolder & IO.Path.DirectorySeparatorChar & IO.Path.GetFileName([File])
         If System.IO.File.Exists(strNewFile) Then
             Me.m_strFile = strNewFile
         Else
@@ -218,7 +218,7 @@ Public Class StartUserFile
         ' Whether or not this file refers to an actual Splash document which should be loaded using Splash rather than an external application
         Get
             ' The extension alone decides this. The file's content is not checked.
-            Return Document.IsSplashExtension(Path.GetExtension([File]))
+            Return Document.IsSplashExtension(IO.Path.GetExtension([File]))
         End Get
     End Property
     Public Shared Function GetFileIcon(ByVal strFile As String) As Bitmap

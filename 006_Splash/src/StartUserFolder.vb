@@ -11,7 +11,7 @@ Public Class StartUserFolder
     ' Constructor
     Public Sub New(ByVal strFolder As String, bolAllFiles As Boolean, ByVal objParent As StartPage)
         ' New folders start in automatic mode with no custom text.
-        MyBase.New(Representations.Border, objParent)
+        MyBase.New(Representations.Folder, objParent)
         m_strText = ""
         Folder = strFolder
         m_bolAuto = True
@@ -89,7 +89,7 @@ Public Class StartUserFolder
 
                 ' Add each file
                 For Each strFile As String In System.IO.Directory.GetFiles(Folder)
-                    If (m_bolAllFiles OrElse Document.IsSplashExtension(Path.GetExtension(strFile))) Then
+                    If (m_bolAllFiles OrElse Document.IsSplashExtension(IO.Path.GetExtension(strFile))) Then
                         Dim objFile As New StartUserFile(strFile, Me)
                         Items.Add(objFile)
                         If Items.Count >= MAXIMUMENTRIES Then Return
@@ -108,7 +108,7 @@ Public Class StartUserFolder
         Get
             If m_strText <> "" Then Return m_strText
             ' This strips anything after a dot, so "C:\Class\Year.5" shows as "Year".
-            Return Path.GetFileNameWithoutExtension(Folder)
+            Return IO.Path.GetFileNameWithoutExtension(Folder)
         End Get
         Set(ByVal value As String)
             m_strText = value

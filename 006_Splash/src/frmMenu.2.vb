@@ -17,7 +17,7 @@ Partial Public Class frmMenu
                 objWizard.ApplyDefaults()
                 ' These settings are written after ApplyDefaults, so they take priority over the
                 ' defaults.
-                objDocument.UserSettings.Write(Config.ShapeEnableKey(Worksheets.Shapes.Selector), False)
+                objDocument.UserSettings.Write(Config.ShapeEnableKey(Shape.Shapes.Selector), False)
                 objDocument.UserSettings.Write(Config.ShowPaletteKey(Parameters.FontSize), False)
                 objDocument.UserSettings.Write("Show_Tools", True)
                 objDocument.ShowWorksheetPrompt = True

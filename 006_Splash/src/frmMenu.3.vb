@@ -116,7 +116,7 @@ Partial Public Class frmMenu
     End Sub
 
     Private Sub btnUserSettingsLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUserSettingsLeft.Click
-        If frmEditConfig.EditConfig(Config.Levels.User, , Config.User(0)) = Windows.Forms.DialogResult.OK Then
+        If frmEditConfig.EditConfig(Config.Levels.User, Nothing, Config.User(0)) = Windows.Forms.DialogResult.OK Then
             Engine.OnSettingsChanged()
             DisplayPage(m_objPage)
         End If
@@ -699,7 +699,7 @@ Partial Public Class frmMenu
         If Me.SelectedUser < 0 Then Exit Sub
 
         AM.SelectUser(m_intSelected)
-        frmEditConfig.EditConfig(Config.Levels.User, , Config.User(0))
+        frmEditConfig.EditConfig(Config.Levels.User, Nothing, Config.User(0))
     End Sub
 
 #Region "Software"

@@ -506,7 +506,7 @@ Partial Public Class frmMenu
         If m_bolNavigateIsRemove = False Then
             ' The current time is recorded before opening the item as if it had been
             ' double-clicked.
-            StartButton.IgnoreFastClickFrom = Now
+            Splash.StartButton.IgnoreFastClickFrom = Now
             StartButton_DoubleClick(Me(m_intSelected), EventArgs.Empty)
         Else
             Try
@@ -537,7 +537,7 @@ Partial Public Class frmMenu
 
     Private Sub btnChooseStartCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChooseStartCancel.Click
         ' Cancelling reverts the start type to the default splash and saves it immediately.
-        Config.SystemConfig.Write("Start_Type", Launch.DefaultSplash)
+        Config.SystemConfig.Write("Start_Type", Config.StartTypes.ChooseUser)
         Misc.AM.SaveSystemConfig()
         MsgBox(Strings.Item("Start_Document_Cancelled", False))
         IsChoosingStartDocument = False

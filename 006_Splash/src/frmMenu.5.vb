@@ -36,7 +36,7 @@ Partial Public Class frmMenu
         Dim lstDocs As New List(Of Document)
         ' Create a list of all of the active files in this page
         Dim bolFiles As Boolean = False
-        For Each item In m_objPage.Items
+        For Each item As StartItem In m_objPage.Items
             Dim doc As Document = item.GetDocument
             If doc Is Nothing Then
                 bolFiles = True

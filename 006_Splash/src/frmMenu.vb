@@ -14,7 +14,7 @@ Partial Public Class frmMenu
 
     Private ReadOnly m_colBackgroundColours As Color() = New Color() {Color.FromArgb(225, 240, 255), Color.FromArgb(225, 255, 225), Color.FromArgb(245, 255, 225), Color.FromArgb(255, 245, 225), Color.FromArgb(255, 225, 225), Color.FromArgb(255, 225, 255), Color.White}
 
-    Private m_objStartItem As StartItem, m_rctEditToggleButton As Rectangle, m_bolToggleEditHover As Boolean = False
+    Private m_objStartItem As StartItem, m_rctEditToggleButton As Rectangle, m_rctEditCloseButton As Rectangle, m_bolToggleEditHover As Boolean = False
     Private m_bolCloseEditHover As Boolean = False, m_bolEditOpen As Boolean = False, m_bolEditHidden As Boolean = False
     Private Const SLIDESTEP As Integer = 64
     Private m_bolHiddenMessageGiven As Boolean = False
@@ -614,7 +614,7 @@ KeepPlacing:
         End If
     End Sub
 
-    Private ReadOnly Property StartButton(ByVal intIndex As Integer) As StartButton
+    Default Private ReadOnly Property StartButton(ByVal intIndex As Integer) As StartButton
         Get
             Return DirectCast(pnlStartButtons.Controls(intIndex), StartButton)
         End Get
