@@ -1,3 +1,4 @@
+Imports FreeShape = Splash.Shape
 <Serializable()> Public MustInherit Class Circular
     Inherits Flat
 

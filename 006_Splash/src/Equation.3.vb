@@ -38,7 +38,7 @@ Partial Public Class Equation
                 Return DefaultNavigateOut(eDirection, intChildIndex, objLocation, False)
             End If
         End Function
-        Public Overrides Sub Draw(ByVal gr As w.Canvas, ByVal objResources As w.DrawResources)
+        Public Overrides Sub Draw(ByVal gr As Canvas, ByVal objResources As w.DrawResources)
             ' Nothing is drawn when no pen is supplied.
             If objResources.MainPen Is Nothing Then Return
 

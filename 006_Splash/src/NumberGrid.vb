@@ -869,7 +869,7 @@ Public Class NumberGrid
             ' 0.1 margin allows for rounding in the stepped coordinates.
             If rctThis.Right < 0.1 OrElse rctThis.Top > -0.1 Then Return VerbResult.Unchanged
             If rctThis.Left > objPage.Size.Width - 0.1 OrElse rctThis.Bottom < -objPage.Size.Height + 0.1 Then Return VerbResult.Unchanged
-            If Misc.AM.User = BasicIO.User.Normal AndAlso Misc.AM.CurrentDocument.ProtectionMode = Document.ProtectionModes.Full AndAlso Not objPage.PointPermitted(New PointF(rctThis.X + rctThis.Width / 2, rctThis.Y + rctThis.Height / 2), 1) Then Return VerbResult.Unchanged
+            If Misc.AM.User = Users.User AndAlso Misc.AM.CurrentDocument.ProtectionMode = Document.ProtectionModes.Full AndAlso Not objPage.PointPermitted(New PointF(rctThis.X + rctThis.Width / 2, rctThis.Y + rctThis.Height / 2), 1) Then Return VerbResult.Unchanged
 
             Dim ngrExisting As NumberGrid = Me.FindExisting(rctThis, objPage)
 
@@ -911,7 +911,7 @@ Public Class NumberGrid
             If rctReturn.Right < 0.1 OrElse rctReturn.Top > -0.1 Then Exit Do
             If rctReturn.Left > objPage.Size.Width - 0.1 Then Exit Do
             If rctReturn.Bottom < -objPage.Size.Height + 0.1 Then Exit Do
-            If Misc.AM.User = BasicIO.User.Normal AndAlso Misc.AM.CurrentDocument.ProtectionMode = Document.ProtectionModes.Full AndAlso Not objPage.PointPermitted(New PointF(rctReturn.X + rctReturn.Width / 2, rctReturn.Y + rctReturn.Height / 2), 1) Then Exit Do
+            If Misc.AM.User = Users.User AndAlso Misc.AM.CurrentDocument.ProtectionMode = Document.ProtectionModes.Full AndAlso Not objPage.PointPermitted(New PointF(rctReturn.X + rctReturn.Width / 2, rctReturn.Y + rctReturn.Height / 2), 1) Then Exit Do
 
             Dim ngrExisting As NumberGrid = Me.FindExisting(rctReturn, objPage)
 
@@ -961,7 +961,7 @@ Public Class NumberGrid
 
         Dim bolProtected As Boolean = False
 
-        If Misc.AM.User = BasicIO.User.Normal AndAlso Misc.AM.CurrentDocument.ProtectionMode = Document.ProtectionModes.Full AndAlso Not objPage.PointPermitted(New PointF(rctNew.X + rctNew.Width / 2, rctNew.Y + rctNew.Height / 2), 1) Then bolProtected = True
+        If Misc.AM.User = Users.User AndAlso Misc.AM.CurrentDocument.ProtectionMode = Document.ProtectionModes.Full AndAlso Not objPage.PointPermitted(New PointF(rctNew.X + rctNew.Width / 2, rctNew.Y + rctNew.Height / 2), 1) Then bolProtected = True
         If bolMoveMouse AndAlso Misc.AM.CurrentConfig.ReadBoolean("NumberGrid_MouseMove", True) AndAlso (bolProtected = False OrElse bolMoveMouseIfProtected) Then Me.Parent.NotifyIndirectChange(Me, IShapeParent.ChangeAffects.MoveMouse, New RectangleF(rctNew.X + rctNew.Width * 0.6, rctNew.Top + rctNew.Height * 0.8, 0, 0))
         If bolProtected Then Return VerbResult.Rejected
 
@@ -1127,7 +1127,7 @@ Public Class NumberGrid
         If objResources.ViewIsFocal AndAlso objResources.IsTypingShape AndAlso objResources.Buffer <> StaticView.InvalidationBuffer.Base Then
 
             objResources.CustomBrush = objResources.Graphics.CreateFill(Color.FromArgb(80, Color.Yellow))
-            If Me.Status = ShapeStatus.OK Then objResources.MainPen = objResources.Graphics.CreateStroke(CurrentHighlightColour, 1.3000001!)
+            If Me.Status = StatusValues.Complete Then objResources.MainPen = objResources.Graphics.CreateStroke(CurrentHighlightColour, 1.3000001!)
 
         End If
 

@@ -1,3 +1,4 @@
+Imports Splash.EditableView
 ''' <summary>
 ''' Stamps copies of a palette shape; m_colCreated lists stamped shapes so Cancel can remove them
 ''' one at a time.

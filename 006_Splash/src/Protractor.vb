@@ -1,3 +1,4 @@
+Imports Splash.EditableView
 ''' <summary>
 ''' Three-point measure: m_ptOrigin is the centre, m_ptEnd fixes the baseline, and m_ptThird gives
 ''' the measured direction.

@@ -1,3 +1,4 @@
+Imports Splash.EditableView
 Imports System.Drawing.Drawing2D
 
 ''' <summary>

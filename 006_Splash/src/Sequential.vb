@@ -219,7 +219,7 @@ Public MustInherit Class Sequential
         DiscardPath()
     End Sub
 
-    Protected Overrides Function TidyVertices(ByVal eMode As Utilities.SnapModes, ByVal objPage As Page, ByVal intLast As Integer) As Boolean
+    Protected Overrides Function TidyVertices(ByVal eMode As SnapModes, ByVal objPage As Page, ByVal intLast As Integer) As Boolean
         Me.DiscardPath()
         Return MyBase.TidyVertices(eMode, objPage, intLast)
     End Function
@@ -237,7 +237,7 @@ Public MustInherit Class Sequential
 
     End Sub
 
-    Public Overrides Function GetSockets() As List(Of Utilities.Socket)
+    Public Overrides Function GetSockets() As List(Of Socket)
         Return Me.DefaultGetSockets(Me.Closed, False)
     End Function
 
@@ -267,7 +267,7 @@ Public MustInherit Class Sequential
 
     End Sub
 
-    Public Overrides Sub CopyFrom(ByVal objOther As Datum, ByVal eDepth As Datum.CopyDepth, ByVal mapID As Utilities.Mapping)
+    Public Overrides Sub CopyFrom(ByVal objOther As Datum, ByVal eDepth As Datum.CopyDepth, ByVal mapID As Mapping)
         MyBase.CopyFrom(objOther, eDepth, mapID)
         ' The copy replaces the vertices, so the cached path is dropped after the base copy.
         Me.DiscardPath()

@@ -91,7 +91,7 @@ Public Class Splatter
                     ' A failed walk, or a boundary made only of the page edge, gives no area to
                     ' fill.
                     If Not bolWalked OrElse objShape Is prctPage Then
-                        If Licence.CurrentLevel >= LicenceLevels.Distributor AndAlso _
+                        If Licence.CurrentLevel >= LicenceBlock.Levels.Distributor AndAlso _
                         MsgBox("Failed to fill area.  If you clicked in a closed area which should have been filled, please click OK to send an automatic error report; cancel will continue without sending anything." & vbCrLf & _
                         "This message is only displayed since you have a distributor level license", MsgBoxStyle.OkCancel) = MsgBoxResult.Ok Then
                             frmErrorReport.ProcessErrorReport("Splatter failed.  Page = " & AM.CurrentPageIndex.ToString & ".  X = " & objPosition.Exact.X.ToString & ".  Y = " & objPosition.Exact.Y.ToString, _

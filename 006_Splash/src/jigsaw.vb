@@ -1,3 +1,4 @@
+Imports ScalableGraphic = Splash.Shape
 Imports System.Drawing.Drawing2D
 
 Public Class Jigsaw

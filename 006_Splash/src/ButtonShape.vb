@@ -1,0 +1,5 @@
+''' <summary>
+''' A shape drawn as a button.
+''' </summary>
+Public Class ButtonShape
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' How the buttons of the palettes look.
+''' </summary>
+Public Class ButtonStyle
+    Inherits Datum
+End Class

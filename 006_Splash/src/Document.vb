@@ -1,0 +1,5 @@
+''' <summary>
+''' A worksheet: its pages, settings, shared images and information.
+''' </summary>
+Public Class Document
+End Class

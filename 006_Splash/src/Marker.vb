@@ -1,0 +1,6 @@
+''' <summary>
+''' A point marked by a small symbol (cross, dot...).
+''' </summary>
+Public Class Marker
+    Inherits Shape
+End Class

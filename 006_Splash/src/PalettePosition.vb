@@ -1,0 +1,5 @@
+''' <summary>
+''' Where a palette is shown.
+''' </summary>
+Public Class PalettePosition
+End Class

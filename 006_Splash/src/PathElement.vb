@@ -1,0 +1,5 @@
+''' <summary>
+''' One element (line, Bézier or figure start) of a GraphicsPath.
+''' </summary>
+Public Class PathElement
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' A control showing a page.
+''' </summary>
+Public Class StaticView
+    Inherits Control
+End Class
