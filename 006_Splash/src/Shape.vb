@@ -10,6 +10,7 @@ Imports System.Drawing.Drawing2D
 ''' </summary>
 Public MustInherit Class Shape
     Inherits Datum
+    Implements IDisposable
 
 #Region " Fields "
     ''' <summary>
@@ -36,10 +37,6 @@ Public MustInherit Class Shape
     Public LabelText As String = ""
 
     Public Const DiagnosticFormat As String = "0.00"
-    ''' <summary>
-    ''' The distance (page units) the pointer must move before a press counts as a drag.
-    ''' </summary>
-    Public Const DirtyDistance As Single = 1.0!
     Public Shared ReadOnly HIGHLIGHTCOLOUR As Color = Color.FromArgb(200, 255, 140, 0)
     Public Shared ReadOnly HIGHLIGHTCOLOUR2 As Color = Color.FromArgb(200, 0, 120, 255)
 #End Region
@@ -49,7 +46,7 @@ Public MustInherit Class Shape
     ''' The kinds of shape (tools). The value is the shape's type byte in files, so values must
     ''' never change and stay at or below FileMarkers.MaximumShape.
     ''' </summary>
-    Public Enum Shapes As Byte
+    Public Enum Shapes As Integer
         Undefined = 0
         Selector = 1
         Line = 2
@@ -952,6 +949,18 @@ Public MustInherit Class Shape
         m_colIntersections.Clear()
     End Sub
 
+    Public Sub RemoveIntersection(ByVal objIntersection As Intersection)
+        m_colIntersections.Remove(objIntersection)
+    End Sub
+
+    ''' <summary>
+    ''' A quick measure of how far apart two points are (the larger of the distances along X and
+    ''' along Y).
+    ''' </summary>
+    Public Shared Function DirtyDistance(ByVal ptA As PointF, ByVal ptB As PointF) As Single
+        Return Math.Max(Math.Abs(ptA.X - ptB.X), Math.Abs(ptA.Y - ptB.Y))
+    End Function
+
     Public Function HasIntersectionWith(ByVal objShape As Shape) As Boolean
         Return m_colIntersections.Any(Function(X) X.OtherShape(Me) Is objShape)
     End Function
@@ -1127,11 +1136,19 @@ Public MustInherit Class Shape
     ''' <summary>
     ''' A new shape of the same kind with the same content (and a new ID).
     ''' </summary>
-    Public Function Clone() As Shape
+    Public Overloads Function Clone() As Shape
         Dim objNew As Shape = DirectCast(Datum.Create(TypeByte), Shape)
         objNew.CopyFrom(Me, CopyDepth.Duplicate, Mapping.Ignore)
         Return objNew
     End Function
+
+    ''' <summary>
+    ''' Releases what the shape holds (images, caret); the shape stays usable for undo.
+    ''' </summary>
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        If HasCaret Then CaretLose()
+        DiscardPath()
+    End Sub
 
     Public Overrides Function IdenticalTo(ByVal objOther As Datum) As Boolean
         If Not MyBase.IdenticalTo(objOther) Then Return False
