@@ -199,7 +199,7 @@ Public Class Document
         End Using
         objDocument.Filename = strFile
         objDocument.Changed = False
-        If bolRemember AndAlso Misc.AM IsNot Nothing Then Misc.AM.RememberRecentFile(strFile)
+        If bolRemember AndAlso Config.User(0) IsNot Nothing Then Config.User(0).RememberFile(strFile)
         Return objDocument
     End Function
 
@@ -217,7 +217,7 @@ Public Class Document
     ''' </summary>
     Public Shared Function FromWorksheetIndex(ByVal objIndex As WorksheetIndex) As Document
         Dim objDocument As Document
-        Using objStream As Stream = objIndex.GetStream
+        Using objStream As Stream = objIndex.GetMemoryStream
             Using reader As New DataReader(objStream, FileMarkers.Document)
                 objDocument = FromReader(reader)
             End Using

@@ -237,7 +237,7 @@ Public Module Geometry
         Return Math.Abs(AngleBetween(sngA, sngB, True))
     End Function
 
-    Private Function SnapAngle(ByVal sngAngle As Single) As Single
+    Private Function RoundToSnapAngle(ByVal sngAngle As Single) As Single
         Return NormaliseAngle(CSng(Math.Round(sngAngle / SNAPANGLE)) * SNAPANGLE)
     End Function
 
@@ -247,7 +247,7 @@ Public Module Geometry
     ''' </summary>
     Public Function AngleSnapPoint(ByVal pt As PointF, ByVal ptBase As PointF, ByVal sngLength As Single) As PointF
         If ApproxEqual(pt, ptBase) Then Return pt
-        Dim sngAngle As Single = SnapAngle(VectorAngle(ptBase, pt))
+        Dim sngAngle As Single = RoundToSnapAngle(VectorAngle(ptBase, pt))
         If sngLength <= 0 Then sngLength = ProjectionScalar(VectorTo(ptBase, pt), ScalarToVector(1, sngAngle))
         Return ptBase + ScalarToVector(sngLength, sngAngle)
     End Function
@@ -259,7 +259,7 @@ Public Module Geometry
     Public Function AngleSnapPointRelative(ByVal pt As PointF, ByVal ptCentre As PointF, ByVal ptReference As PointF) As PointF
         If ApproxEqual(pt, ptCentre) Then Return pt
         Dim sngBase As Single = VectorAngle(ptCentre, ptReference)
-        Dim sngAngle As Single = sngBase + SnapAngle(AngleBetween(sngBase, VectorAngle(ptCentre, pt), False))
+        Dim sngAngle As Single = sngBase + RoundToSnapAngle(AngleBetween(sngBase, VectorAngle(ptCentre, pt), False))
         Return ptCentre + ScalarToVector(DistanceBetween(ptCentre, pt), sngAngle)
     End Function
 

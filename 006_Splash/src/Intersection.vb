@@ -249,7 +249,7 @@ Public Class Intersection
         Return col
     End Function
 
-    Private Shared Sub BezierBezierRecurse(ByVal P() As PointF, ByVal p0 As Single, ByVal p1 As Single, ByVal Q() As PointF, ByVal q0 As Single, ByVal q1 As Single, ByVal intDepth As Integer, ByVal col As List(Of BezierParameterPair))
+    Private Shared Sub BezierBezierRecurse(ByVal P() As PointF, ByVal sngP0 As Single, ByVal sngP1 As Single, ByVal Q() As PointF, ByVal sngQ0 As Single, ByVal sngQ1 As Single, ByVal intDepth As Integer, ByVal col As List(Of BezierParameterPair))
         Dim rctP As RectangleF = Geometry.BoundsOfPoints(P), rctQ As RectangleF = Geometry.BoundsOfPoints(Q)
         rctP.Inflate(FLATNESS, FLATNESS)
         If Not Geometry.Intersects(rctP, rctQ) Then Return
@@ -257,7 +257,7 @@ Public Class Intersection
         If intDepth >= MAXDEPTH OrElse (bolFlatP AndAlso bolFlatQ) Then
             Dim sngT, sngU As Single
             If SegmentIntersection(P(0), P(3), Q(0), Q(3), sngT, sngU) Then
-                Dim sngTp As Single = p0 + (p1 - p0) * sngT, sngTq As Single = q0 + (q1 - q0) * sngU
+                Dim sngTp As Single = sngP0 + (sngP1 - sngP0) * sngT, sngTq As Single = sngQ0 + (sngQ1 - sngQ0) * sngU
                 If Not col.Any(Function(X) Math.Abs(X.Tp - sngTp) < 0.0001 AndAlso Math.Abs(X.Tq - sngTq) < 0.0001) Then col.Add(New BezierParameterPair With {.Tp = sngTp, .Tq = sngTq, .Recursion = intDepth})
             End If
             Return
@@ -273,12 +273,12 @@ Public Class Intersection
         Else
             Q1 = Q : Q2 = Nothing
         End If
-        Dim pm As Single = If(bolFlatP, p1, (p0 + p1) / 2), qm As Single = If(bolFlatQ, q1, (q0 + q1) / 2)
-        BezierBezierRecurse(P1, p0, pm, Q1, q0, qm, intDepth + 1, col)
-        If Q2 IsNot Nothing Then BezierBezierRecurse(P1, p0, pm, Q2, qm, q1, intDepth + 1, col)
+        Dim sngPm As Single = If(bolFlatP, sngP1, (sngP0 + sngP1) / 2), sngQm As Single = If(bolFlatQ, sngQ1, (sngQ0 + sngQ1) / 2)
+        BezierBezierRecurse(P1, sngP0, sngPm, Q1, sngQ0, sngQm, intDepth + 1, col)
+        If Q2 IsNot Nothing Then BezierBezierRecurse(P1, sngP0, sngPm, Q2, sngQm, sngQ1, intDepth + 1, col)
         If P2 IsNot Nothing Then
-            BezierBezierRecurse(P2, pm, p1, Q1, q0, qm, intDepth + 1, col)
-            If Q2 IsNot Nothing Then BezierBezierRecurse(P2, pm, p1, Q2, qm, q1, intDepth + 1, col)
+            BezierBezierRecurse(P2, sngPm, sngP1, Q1, sngQ0, sngQm, intDepth + 1, col)
+            If Q2 IsNot Nothing Then BezierBezierRecurse(P2, sngPm, sngP1, Q2, sngQm, sngQ1, intDepth + 1, col)
         End If
     End Sub
 #End Region

@@ -229,8 +229,8 @@ Public MustInherit Class Lined
     Protected Sub LegacyLoadLineData(ByVal objFile As LegacyReader, ByVal objStructure As LegacyReader.ShapeStructure)
         Vertices = New List(Of PointF)(objStructure.Points)
         m_intDefinedVertices = Vertices.Count
-        LineStyle.Colour = objStructure.LineColour
-        LineStyle.Width = objStructure.LineWidth
+        LineStyle.Colour = objStructure.lopnColor
+        LineStyle.Width = Math.Max(0.1!, objStructure.lopnWidth / 10.0!)
         Status = StatusValues.Complete
         DiscardPath()
     End Sub

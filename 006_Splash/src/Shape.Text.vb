@@ -523,8 +523,8 @@ Partial Public MustInherit Class Shape
     ''' A verb which acts on the document rather than this shape, passed to the editor.
     ''' </summary>
     Protected Function DoGlobalVerb(ByVal eVerb As frmMain.Verbs, ByVal objPosition As EditableView.ClickPosition) As VerbResult
-        If Misc.AM Is Nothing OrElse Misc.AM.Editor Is Nothing Then Return VerbResult.Unexpected
-        Misc.AM.Editor.PerformVerb(eVerb, EditableView.ClickPosition.Sources.Irrelevant)
+        If Misc.AM Is Nothing Then Return VerbResult.Unexpected
+        Misc.AM.PerformAction(New Config.Action(eVerb), EditableView.ClickPosition.Sources.Irrelevant)
         Return VerbResult.Custom
     End Function
 #End Region

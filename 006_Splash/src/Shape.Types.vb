@@ -161,7 +161,7 @@ Partial Public MustInherit Class Shape
         Public Overridable Function CharacterOffsetWithin(ByVal intCharacter As Integer, ByVal objShape As Shape) As Single
             If String.IsNullOrEmpty(Text) OrElse intCharacter <= 0 Then Return 0
             If intCharacter >= Text.Length Then Return Bounds.Width
-            Return Shape.MeasureText(Text.Substring(0, intCharacter), objShape.TextFragmentFont(Me)) .Width
+            Return Splash.Shape.MeasureText(Text.Substring(0, intCharacter), objShape.TextFragmentFont(Me)).Width
         End Function
 
         Public Overridable Function Clone() As Fragment
@@ -387,7 +387,7 @@ Partial Public MustInherit Class Shape
         ''' </summary>
         Public Shared Function LegacyLoad(ByVal objFile As LegacyReader, ByVal objStructure As LegacyReader.ShapeStructure) As FillStyleC
             Dim objStyle As New FillStyleC
-            If objStructure.Filled Then objStyle.Colour = objStructure.FillColour
+            If objStructure.lbStyle <> 1 Then objStyle.Colour = objStructure.lbColor ' brush style 1 is hollow
             Return objStyle
         End Function
 

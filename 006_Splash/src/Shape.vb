@@ -1102,7 +1102,7 @@ Public MustInherit Class Shape
     ''' override this.
     ''' </summary>
     Public Overridable Sub LegacyLoad(ByVal objFile As LegacyReader)
-        Throw New LegacyReader.LegacyException("Shape " & Shape.ToString & " is not supported in old files")
+        Throw New InvalidDataException("Shape " & Shape.ToString & " is not supported in old files")
     End Sub
 
     Public Overrides Sub CopyFrom(ByVal objOther As Datum, ByVal eDepth As CopyDepth, ByVal mapID As Mapping)

@@ -1,6 +1,428 @@
 ''' <summary>
-''' The editor: the document's pages in a view, with the palettes of tools and verbs.
+''' The editor: a document's current page in an EditableView, with a toolbar of the tools (kinds of
+''' shape) and verbs (undo, delete, pages, zoom, save...). Each document keeps its own undo and
+''' redo lists of transactions. AMApplication shows it through Display; the tool and the palettes'
+''' actions arrive through PerformAction.
 ''' </summary>
 Public Class frmMain
     Inherits Form
+
+    ''' <summary>
+    ''' The commands of the editor's buttons and keys. The value is stored in settings (actions), so
+    ''' values must not change. Equation verbs (1300-1399) match the equation fragment types they
+    ''' insert; UserMin to UserMax are reserved for the user's own verbs.
+    ''' </summary>
+    Public Enum Verbs
+        None = 0
+        Choose = 1
+        Complete = 2
+        Cancel = 3
+        Increment = 4
+        Decrement = 5
+        Info = 6
+        Type = 7
+        Delete = 10
+        Undo = 11
+        Redo = 12
+        SelectAll = 13
+        SelectNone = 14
+        NewDocument = 20
+        Open = 21
+        Save = 22
+        SaveAs = 23
+        ExportPDF = 26
+        PageNext = 40
+        PagePrevious = 41
+        PageInsertAfter = 42
+        PageDelete = 44
+        EditPaper = 46
+        ZoomIn = 50
+        ZoomOut = 51
+        Zoom100 = 52
+        ZoomPage = 53
+        NextDocument = 60
+        PreviousDocument = 61
+        AddColumn = 80
+        AddRow = 81
+        RemoveColumn = 82
+        RemoveRow = 83
+        CountUpOne = 84
+        CountDownOne = 85
+        SelectJumpTarget1 = 100
+        UserMin = 200
+        UserMax = 299
+        EquationRoot = 1300
+        EquationBracket = 1301
+        EquationSquareBracket = 1302
+        EquationCurlyBracket = 1303
+        EquationModulus = 1304
+        EquationDivide = 1310
+        EquationIntegral = 1315
+        EquationSum = 1316
+        EquationProduct = 1317
+        EquationOverline = 1320
+        EquationMatrix = 1330
+    End Enum
+
+    Friend WithEvents pnlView As EditableView
+    Private WithEvents tbTools As ToolStrip
+    Private m_objDocument As Document
+    Private ReadOnly m_colUndo As New Dictionary(Of Document, Stack(Of Transaction))
+    Private ReadOnly m_colRedo As New Dictionary(Of Document, Stack(Of Transaction))
+    ''' <summary>
+    ''' The documents shown in sequence (DisplaySequence), if any.
+    ''' </summary>
+    Private m_objSequenceStart As StartPage
+
+    ''' <summary>
+    ''' The tools on the toolbar: the kinds of shape which have a class.
+    ''' </summary>
+    Private Shared ReadOnly g_aTools() As Shape.Shapes = {Shape.Shapes.Selector, Shape.Shapes.Line, Shape.Shapes.Pie, Shape.Shapes.InfiniteLine,
+        Shape.Shapes.Protractor, Shape.Shapes.NumberLine, Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid,
+        Shape.Shapes.Equation, Shape.Shapes.Splatter, Shape.Shapes.Stamp, Shape.Shapes.Crayon, Shape.Shapes.Scissors,
+        Shape.Shapes.TransformRotate, Shape.Shapes.TransformScale}
+    Private Shared ReadOnly g_aToolbarVerbs() As Verbs = {Verbs.Undo, Verbs.Redo, Verbs.Delete, Verbs.PagePrevious, Verbs.PageNext, Verbs.PageInsertAfter,
+        Verbs.ZoomIn, Verbs.ZoomOut, Verbs.ZoomPage, Verbs.Open, Verbs.Save, Verbs.ExportPDF}
+
+    Public Sub New()
+        Text = "Splash"
+        KeyPreview = False
+        Size = New Size(1000, 750)
+        pnlView = New EditableView With {.Dock = DockStyle.Fill}
+        tbTools = New ToolStrip With {.Dock = DockStyle.Top, .ImageScalingSize = New Size(32, 32)}
+        For Each eTool As Shape.Shapes In g_aTools
+            Dim btn As New ToolStripButton(Strings.Item("Shape_" & eTool.ToString, False)) With {.Tag = eTool, .Image = GUIUtilities.ShapeImage(eTool, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eTool.ToString}
+            AddHandler btn.Click, AddressOf ToolButton_Click
+            tbTools.Items.Add(btn)
+        Next
+        tbTools.Items.Add(New ToolStripSeparator)
+        For Each eVerb As Verbs In g_aToolbarVerbs
+            Dim btn As New ToolStripButton(Strings.Item("Verb_" & eVerb.ToString, False)) With {.Tag = eVerb, .Image = GUIUtilities.VariableSizeImage("Verb", "_" & eVerb.ToString, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eVerb.ToString}
+            AddHandler btn.Click, AddressOf VerbButton_Click
+            tbTools.Items.Add(btn)
+        Next
+        Controls.Add(pnlView)
+        Controls.Add(tbTools)
+    End Sub
+
+#Region " Showing documents "
+    ''' <summary>
+    ''' The document being edited.
+    ''' </summary>
+    Public ReadOnly Property Document As Document
+        Get
+            Return m_objDocument
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Shows the application's current document at its current page.
+    ''' </summary>
+    Public Sub Display()
+        m_objSequenceStart = Nothing
+        DisplayDocument(Misc.AM.CurrentDocument, Misc.AM.CurrentPageIndex)
+        Show()
+        Activate()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the first of a sequence of documents (the others follow with NextDocument).
+    ''' </summary>
+    Public Sub DisplaySequence(ByVal objStartPage As StartPage)
+        Display()
+        m_objSequenceStart = objStartPage
+    End Sub
+
+    Public Sub DisplayDocument(ByVal objDocument As Document, Optional ByVal intPage As Integer = 0)
+        pnlView.ConcludeOngoing(True)
+        m_objDocument = objDocument
+        If objDocument Is Nothing Then
+            pnlView.CurrentPage = Nothing
+            Return
+        End If
+        If Not m_colUndo.ContainsKey(objDocument) Then
+            m_colUndo.Add(objDocument, New Stack(Of Transaction))
+            m_colRedo.Add(objDocument, New Stack(Of Transaction))
+        End If
+        intPage = Math.Max(0, Math.Min(intPage, objDocument.Count - 1))
+        objDocument.CurrentPage = intPage
+        pnlView.SnapMode = objDocument.SnapMode
+        pnlView.CurrentPage = objDocument(intPage)
+        UpdateTitle()
+    End Sub
+
+    Private Sub UpdateTitle()
+        If m_objDocument Is Nothing Then Return
+        Text = m_objDocument.DisplayName & " - " & Strings.Item("Page", False) & " " & (m_objDocument.CurrentPage + 1).ToString & "/" & m_objDocument.Count.ToString
+    End Sub
+
+    ''' <summary>
+    ''' Opens a file in the editor (after the current document, if it may be discarded).
+    ''' </summary>
+    Public Sub RequestLoadDocument(ByVal strFile As String)
+        If Not CheckDiscardCurrent(True) Then Return
+        Try
+            Misc.AM.SelectDocument(Document.FromFile(strFile, True))
+            DisplayDocument(Misc.AM.CurrentDocument, Misc.AM.CurrentDocument.CurrentPage)
+        Catch ex As Exception
+            Misc.LogSubError(ex, False, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Whether the current document may be put away: unchanged, saved, or the user agrees to lose
+    ''' the changes (bolAsk; without it a changed document may not be discarded).
+    ''' </summary>
+    Public Function CheckDiscardCurrent(ByVal bolAsk As Boolean) As Boolean
+        pnlView.ConcludeOngoing(True)
+        If m_objDocument Is Nothing OrElse Not m_objDocument.Changed OrElse m_objDocument.IsEmpty Then Return True
+        If Not bolAsk Then Return False
+        Select Case MessageBox.Show(Me, Strings.Item("Document_SaveChanges", False), Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+            Case DialogResult.Yes : Return Save(False)
+            Case DialogResult.No : Return True
+            Case Else : Return False
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The user is leaving the editor (for the menu): whatever is being made is finished.
+    ''' </summary>
+    Public Sub LeavingScreen()
+        pnlView.ConcludeOngoing(True)
+        Shape.CaretDestroy()
+    End Sub
+
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        MyBase.OnFormClosing(e)
+        If e.CloseReason = CloseReason.UserClosing Then
+            e.Cancel = True
+            If Misc.AM IsNot Nothing Then Misc.AM.ShowMenu() Else Hide()
+        End If
+    End Sub
+#End Region
+
+#Region " Undo "
+    ''' <summary>
+    ''' Stores a finished change for undo (the redo list is then cleared).
+    ''' </summary>
+    Public Sub StoreNewTransaction(ByVal objTransaction As Transaction, Optional ByVal bolAutoRefresh As Boolean = False)
+        If objTransaction Is Nothing OrElse objTransaction.Empty OrElse m_objDocument Is Nothing Then Return
+        m_colUndo(m_objDocument).Push(objTransaction)
+        m_colRedo(m_objDocument).Clear()
+        If Not objTransaction.DocumentNotChanged Then m_objDocument.Changed = True
+        If bolAutoRefresh Then pnlView.Invalidate()
+        UpdateTitle()
+    End Sub
+
+    Public ReadOnly Property CanUndo As Boolean
+        Get
+            Return m_objDocument IsNot Nothing AndAlso m_colUndo(m_objDocument).Count > 0
+        End Get
+    End Property
+
+    Public Function Undo() As Boolean
+        pnlView.ConcludeOngoing(True)
+        If Not CanUndo Then Return False
+        Dim objTransaction As Transaction = m_colUndo(m_objDocument).Pop
+        m_objDocument.ApplyUndo(objTransaction, False)
+        m_colRedo(m_objDocument).Push(objTransaction)
+        pnlView.Invalidate()
+        Return True
+    End Function
+
+    Public Function Redo() As Boolean
+        pnlView.ConcludeOngoing(True)
+        If m_objDocument Is Nothing OrElse m_colRedo(m_objDocument).Count = 0 Then Return False
+        Dim objTransaction As Transaction = m_colRedo(m_objDocument).Pop
+        m_objDocument.ApplyUndo(objTransaction, True)
+        m_colUndo(m_objDocument).Push(objTransaction)
+        pnlView.Invalidate()
+        Return True
+    End Function
+
+    Private Sub pnlView_NewTransaction(ByVal objTransaction As Transaction) Handles pnlView.NewTransaction
+        StoreNewTransaction(objTransaction, True)
+    End Sub
+#End Region
+
+#Region " Actions and verbs "
+    ''' <summary>
+    ''' An action from a palette, key or button: choose a tool, perform a verb, type a character,
+    ''' or set a style of the selected shapes.
+    ''' </summary>
+    Public Sub PerformAction(ByVal objAction As Config.Action, Optional ByVal eSource As EditableView.ClickPosition.Sources = EditableView.ClickPosition.Sources.Irrelevant)
+        Select Case objAction.Change
+            Case Parameters.Tool
+                pnlView.ConcludeOngoing(True)
+                pnlView.Tool = CType(CInt(Val(objAction.TextValue)), Shape.Shapes)
+            Case Parameters.Action_Verb
+                Dim eVerb As Verbs
+                If [Enum].TryParse(objAction.TextValue, eVerb) Then PerformVerb(eVerb, eSource)
+            Case Parameters.Action_Character
+                If objAction.TextValue.Length > 0 Then pnlView.KeyPressed(Keys.None, objAction.TextValue(0), True)
+            Case Parameters.Action_Key
+                pnlView.KeyPressed(CType(CInt(Val(objAction.TextValue)), Keys), ChrW(0), True)
+            Case Parameters.Action_Snap
+                pnlView.SnapMode = CType(CInt(Val(objAction.TextValue)), Shape.SnapModes)
+            Case Parameters.FirstStyle To Parameters.LastStyle
+                SetStyle(objAction.Change, CInt(Val(objAction.TextValue)))
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Sets a style parameter on the selected shapes (one undoable change).
+    ''' </summary>
+    Public Sub SetStyle(ByVal eParameter As Parameters, ByVal intValue As Integer)
+        If pnlView.CurrentPage Is Nothing Then Return
+        Dim objTransaction As New Transaction
+        For Each objShape As Shape In pnlView.CurrentPage.SelectedShapes
+            Dim objStyle As StyleBase = objShape.StyleObjectForParameter(eParameter, True)
+            If objStyle Is Nothing Then Continue For
+            objTransaction.Edit(objShape)
+            objStyle = objShape.StyleObjectForParameter(eParameter, True)
+            Dim intOld As Integer = objStyle(eParameter)
+            objStyle.SetParameterValue(intValue, eParameter, StyleBase.Reason.UserChanged)
+            objShape.NotifyStyleChanged(eParameter, intOld, intValue)
+        Next
+        StoreNewTransaction(objTransaction, True)
+    End Sub
+
+    ''' <summary>
+    ''' Performs a verb; False if it does not apply now.
+    ''' </summary>
+    Public Function PerformVerb(ByVal eVerb As Verbs, ByVal eSource As EditableView.ClickPosition.Sources) As Boolean
+        If m_objDocument Is Nothing Then Return False
+        Select Case eVerb
+            Case Verbs.Undo : Return Undo()
+            Case Verbs.Redo : Return Redo()
+            Case Verbs.Delete
+                pnlView.DeleteSelection()
+            Case Verbs.SelectAll
+                pnlView.CurrentPage.SelectOnly(pnlView.CurrentPage.Shapes)
+            Case Verbs.SelectNone
+                pnlView.CurrentPage.ClearSelection()
+            Case Verbs.PageNext, Verbs.PagePrevious
+                Dim intPage As Integer = m_objDocument.CurrentPage + If(eVerb = Verbs.PageNext, 1, -1)
+                If intPage < 0 OrElse intPage >= m_objDocument.Count Then Return False
+                DisplayDocument(m_objDocument, intPage)
+            Case Verbs.PageInsertAfter
+                Dim objTransaction As New Transaction
+                Dim objPage As Page = m_objDocument.AddPage(pnlView.CurrentPage, objTransaction)
+                StoreNewTransaction(objTransaction)
+                DisplayDocument(m_objDocument, m_objDocument.Pages.IndexOf(objPage))
+            Case Verbs.PageDelete
+                If m_objDocument.Count <= 1 Then Return False
+                Dim objTransaction As New Transaction
+                m_objDocument.DeletePage(pnlView.CurrentPage, objTransaction)
+                StoreNewTransaction(objTransaction)
+                DisplayDocument(m_objDocument, m_objDocument.CurrentPage)
+            Case Verbs.ZoomIn
+                pnlView.FitPage = False
+                pnlView.Zoom *= 1.25!
+            Case Verbs.ZoomOut
+                pnlView.FitPage = False
+                pnlView.Zoom /= 1.25!
+            Case Verbs.Zoom100
+                pnlView.FitPage = False
+                pnlView.Zoom = GUIUtilities.SystemDPI / 25.4!
+            Case Verbs.ZoomPage
+                pnlView.FitPage = True
+                pnlView.ZoomToPage()
+            Case Verbs.Save : Return Save(False)
+            Case Verbs.SaveAs : Return Save(True)
+            Case Verbs.Open
+                Dim strFile As String = FileDialog.ShowOpen(FileDialog.Context.Document, Document.LoadFilter, "")
+                If String.IsNullOrEmpty(strFile) Then Return False
+                RequestLoadDocument(strFile)
+            Case Verbs.ExportPDF
+                Dim strFile As String = FileDialog.ShowSave(FileDialog.Context.Document, "PDF (*.pdf)|*.pdf", IO.Path.ChangeExtension(If(m_objDocument.Filename, "document"), ".pdf"))
+                If String.IsNullOrEmpty(strFile) Then Return False
+                PDFSupport.ExportPage(pnlView.CurrentPage, strFile)
+            Case Verbs.NextDocument, Verbs.PreviousDocument
+                If Misc.AM Is Nothing OrElse Misc.AM.Count <= 1 Then Return False
+                Dim intIndex As Integer = Misc.AM.IndexOf(m_objDocument) + If(eVerb = Verbs.NextDocument, 1, -1)
+                If intIndex < 0 OrElse intIndex >= Misc.AM.Count Then Return False
+                Misc.AM.SelectDocument(intIndex)
+                DisplayDocument(Misc.AM.CurrentDocument, Misc.AM.CurrentDocument.CurrentPage)
+            Case Else
+                If pnlView.PerformShapeVerb(eVerb, Nothing) Then Return True
+                Return SelectedShapeVerb(eVerb)
+        End Select
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' A verb for a completed, selected shape (e.g. Increment on a number line).
+    ''' </summary>
+    Private Function SelectedShapeVerb(ByVal eVerb As Verbs) As Boolean
+        If pnlView.CurrentPage Is Nothing OrElse pnlView.CurrentPage.SelectedCount <> 1 Then Return False
+        Dim objShape As Shape = pnlView.CurrentPage.SelectedShapes(0)
+        If Not objShape.AllowVerbWhenComplete(eVerb) Then Return False
+        Dim objTransaction As New Transaction
+        objTransaction.Edit(objShape)
+        Dim objPosition As EditableView.ClickPosition = pnlView.CreatePosition(objShape.Middle, EditableView.ClickPosition.Sources.VerbButton)
+        objPosition.Transaction = objTransaction
+        Dim eResult As Shape.VerbResult = objShape.OtherVerb(objPosition, eVerb)
+        If eResult = Shape.VerbResult.Unexpected OrElse eResult = Shape.VerbResult.Rejected Then
+            objTransaction.Cancel()
+            Return False
+        End If
+        StoreNewTransaction(objTransaction, True)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Saves the document (asking for a file if it has none, or bolAs).
+    ''' </summary>
+    Public Function Save(ByVal bolAs As Boolean) As Boolean
+        pnlView.ConcludeOngoing(True)
+        Dim strFile As String = m_objDocument.Filename
+        If bolAs OrElse String.IsNullOrEmpty(strFile) Then
+            strFile = FileDialog.ShowSave(FileDialog.Context.Document, Document.LoadFilter, m_objDocument.Name & Document.EXTENSION)
+            If String.IsNullOrEmpty(strFile) Then Return False
+        End If
+        Try
+            m_objDocument.SaveToFile(strFile)
+            If Config.User(0) IsNot Nothing Then Config.User(0).RememberFile(strFile)
+        Catch ex As Exception
+            Misc.LogSubError(ex, False, True)
+            Return False
+        End Try
+        UpdateTitle()
+        Return True
+    End Function
+
+    Private Sub ToolButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        PerformAction(New Config.Action(CType(DirectCast(sender, ToolStripItem).Tag, Shape.Shapes)), EditableView.ClickPosition.Sources.VerbButton)
+        pnlView.Focus()
+    End Sub
+
+    Private Sub VerbButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        PerformVerb(CType(DirectCast(sender, ToolStripItem).Tag, Verbs), EditableView.ClickPosition.Sources.VerbButton)
+        pnlView.Focus()
+    End Sub
+
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        Select Case keyData
+            Case Keys.Control Or Keys.Z : Return Undo()
+            Case Keys.Control Or Keys.Y : Return Redo()
+            Case Keys.Control Or Keys.S : Return Save(False)
+        End Select
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
+#End Region
+
+    ''' <summary>
+    ''' The deepest control under the pointer within a form.
+    ''' </summary>
+    Public Shared Function YoungestChildUnderMouse(ByVal ctrParent As Control) As Control
+        Dim ctr As Control = ctrParent
+        Do
+            Dim ptLocal As Point = ctr.PointToClient(Cursor.Position)
+            Dim ctrChild As Control = ctr.GetChildAtPoint(ptLocal, GetChildAtPointSkip.Invisible)
+            If ctrChild Is Nothing Then Return ctr
+            ctr = ctrChild
+        Loop
+    End Function
+
 End Class
