@@ -1,6 +1,6 @@
 ''' <summary>
-''' The version of this software, as a number such as 213 (release 2, revision 13) or 204.1, and as
-''' text in the same form; delta files and packages are named and compared by it.
+''' The version of this software, as a number such as 213.1 (release 2, revision 13, update 1), and
+''' as text in the form "2.13.1". Delta files and packages are compared by it.
 ''' </summary>
 Public Module SoftwareVersion
 
@@ -13,13 +13,20 @@ Public Module SoftwareVersion
     End Property
 
     Public Function VersionStringFromNumber(ByVal sngVersion As Single) As String
-        Return sngVersion.ToString("0.###", Globalization.CultureInfo.InvariantCulture)
+        Dim intWhole As Integer = CInt(Math.Floor(sngVersion))
+        Dim intUpdate As Integer = CInt(Math.Round((sngVersion - intWhole) * 10))
+        Return (intWhole \ 100).ToString & "." & (intWhole Mod 100).ToString("00") & "." & intUpdate.ToString
     End Function
 
     ''' <summary>
-    ''' Throws FormatException for text that is not a number.
+    ''' Reads "2.13.1" as 213.1; a plain number such as "204.1" is read as it stands. Throws
+    ''' FormatException for anything else.
     ''' </summary>
     Public Function VersionNumberFromString(ByVal strVersion As String) As Single
+        Dim astrParts() As String = strVersion.Trim.Split("."c)
+        If astrParts.Length = 3 Then
+            Return CSng(Integer.Parse(astrParts(0)) * 100 + Integer.Parse(astrParts(1)) + Integer.Parse(astrParts(2)) / 10)
+        End If
         Return Single.Parse(strVersion.Trim, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture)
     End Function
 
