@@ -37,6 +37,8 @@ Class AMApplication
             If Not IO.Directory.Exists(SharedFolder) Then
                 Dim objFolder As IO.DirectoryInfo = IO.Directory.CreateDirectory(SharedFolder)
                 'Need to alter the access permissions so all local user accounts are allowed to write here
+                ' Access rules exist only on Windows; elsewhere the folder keeps the system's permissions.
+                If Environment.OSVersion.Platform = PlatformID.Win32NT Then
                 Dim objSecurity As System.Security.AccessControl.DirectorySecurity = IO.Directory.GetAccessControl(SharedFolder)
                 Dim objSecurityID As New System.Security.Principal.SecurityIdentifier(System.Security.Principal.WellKnownSidType.BuiltinUsersSid, Nothing)
                 Dim objAccessRule As New System.Security.AccessControl.FileSystemAccessRule(objSecurityID,
@@ -46,6 +48,7 @@ Class AMApplication
                     System.Security.AccessControl.AccessControlType.Allow)
                 objSecurity.AddAccessRule(objAccessRule)
                 IO.Directory.SetAccessControl(SharedFolder, objSecurity)
+                End If
                 bolNewlyCreated = True
             End If
         Catch ex As Exception
@@ -1095,7 +1098,8 @@ Class AMApplication
         Dim v As String = ""
         Dim d As String = ""
         ' The zero operation is passed as a null verb, so the default action is used. Show command
-        ' 1 opens the window normally.
+        ' 1 opens the window normally. Without shell32 (other systems) xdg-open opens it.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Process.Start("xdg-open", """" & strFolder & """") : Return
         ShellExecute(h, s, strFolder, v, d, 1)
     End Sub
 
@@ -1106,6 +1110,7 @@ Class AMApplication
             Dim s As Integer = 0
             Dim v As String = ""
             Dim d As String = ""
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Process.Start("xdg-open", """" & strURL & """") : Return
             ShellExecute(h, s, strURL, v, d, 0)
         End If
     End Sub
