@@ -614,7 +614,7 @@ KeepPlacing:
         End If
     End Sub
 
-    Default Private ReadOnly Property StartButton(ByVal intIndex As Integer) As StartButton
+    Default Friend ReadOnly Property StartButton(ByVal intIndex As Integer) As StartButton
         Get
             Return DirectCast(pnlStartButtons.Controls(intIndex), StartButton)
         End Get
