@@ -86,13 +86,7 @@ Public Class SelectionPanel
     End Function
 
     Private Function AddItem(strText As String, img As Image) As Label
-        Dim lbl As New Label With {.Text = strText, .AutoSize = False, .TextAlign = ContentAlignment.MiddleLeft, .Cursor = Cursors.Hand, .Padding = New Padding(4, 2, 4, 2)}
-        If img IsNot Nothing Then
-            lbl.Image = img
-            lbl.ImageAlign = ContentAlignment.MiddleLeft
-            lbl.TextAlign = ContentAlignment.MiddleRight
-            lbl.TextImageRelation = TextImageRelation.ImageBeforeText
-        End If
+        Dim lbl As New ItemLabel With {.Text = strText, .AutoSize = False, .TextAlign = ContentAlignment.MiddleLeft, .Cursor = Cursors.Hand, .Padding = New Padding(4, 2, 4, 2), .ItemImage = img}
         AddHandler lbl.Click, AddressOf Item_Click
         AddHandler lbl.VisibleChanged, Sub() PerformLayout()
         AddHandler lbl.FontChanged, Sub() PerformLayout()
@@ -128,7 +122,7 @@ Public Class SelectionPanel
         For Each ctr As Control In Controls
             If Not ctr.Visible Then Continue For
             Dim intHeight As Integer = ctr.GetPreferredSize(New Size(intWidth, 0)).Height
-            If TypeOf ctr Is Label AndAlso CType(ctr, Label).Image IsNot Nothing Then intHeight = Math.Max(intHeight, CType(ctr, Label).Image.Height + ctr.Padding.Vertical)
+            If TypeOf ctr Is ItemLabel AndAlso CType(ctr, ItemLabel).ItemImage IsNot Nothing Then intHeight = Math.Max(intHeight, CType(ctr, ItemLabel).ItemImage.Height + ctr.Padding.Vertical)
             intHeight = Math.Max(intHeight, m_intMinimumItemHeight)
             ctr.SetBounds(Padding.Left, intY, intWidth, intHeight)
             intY += intHeight
@@ -137,5 +131,27 @@ Public Class SelectionPanel
         MyBase.OnLayout(levent)
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' An item: its image, if any, at the left and the text beside it
+    ''' </summary>
+    Private Class ItemLabel
+        Inherits Label
+
+        Public ItemImage As Image
+
+        Protected Overrides Sub OnPaint(e As PaintEventArgs)
+            If ItemImage Is Nothing Then
+                MyBase.OnPaint(e)
+                Exit Sub
+            End If
+            Dim rct As Rectangle = ClientRectangle
+            rct.Inflate(-Padding.Horizontal \ 2, -Padding.Vertical \ 2)
+            e.Graphics.DrawImage(ItemImage, rct.X, rct.Y + (rct.Height - ItemImage.Height) \ 2, ItemImage.Width, ItemImage.Height)
+            rct.X += ItemImage.Width + 6
+            rct.Width -= ItemImage.Width + 6
+            TextRenderer.DrawText(e.Graphics, Text, Font, rct, ForeColor, TextFormatFlags.VerticalCenter Or TextFormatFlags.Left Or TextFormatFlags.WordBreak)
+        End Sub
+    End Class
 
 End Class
