@@ -34,7 +34,8 @@ Public Enum FileMarkers As Byte
     WorksheetList = 245
     WorksheetPackage = 246
     ExportedUser = 247
-    E5_WorksheetFile = 241
+    ' A worksheet file is a document file: the name is the one the package scanner reads it by.
+    E5_WorksheetFile = Document
     ResourcesPackage = 248
     DeltaFile = 249
     Undetermined = 255
