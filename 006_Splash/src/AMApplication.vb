@@ -935,7 +935,9 @@ Class AMApplication
             Userconfigs.RemoveAt(AM.UserIndex)
             If UserIndex >= Usernames.Count Then UserIndex -= 1
 
-            SelectUser(UserIndex)
+            ' SelectUser does nothing for the index already selected, so that is cleared first.
+            Dim intNext As Integer = UserIndex : UserIndex = -1
+            SelectUser(intNext)
         End If
     End Sub
 
