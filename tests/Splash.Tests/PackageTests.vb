@@ -1,0 +1,86 @@
+''' <summary>
+''' Issue 13: the tools of the support menu — licence creation, package creation and resource review.
+''' </summary>
+Public Class PackageTests
+
+    ''' <summary>
+    ''' A worksheet file of a new document, as the program saves one.
+    ''' </summary>
+    Private Shared Function SaveWorksheet(ByVal strFile As String) As Document
+        Dim objDocument As New Document(True)
+        Directory.CreateDirectory(Path.GetDirectoryName(strFile))
+        Using writer As New DataWriter(strFile, FileMarkers.Document, -1, Nothing)
+            writer.Write(objDocument)
+        End Using
+        Return objDocument
+    End Function
+
+    ''' <summary>
+    ''' Without a private key of its own, the support tool makes no licence.
+    ''' </summary>
+    <Fact>
+    Public Sub LicenceCreation_RefusedWithoutPrivateKey()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Dim objLicence As Licence = Licence.CreateNew("School", "D"c)
+        Assert.False(Licence.PrivateKeyAvailable("D"c))
+        Dim ex As InvalidOperationException = Assert.Throws(Of InvalidOperationException)(Function() objLicence.GetText(True))
+        Assert.Contains(objApp.SharedFolder, ex.Message)
+        Assert.Equal("", objLicence.GetText(False))
+    End Sub
+
+    ''' <summary>
+    ''' A folder of worksheets becomes an index and a package; read back, the index lists each
+    ''' worksheet with its place in the folders and age range, and each worksheet reads from the package.
+    ''' </summary>
+    <Fact>
+    Public Sub Package_CreatedAndRead()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Dim strSource As String = Path.Combine(objApp.SharedFolder, "source")
+        Dim objDocument As Document = SaveWorksheet(Path.Combine(strSource, "Shapes", "Triangles.splash"))
+        Dim strIndex As String = Path.Combine(objApp.SharedFolder, "maths.splix")
+
+        Dim objList As New WorksheetList With {.Name = "Maths", .ResourceType = WorksheetList.ResourceTypes.Worksheet}
+        objList.ScanFolder(strSource, strIndex, False, False, "7-11")
+        Assert.True(File.Exists(Path.ChangeExtension(strIndex, ".splpack")))
+
+        Dim objRead As WorksheetList = WorksheetList.FromIndexFile(strIndex)
+        Assert.Equal(objList.ID, objRead.ID)
+        Assert.Equal("Maths", objRead.Name)
+        Assert.True(objRead.Available)
+        Dim objIndex As WorksheetIndex = objRead.Worksheets.Values.Single
+        Assert.Equal(objDocument.ID, objIndex.ID)
+        Assert.Equal(Path.Combine("Shapes", "Triangles.splash"), objIndex.RelativeFilename)
+        Assert.Equal("7-11", objIndex.Info.AgeRange)
+        Using reader As New DataReader(objIndex.GetMemoryStream, FileMarkers.Document)
+            Assert.Equal(objDocument.ID, reader.ReadData(FileMarkers.Document).ID)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Package_RefusesWorksheetsAtTopAndImagesAmongWorksheets()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Dim strSource As String = Path.Combine(objApp.SharedFolder, "top")
+        SaveWorksheet(Path.Combine(strSource, "Loose.splash"))
+        Assert.Throws(Of UserException)(Sub() Call New WorksheetList().ScanFolder(strSource, Path.Combine(objApp.SharedFolder, "a.splix"), False, False))
+        strSource = Path.Combine(objApp.SharedFolder, "images")
+        Directory.CreateDirectory(Path.Combine(strSource, "Pictures"))
+        New Bitmap(2, 2).Save(Path.Combine(strSource, "Pictures", "cat.png"))
+        Assert.Throws(Of UserException)(Sub() Call New WorksheetList().ScanFolder(strSource, Path.Combine(objApp.SharedFolder, "b.splix"), False, False))
+        Assert.Throws(Of InvalidOperationException)(Sub() Call New WorksheetList().ScanFolder(strSource, Path.Combine(objApp.SharedFolder, "c.zip"), False, False))
+    End Sub
+
+    ''' <summary>
+    ''' The review lists each worksheet of a folder, its age taken from an "Age" folder.
+    ''' </summary>
+    <Fact>
+    Public Sub ResourceReview_ListsWorksheets()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Dim strFolder As String = Path.Combine(objApp.SharedFolder, "review")
+        SaveWorksheet(Path.Combine(strFolder, "Age 5-7", "Counting.splash"))
+        Using frm As New frmReviewResources(strFolder)
+            Dim lst As ListView = frm.Controls.Find("lstMain", True).OfType(Of ListView).Single
+            Assert.Equal("Counting", lst.Items.Cast(Of ListViewItem).Single.Text)
+        End Using
+    End Sub
+
+End Class
