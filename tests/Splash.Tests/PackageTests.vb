@@ -64,7 +64,7 @@ Public Class PackageTests
         Assert.Throws(Of UserException)(Sub() Call New WorksheetList().ScanFolder(strSource, Path.Combine(objApp.SharedFolder, "a.splix"), False, False))
         strSource = Path.Combine(objApp.SharedFolder, "images")
         Directory.CreateDirectory(Path.Combine(strSource, "Pictures"))
-        New Bitmap(2, 2).Save(Path.Combine(strSource, "Pictures", "cat.png"))
+        Call New Bitmap(2, 2).Save(Path.Combine(strSource, "Pictures", "cat.png"))
         Assert.Throws(Of UserException)(Sub() Call New WorksheetList().ScanFolder(strSource, Path.Combine(objApp.SharedFolder, "b.splix"), False, False))
         Assert.Throws(Of InvalidOperationException)(Sub() Call New WorksheetList().ScanFolder(strSource, Path.Combine(objApp.SharedFolder, "c.zip"), False, False))
     End Sub
