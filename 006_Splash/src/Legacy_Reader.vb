@@ -91,7 +91,7 @@ Public Class LegacyReader
             Case RecordTypes.LINE, RecordTypes.AXIS, RecordTypes.ARROW, RecordTypes.SQUARE, RecordTypes.RECT, RecordTypes.PARM, RecordTypes.SCALT, _
                  RecordTypes.ISOT, RecordTypes.EQUIT, RecordTypes.REGPOL, RecordTypes.IRRPOL, RecordTypes.COMPASS, RecordTypes.CIRCLE, _
                  RecordTypes.ELLIPSE, RecordTypes.SEMIC, RecordTypes.TEXT, RecordTypes.BITMAP, RecordTypes.PIE, RecordTypes.POINT, RecordTypes.JOINLINE
-                Dim objShape As Splash.w = Splash.w.CreateShape(CType(eType, Splash.w.Shapes))
+                Dim objShape As w = w.CreateShape(CType(eType, w.Shapes))
                 objShape.LegacyLoad(Me)
                 ReadRecord = objShape
 
