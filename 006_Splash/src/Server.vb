@@ -20,7 +20,8 @@ Public Class Server
 
 	Friend Shared ReadOnly Property TechURL As String
 		Get
-			Return "http://www.vendor.example/tech/"
+			' customize.xml or the registry can point the program at another server
+			Return AppCustomization.GetString("TechURL", "http://www.vendor.example/tech/")
 		End Get
 	End Property
 

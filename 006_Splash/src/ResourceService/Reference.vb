@@ -100,6 +100,120 @@ Namespace ResourceService
     End Class
     
     
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=false)>  _
+    Public Class GetAvailablePackagesRequest
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="GetAvailablePackages", [Namespace]:="http://galbedex.com/", Order:=0)>  _
+        Public Body As GetAvailablePackagesRequestBody
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal Body As GetAvailablePackagesRequestBody)
+            MyBase.New
+            Me.Body = Body
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=false)>  _
+    Public Class GetAvailablePackagesResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="GetAvailablePackagesResponse", [Namespace]:="http://galbedex.com/", Order:=0)>  _
+        Public Body As GetAvailablePackagesResponseBody
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal Body As GetAvailablePackagesResponseBody)
+            MyBase.New
+            Me.Body = Body
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.Runtime.Serialization.DataContractAttribute(Name:="GetAvailablePackagesResponseBody", [Namespace]:="http://vendor.example/")>  _
+    Public Class GetAvailablePackagesResponseBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=0)>  _
+        Public GetAvailablePackagesResult As String
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal GetAvailablePackagesResult As String)
+            MyBase.New
+            Me.GetAvailablePackagesResult = GetAvailablePackagesResult
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=false)>  _
+    Public Class GetPackageChunkRequest
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="GetPackageChunk", [Namespace]:="http://galbedex.com/", Order:=0)>  _
+        Public Body As GetPackageChunkRequestBody
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal Body As GetPackageChunkRequestBody)
+            MyBase.New
+            Me.Body = Body
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.ServiceModel.MessageContractAttribute(IsWrapped:=false)>  _
+    Public Class GetPackageChunkResponse
+        
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="GetPackageChunkResponse", [Namespace]:="http://galbedex.com/", Order:=0)>  _
+        Public Body As GetPackageChunkResponseBody
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal Body As GetPackageChunkResponseBody)
+            MyBase.New
+            Me.Body = Body
+        End Sub
+    End Class
+    
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
+     System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced),  _
+     System.Runtime.Serialization.DataContractAttribute(Name:="GetPackageChunkResponseBody", [Namespace]:="http://vendor.example/")>  _
+    Public Class GetPackageChunkResponseBody
+        
+        <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=false, Order:=0)>  _
+        Public GetPackageChunkResult As Byte()
+        
+        Public Sub New()
+            MyBase.New
+        End Sub
+        
+        Public Sub New(ByVal GetPackageChunkResult As Byte())
+            MyBase.New
+            Me.GetPackageChunkResult = GetPackageChunkResult
+        End Sub
+    End Class
+    
     ''' <summary>
     ''' WCF client proxy for ResourcesSoap. It re-implements IDisposable so that a Using block calls
     ''' the Dispose below rather than the one ClientBase provides.

@@ -7,8 +7,6 @@ Imports System.ServiceModel
 
 Namespace SplashServices
 
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3752.0")> _
-    Public Delegate Sub DeleteInvoiceCompletedEventHandler(ByVal sender As Object, ByVal e As DeleteInvoiceCompletedEventArgs)
 
     ''' <summary>
     ''' ConfigurationName is the key the endpoint entry in the application configuration must use.
@@ -36,10 +34,6 @@ Namespace SplashServices
         Function Initialise(ByVal request As InitialiseRequest) As InitialiseResponse
     End Interface
 
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3752.0")> _
-    Public Delegate Sub MarkPaidCompletedEventHandler(ByVal sender As Object, ByVal e As MarkPaidCompletedEventArgs)
 
-    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3752.0")> _
-    Public Delegate Sub SendLicenceCompletedEventHandler(ByVal sender As Object, ByVal e As SendLicenceCompletedEventArgs)
     
 End Namespace
