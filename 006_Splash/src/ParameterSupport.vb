@@ -1,101 +1,105 @@
-Imports System.Drawing.Drawing2D
-
 ''' <summary>
-''' Describing and drawing style parameters and keys for palettes, buttons and prompts.
+''' Names and sample images for the parameters that actions and palette buttons set (colours,
+''' widths, characters ...), and for the keys that actions are assigned to.
 ''' </summary>
 Public Module ParameterSupport
 
     ''' <summary>
-    ''' The line widths offered (hundredths of a millimetre).
+    ''' The line widths offered, in hundredths (as LineWidth values are held), thinnest first.
     ''' </summary>
-    Public ReadOnly StandardLineWidths() As Integer = {25, 50, 100, 150, 200, 300}
+    Public ReadOnly StandardLineWidths() As Integer = {100, 200, 400, 800, 1600}
 
+#Region " Keys "
     ''' <summary>
-    ''' A key as shown to the user, e.g. "Ctrl+Z".
+    ''' The key with its modifiers, e.g. "Ctrl+F5".
     ''' </summary>
     Public Function KeyDescription(ByVal eKey As Keys) As String
-        Return New KeysConverter().ConvertToString(eKey)
+        Dim strText As String = KeyShortDescription(eKey And Keys.KeyCode)
+        If (eKey And Keys.Alt) = Keys.Alt Then strText = "Alt+" & strText
+        If (eKey And Keys.Shift) = Keys.Shift Then strText = "Shift+" & strText
+        If (eKey And Keys.Control) = Keys.Control Then strText = "Ctrl+" & strText
+        Return strText
     End Function
 
     ''' <summary>
-    ''' A key in as few characters as possible (shown on jump targets).
+    ''' The key alone, as short as it can be shown on a button: digits and letters as themselves.
     ''' </summary>
     Public Function KeyShortDescription(ByVal eKey As Keys) As String
-        Dim eCode As Keys = eKey And Keys.KeyCode
-        Select Case eCode
-            Case Keys.D0 To Keys.D9 : Return ChrW(AscW("0"c) + eCode - Keys.D0).ToString
-            Case Keys.NumPad0 To Keys.NumPad9 : Return ChrW(AscW("0"c) + eCode - Keys.NumPad0).ToString
-            Case Keys.A To Keys.Z : Return ChrW(eCode).ToString
-            Case Else : Return KeyDescription(eKey)
+        eKey = eKey And Keys.KeyCode
+        Select Case eKey
+            Case Keys.D0 To Keys.D9 : Return ChrW(AscW("0"c) + (eKey - Keys.D0))
+            Case Keys.NumPad0 To Keys.NumPad9 : Return ChrW(AscW("0"c) + (eKey - Keys.NumPad0))
+            Case Keys.A To Keys.Z : Return ChrW(eKey)
+            Case Keys.Add : Return "+"
+            Case Keys.Subtract : Return "-"
+            Case Keys.Multiply : Return "*"
+            Case Keys.Divide : Return "/"
+            Case Keys.Decimal : Return "."
+            Case Keys.Space : Return Strings.Item("Key_Space", False)
+            Case Keys.Return : Return Strings.Item("Key_Enter", False)
+            Case Else : Return eKey.ToString
         End Select
     End Function
+#End Region
 
-    ''' <summary>
-    ''' The name of a parameter (a Strings key, translated).
-    ''' </summary>
+#Region " Parameters "
     Public Function GetParameterTypeName(ByVal eParameter As Parameters) As String
         Return Strings.Item("Parameter_" & eParameter.ToString, False)
     End Function
 
+    Private Function IsColour(ByVal eParameter As Parameters) As Boolean
+        Return eParameter = Parameters.FillColour OrElse eParameter = Parameters.LineColour OrElse eParameter = Parameters.TextColour OrElse eParameter = Parameters.TextLineColour
+    End Function
+
     ''' <summary>
-    ''' A parameter's value as text: colours as RGB, widths and sizes as numbers, enumerations by
-    ''' name.
+    ''' A value as text: colours by name or as hexadecimal, widths in units, others as the number.
     ''' </summary>
     Public Function GetParameterValueName(ByVal eParameter As Parameters, ByVal intValue As Integer) As String
-        Select Case eParameter
-            Case Parameters.FillColour, Parameters.LineColour, Parameters.TextColour
-                Dim col As Color = Color.FromArgb(intValue)
-                If col.A = 0 Then Return Strings.Item("Colour_Transparent", False)
-                Return col.R.ToString & "," & col.G.ToString & "," & col.B.ToString
-            Case Parameters.LineWidth, Parameters.FontSize
-                Return (intValue / 100.0).ToString("0.##")
-            Case Parameters.LinePattern : Return CType(intValue, DashStyle).ToString
-            Case Parameters.FillPattern : Return CType(intValue, Shape.FillStyleC.Patterns).ToString
-            Case Parameters.MarkerType : Return CType(CByte(intValue And 255), Shape.MarkerStyleC.Types).ToString
-            Case Parameters.TextAlignment, Parameters.TextVerticalAlignment : Return CType(intValue, StringAlignment).ToString
-            Case Parameters.FontStyle : Return CType(intValue, FontStyle).ToString
-            Case Parameters.ArrowheadEndType, Parameters.ArrowheadStartType : Return CType(intValue, ArrowheadC.Styles).ToString
-            Case Parameters.Tool : Return CType(intValue, Shape.Shapes).ToString
-        End Select
+        If IsColour(eParameter) Then
+            Dim col As Color = Color.FromArgb(intValue)
+            If col.A = 0 Then Return Strings.Item("Colour_Transparent", False)
+            Dim objKnown As KnownColor = [Enum].GetValues(GetType(KnownColor)).Cast(Of KnownColor).FirstOrDefault(Function(X) Not Color.FromKnownColor(X).IsSystemColor AndAlso Color.FromKnownColor(X).ToArgb = intValue)
+            If objKnown <> 0 Then Return Color.FromKnownColor(objKnown).Name
+            Return "#" & (intValue And &HFFFFFF).ToString("X6")
+        End If
+        If eParameter = Parameters.LineWidth Then Return (intValue / 100).ToString("0.##")
         Return intValue.ToString
     End Function
 
     ''' <summary>
-    ''' A 32 pixel image showing a parameter value (a colour swatch, a line of the width, a
-    ''' character...).
+    ''' A square image showing the value: a swatch of a colour, a line of a width, or the character
+    ''' (for the character, symbol and glyph actions, whose value is the character code).
     ''' </summary>
-    Public Function CreateParameterSampleImage(ByVal eParameter As Parameters, ByVal intValue As Integer) As Image
-        Const SIZE As Integer = 32
-        Dim bmp As New Bitmap(SIZE, SIZE)
+    Public Function CreateParameterSampleImage(ByVal eParameter As Parameters, ByVal intValue As Integer, Optional ByVal intSize As Integer = 32) As Bitmap
+        Dim bmp As New Bitmap(intSize, intSize, Imaging.PixelFormat.Format32bppArgb)
         Using gr As Graphics = Graphics.FromImage(bmp)
-            gr.SmoothingMode = SmoothingMode.AntiAlias
-            Dim rct As New Rectangle(4, 4, SIZE - 8, SIZE - 8)
-            Select Case eParameter
-                Case Parameters.FillColour, Parameters.LineColour, Parameters.TextColour
-                    Using br As New SolidBrush(Color.FromArgb(intValue))
-                        gr.FillRectangle(br, rct)
-                    End Using
-                    gr.DrawRectangle(Pens.Gray, rct)
-                Case Parameters.LineWidth
-                    Using pn As New Pen(Color.Black, Math.Max(1, intValue / 100.0! * 3.78!))
-                        gr.DrawLine(pn, 4, SIZE \ 2, SIZE - 4, SIZE \ 2)
-                    End Using
-                Case Parameters.LinePattern
-                    Using pn As New Pen(Color.Black, 2) With {.DashStyle = CType(intValue, DashStyle)}
-                        gr.DrawLine(pn, 4, SIZE \ 2, SIZE - 4, SIZE \ 2)
-                    End Using
-                Case Parameters.Action_Character, Parameters.Action_Glyph, Parameters.Action_Symbol, Parameters.Action_TimesItalic
-                    Dim strFont As String = If(eParameter = Parameters.Action_Symbol, "Symbol", If(eParameter = Parameters.Action_TimesItalic, "Times New Roman", "Arial"))
-                    Using fnt As New Font(strFont, 16, If(eParameter = Parameters.Action_TimesItalic, FontStyle.Italic, FontStyle.Regular), GraphicsUnit.Pixel)
-                        gr.DrawString(ChrW(intValue).ToString, fnt, Brushes.Black, New RectangleF(0, 0, SIZE, SIZE), GUIUtilities.StringFormatCentreCentre)
-                    End Using
-                Case Else
-                    Using fnt As New Font(FontFamily.GenericSansSerif, 10, FontStyle.Regular, GraphicsUnit.Pixel)
-                        gr.DrawString(GetParameterValueName(eParameter, intValue), fnt, Brushes.Black, New RectangleF(0, 0, SIZE, SIZE), GUIUtilities.StringFormatCentreCentre)
-                    End Using
-            End Select
+            gr.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+            Dim rct As New Rectangle(2, 2, intSize - 5, intSize - 5)
+            If IsColour(eParameter) Then
+                Using br As New SolidBrush(Color.FromArgb(intValue))
+                    gr.FillRectangle(br, rct)
+                End Using
+                gr.DrawRectangle(Pens.Gray, rct)
+            ElseIf eParameter = Parameters.LineWidth Then
+                Using objPen As New Pen(Color.Black, Math.Max(1, Math.Min(intSize \ 2, intValue \ 100)))
+                    gr.DrawLine(objPen, 2, intSize \ 2, intSize - 3, intSize \ 2)
+                End Using
+            Else
+                Dim strText As String
+                Select Case eParameter
+                    Case Parameters.Action_Character, Parameters.Action_Symbol, Parameters.Action_Glyph, Parameters.Action_TimesItalic
+                        strText = ChrW(intValue)
+                    Case Else
+                        strText = GetParameterValueName(eParameter, intValue)
+                End Select
+                Dim eStyle As FontStyle = If(eParameter = Parameters.Action_TimesItalic, FontStyle.Italic, FontStyle.Regular)
+                Using fnt As New Font(If(eParameter = Parameters.Action_TimesItalic, "Times New Roman", SystemFonts.DefaultFont.FontFamily.Name), intSize * 0.45F, eStyle, GraphicsUnit.Pixel)
+                    gr.DrawString(strText, fnt, Brushes.Black, New RectangleF(0, 0, intSize, intSize), GUIUtilities.StringFormatCentreCentre)
+                End Using
+            End If
         End Using
         Return bmp
     End Function
+#End Region
 
 End Module
