@@ -90,6 +90,34 @@ Public MustInherit Class Canvas
     Public MustOverride Sub DrawImage(ByVal strResourceName As String, ByVal intPreferredSize As Integer, ByVal aDestinationPoints() As PointF, ByVal rctSource As RectangleF, Optional ByVal objAttributes As ImageAttributes = Nothing)
 #End Region
 
+    ''' <summary>
+    ''' A rectangle given by its corner and size.
+    ''' </summary>
+    Public Sub Rectangle(ByVal X As Single, ByVal Y As Single, ByVal sngWidth As Single, ByVal sngHeight As Single, ByVal objStroke As Stroke, ByVal objFill As Fill)
+        Rectangle(New RectangleF(X, Y, sngWidth, sngHeight), objStroke, objFill)
+    End Sub
+
+    ''' <summary>
+    ''' A shared image: a resource by name (lightweight images) or the image itself.
+    ''' </summary>
+    Public Sub DrawImage(ByVal objImage As SharedImage, ByVal intPreferredSize As Integer, ByVal rctDestination As RectangleF, ByVal objAttributes As ImageAttributes)
+        If objImage Is Nothing Then Return
+        If objImage.IsLightweight Then
+            DrawImage(objImage.ResourceName, intPreferredSize, rctDestination, objAttributes)
+        Else
+            DrawImage(objImage.MemoryImage, rctDestination, objAttributes)
+        End If
+    End Sub
+
+    Public Sub DrawImage(ByVal objImage As SharedImage, ByVal intPreferredSize As Integer, ByVal rctDestination As RectangleF, ByVal rctSource As Rectangle, ByVal objAttributes As ImageAttributes)
+        If objImage Is Nothing Then Return
+        If objImage.IsLightweight Then
+            DrawImage(objImage.ResourceName, intPreferredSize, rctDestination, Geometry.ToRectangleF(rctSource), objAttributes)
+        Else
+            DrawImage(objImage.MemoryImage, rctDestination, Geometry.ToRectangleF(rctSource), objAttributes)
+        End If
+    End Sub
+
     Public Overridable Sub Dispose() Implements IDisposable.Dispose
     End Sub
 

@@ -446,6 +446,7 @@ Public Class Document
 
     Public Function AddSharedBitmapFromMemoryImage(ByVal objImage As MemoryImage, ByVal objTransaction As Transaction) As SharedImage
         Dim objShared As New SharedImage(objImage, 0)
+        objShared.AddUse()
         If objTransaction IsNot Nothing Then objTransaction.Edit(Me)
         m_colSharedImages.Add(objShared)
         Return objShared

@@ -542,7 +542,7 @@ Partial Public Class Equation
                 Dim rctDraw As RectangleF = RectangleF.Union(rctCode, rctDescription)
                 rctDraw.X = Geometry.Centre(rctDraw).X - (rctDraw.Height / 2)
                 rctDraw.Width = rctDraw.Height
-                gr.DrawImage(strImage, 24, rctDraw, Nothing)
+                gr.DrawImage(strImage, 24, rctDraw)
               Else
                 Dim objCode As Code = g_colDisplayedCodes(I1 + g_intCodeFirstVisible)
                 gr.DrawString(objCode.Hash, fntCodes, gr.BlackBrush, rctCode, GUIUtilities.StringFormatCentreLeftNoWrap)

@@ -3,8 +3,7 @@ Imports System.Drawing.Drawing2D
 
 ''' <summary>
 ''' Plane geometry on page coordinates (millimetres, Y downwards). Angles are in radians, measured
-''' from the positive X axis towards the positive Y axis (clockwise on the screen, as GDI+ measures
-''' them), and normalised to 0 ... 2 PI.
+''' clockwise on the screen from straight up (0 is up, PI/2 is +X), and normalised to 0 ... 2 PI.
 ''' </summary>
 Public Module Geometry
 
@@ -72,7 +71,7 @@ Public Module Geometry
     ''' The angle in degrees as GDI+ (AddArc, DrawArc) takes it.
     ''' </summary>
     Public Function DotNetAngle(ByVal sngAngle As Single) As Single
-        Return Degrees(sngAngle)
+        Return Degrees(sngAngle) - 90
     End Function
 
     ''' <summary>
@@ -117,12 +116,12 @@ Public Module Geometry
     End Function
 
     Public Function ScalarToVector(ByVal sngLength As Single, ByVal sngAngle As Single) As SizeF
-        Return New SizeF(CSng(sngLength * Math.Cos(sngAngle)), CSng(sngLength * Math.Sin(sngAngle)))
+        Return New SizeF(CSng(sngLength * Math.Sin(sngAngle)), CSng(-sngLength * Math.Cos(sngAngle)))
     End Function
 
     Public Function VectorAngle(ByVal sz As SizeF) As Single
         If sz.Width = 0 AndAlso sz.Height = 0 Then Return 0
-        Return NormaliseAngle(CSng(Math.Atan2(sz.Height, sz.Width)))
+        Return NormaliseAngle(CSng(Math.Atan2(sz.Width, -sz.Height)))
     End Function
 
     Public Function VectorAngle(ByVal ptFrom As PointF, ByVal ptTo As PointF) As Single
@@ -153,6 +152,19 @@ Public Module Geometry
 
     Public Function Flip(ByVal sz As Size) As Size
         Return New Size(sz.Height, sz.Width)
+    End Function
+
+    ' Being in a module, Max hides Math.Max for unqualified calls, so the numeric forms are here too.
+    Public Function Max(ByVal sngA As Single, ByVal sngB As Single) As Single
+        Return Math.Max(sngA, sngB)
+    End Function
+
+    Public Function Max(ByVal dblA As Double, ByVal dblB As Double) As Double
+        Return Math.Max(dblA, dblB)
+    End Function
+
+    Public Function Max(ByVal intA As Integer, ByVal intB As Integer) As Integer
+        Return Math.Max(intA, intB)
     End Function
 
     Public Function Max(ByVal szA As SizeF, ByVal szB As SizeF) As SizeF
@@ -323,6 +335,13 @@ Public Module Geometry
             Extend(rct, rctItem)
         Next
         Return rct
+    End Function
+
+    ''' <summary>
+    ''' Whether rctInner lies within rct, allowing the tolerance at the edges.
+    ''' </summary>
+    <Extension()> Public Function ContainsApprox(ByVal rct As RectangleF, ByVal rctInner As RectangleF) As Boolean
+        Return rctInner.Left >= rct.Left - TOLERANCE AndAlso rctInner.Right <= rct.Right + TOLERANCE AndAlso rctInner.Top >= rct.Top - TOLERANCE AndAlso rctInner.Bottom <= rct.Bottom + TOLERANCE
     End Function
 
     Public Function Intersects(ByVal rctA As RectangleF, ByVal rctB As RectangleF) As Boolean

@@ -22,6 +22,10 @@ Public Class IsometricPaper
     Private Shared ReadOnly Slope As Single = Math.Tan(Math.PI / 6)
     Private m_bolHorizontal As Boolean
 
+    Private Sub New()
+        Me.New(Papers.Isometric)
+    End Sub
+
     Public Sub New(ByVal eType As Papers)
 
         MyBase.New(eType)

@@ -115,11 +115,9 @@ Public MustInherit Class Lined
     End Sub
 
     ''' <summary>
-    ''' The outline as it stands while being made (for drawing the rubber band).
+    ''' Shapes are drawn as outlines only (a display setting).
     ''' </summary>
-    Public Function WireFrame() As PointF()
-        Return Vertices.ToArray
-    End Function
+    Public Shared WireFrame As Boolean = False
 
     Protected Sub DrawArrowheads(ByVal objResources As DrawResources)
         If objResources.MainPen Is Nothing OrElse Vertices.Count < 2 Then Return

@@ -113,6 +113,29 @@ Public Class NetCanvas
         m_bolDisposeGraphics = bolDisposeGraphics
     End Sub
 
+    Private Shared g_objMeasurement As NetCanvas
+
+    ''' <summary>
+    ''' A canvas for measuring text in page units (millimetres) when no drawing is under way.
+    ''' </summary>
+    Public Shared ReadOnly Property MeasurementInstance As NetCanvas
+        Get
+            If g_objMeasurement Is Nothing Then
+                Dim gr As Graphics = Graphics.FromImage(New Bitmap(1, 1))
+                gr.PageUnit = GraphicsUnit.Millimeter
+                g_objMeasurement = New NetCanvas(gr, False)
+            End If
+            Return g_objMeasurement
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A stroke which paints with a GDI+ brush (e.g. a gradient).
+    ''' </summary>
+    Public Overloads Function CreateStroke(ByVal br As Brush, ByVal sngWidth As Single) As Stroke
+        Return New NetStroke(New Pen(br, sngWidth))
+    End Function
+
     Public ReadOnly Property Underlying As Graphics
         Get
             Return m_gr

@@ -1054,7 +1054,7 @@ Public Class NumberArcLine
     Shadows Sub NotifyIndirectChange(objShape As Shape, eAffected As IShapeParent.ChangeAffects, rctArea As RectangleF) Implements IShapeParent.NotifyIndirectChange
         Parent.NotifyIndirectChange(objShape, eAffected, rctArea)
     End Sub
-    Function AllowClick(ptTarget As PointF) As Boolean Implements IShapeParent.AllowClick
+    Function AllowClick(ptTarget As PointF) As Boolean Implements IShapeContainer.AllowClick
         Return True
     End Function
     Public ReadOnly Property Contents() As List(Of Shape) Implements IShapeContainer.Contents

@@ -136,11 +136,11 @@ Public Class NumberLine
 		End If
 	End Function
 	Public Overrides Function DoubleClickText() As String
-		If AM.User <> UserMode.Teacher Then Return ""
+		If AM.User <> Users.Teacher Then Return ""
 		Return Strings.Item("NumberLine_Properties", False)
 	End Function
 	Public Overrides Sub DoDoubleClick(ByVal objView As EditableView, ByVal eSource As EditableView.ClickPosition.Sources)
-		If AM.User = UserMode.Teacher Then
+		If AM.User = Users.Teacher Then
 			Reset()
 			Parent.NotifyIndirectChange(Me, IShapeParent.ChangeAffects.RepaintNeeded)
 			' Store current transaction
@@ -423,7 +423,7 @@ Public Class NumberLine
 				End If
 				' Show marker for start position
 				If ShowStart AndAlso i = m_intStored AndAlso Not objResources.Highlight AndAlso objResources.EdgeAlpha = 255 AndAlso m_sngTextHeight > 0 Then
-					gr.DrawImage("NumberLineStart_64", 64, StartMarkerBounds(), Nothing)
+					gr.DrawImage("NumberLineStart_64", 64, StartMarkerBounds())
 				End If
 			Next
 		End If

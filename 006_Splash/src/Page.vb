@@ -243,10 +243,10 @@ Public Class Page
     End Function
 
     Public Sub SelectOnly(ByVal objShape As Shape)
-        SelectOnly(If(objShape Is Nothing, New Shape() {}, {objShape}))
+        SelectOnly(If(objShape Is Nothing, New List(Of Shape), New List(Of Shape) From {objShape}))
     End Sub
 
-    Public Sub SelectOnly(ByVal colShapes As IEnumerable(Of Shape))
+    Public Sub SelectOnly(ByVal colShapes As List(Of Shape))
         Dim colOld As New List(Of Shape)(m_colSelected)
         m_colSelected.Clear()
         For Each objShape As Shape In colShapes
@@ -270,7 +270,7 @@ Public Class Page
     End Sub
 
     Public Sub ClearSelection()
-        SelectOnly(New Shape() {})
+        SelectOnly(New List(Of Shape))
     End Sub
 
     Private Sub NotifySelection(ByVal colOld As List(Of Shape))
@@ -394,6 +394,15 @@ Public Class Page
             End Try
         Next
     End Sub
+
+    ''' <summary>
+    ''' A preview of the page, FILEDOCUMENTTHUMBNAILSIZE pixels on its longer side.
+    ''' </summary>
+    Public ReadOnly Property Thumbnail As Image
+        Get
+            Return GenerateThumbnail(FILEDOCUMENTTHUMBNAILSIZE, 96)
+        End Get
+    End Property
 
     ''' <summary>
     ''' The whole page drawn to a bitmap (intSize: the longer side in pixels).

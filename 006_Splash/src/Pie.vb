@@ -75,7 +75,7 @@ Public Class Pie
 
   Protected Overrides Sub PrepareDraw(ByVal objResources As Shape.DrawResources)
     MyBase.PrepareDraw(objResources)
-    Utilities.DefaultPrepareFillDraw(FillStyle, objResources, Me(True))
+    DefaultPrepareFillDraw(FillStyle, objResources, Me(True))
   End Sub
 
   ''' <summary>

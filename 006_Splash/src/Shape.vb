@@ -34,7 +34,16 @@ Public MustInherit Class Shape
     Public LineStyle As New LineStyleC
     Public FillStyle As New FillStyleC
     Public TextStyle As New TextStyleC
-    Public LabelText As String = ""
+    Protected m_strLabel As String = ""
+
+    Public Property LabelText As String
+        Get
+            Return m_strLabel
+        End Get
+        Set(ByVal value As String)
+            m_strLabel = value
+        End Set
+    End Property
 
     Public Const DiagnosticFormat As String = "0.00"
     Public Shared ReadOnly HIGHLIGHTCOLOUR As Color = Color.FromArgb(200, 255, 140, 0)
@@ -492,9 +501,15 @@ Public MustInherit Class Shape
         If m_rctBounds.IsEmpty Then RefreshBounds()
     End Sub
 
-    Protected Sub RefreshBoundsFromBounds()
-        Parent?.NotifyIndirectChange(Me, IShapeParent.ChangeAffects.Bounds Or IShapeParent.ChangeAffects.RepaintNeeded)
-    End Sub
+    ''' <summary>
+    ''' Works out the bounds again through CalculateBounds (for overrides of RefreshBounds which
+    ''' then add to them), telling the parent.
+    ''' </summary>
+    Protected Function RefreshBoundsFromBounds(Optional ByVal bolWithShadow As Boolean = False) As RectangleF
+        m_rctBounds = CalculateBounds()
+        Parent?.NotifyIndirectChange(Me, IShapeParent.ChangeAffects.Bounds)
+        Return m_rctBounds
+    End Function
 
     Public Function BoundsOfVertices() As RectangleF
         Return Geometry.BoundsOfPoints(Vertices)
@@ -530,7 +545,7 @@ Public MustInherit Class Shape
         If Vertices.Count > 1 Then m_objPath.AddLines(Vertices.ToArray)
     End Sub
 
-    Protected Sub DiscardPath()
+    Protected Overridable Sub DiscardPath()
         If m_objPath IsNot Nothing Then m_objPath.Dispose()
         m_objPath = Nothing
         m_rctBounds = RectangleF.Empty
@@ -968,11 +983,25 @@ Public MustInherit Class Shape
     ''' <summary>
     ''' Adds the shapes crossing this one to the list.
     ''' </summary>
-    Public Sub AddIntersectingShapes(ByVal colShapes As List(Of Shape))
-        For Each objIntersection As Intersection In m_colIntersections
-            Dim objOther As Shape = objIntersection.OtherShape(Me)
-            If objOther IsNot Nothing AndAlso Not colShapes.Contains(objOther) Then colShapes.Add(objOther)
+    ''' <summary>
+    ''' Adds objShape and every shape joined to it through intersections (directly or through
+    ''' others) to the list.
+    ''' </summary>
+    Public Shared Sub AddIntersectingShapes(ByVal objShape As Shape, ByVal colShapes As List(Of Shape))
+        If objShape Is Nothing OrElse colShapes.Contains(objShape) Then Return
+        colShapes.Add(objShape)
+        For Each objIntersection As Intersection In objShape.m_colIntersections.ToList
+            AddIntersectingShapes(objIntersection.OtherShape(objShape), colShapes)
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Prepares the fill brush (if bolFilled) from the fill style.
+    ''' </summary>
+    Protected Shared Sub DefaultPrepareFillDraw(ByVal objFill As FillStyleC, ByVal objResources As DrawResources, ByVal bolFilled As Boolean)
+        If Not bolFilled OrElse objFill Is Nothing OrElse objFill.Colour.A = 0 Then Return
+        If objResources.MainBrush IsNot Nothing Then objResources.MainBrush.Dispose()
+        objResources.MainBrush = objFill.CreateFill(objResources.Graphics, objResources.FillAlpha)
     End Sub
 
     ''' <summary>

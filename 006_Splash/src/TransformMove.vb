@@ -115,7 +115,7 @@ Public Class TransformMove
     Public Shared Function Snap(ByVal colPoints As List(Of UserSocket), ByVal sngZoom As Single, ByVal objPage As Page, ByVal objMoving As Shape, ByVal ptMiddle As PointF, ByVal bolIncludeGrid As Boolean, ByRef sizShift As SizeF, ByRef sngDistance As Single) As Boolean
         sngDistance = Single.MaxValue
         If objPage Is Nothing OrElse colPoints Is Nothing Then Return False
-        Dim sngLimit As Single = Shape.HITTOLERANCE * 2 / Math.Max(sngZoom, 0.01!)
+        Dim sngLimit As Single = Splash.Shape.HITTOLERANCE * 2 / Math.Max(sngZoom, 0.01!)
         For Each objPoint As UserSocket In colPoints
             Dim ptSnapped As PointF = EditableView.ClickPosition.SnapPoint(objPoint.Position, objPage, sngZoom, SnapModes.Shape, objMoving)
             If bolIncludeGrid AndAlso Geometry.ApproxEqual(ptSnapped, objPoint.Position) Then ptSnapped = objPage.SnapToGrid(objPoint.Position)

@@ -110,7 +110,7 @@ Public MustInherit Class Transformation
         If colSelected.Count = 0 Then Return VerbResult.Rejected
         For Each objShape As Shape In colSelected
             If (objShape.Allows And RequiredAllowed) = 0 OrElse objShape.IsProtected(RequiredProtectFlag) OrElse objShape.IsProtected(ProtectOptions.Protect) Then
-                Misc.AM?.StoreMessage(RequiredAllowedMessage)
+                Misc.LogSubError(RequiredAllowedMessage, False, False)
                 Return VerbResult.Rejected
             End If
         Next
@@ -203,20 +203,28 @@ Public MustInherit Class Transformation
 #End Region
 
 #Region " Applying the matrix "
-    Public Function TransformPoint(ByVal pt As PointF) As PointF
+    ''' <summary>
+    ''' Moves the point (in place) through the transformation.
+    ''' </summary>
+    Public Sub TransformPoint(ByRef pt As PointF)
         Dim aPoints() As PointF = {pt}
         m_objTransformation.TransformPoints(aPoints)
-        Return aPoints(0)
-    End Function
+        pt = aPoints(0)
+    End Sub
 
     Public Sub TransformPoints(ByVal aPoints() As PointF)
         If aPoints Is Nothing OrElse aPoints.Length = 0 Then Return
         m_objTransformation.TransformPoints(aPoints)
     End Sub
 
-    Public Function TransformRectangle(ByVal rct As RectangleF) As RectangleF
-        Return Geometry.TransformRectangle(m_objTransformation, rct)
-    End Function
+    ''' <summary>
+    ''' Moves the rectangle (in place) to the bounds of its transformed corners, at least szMinimum.
+    ''' </summary>
+    Public Sub TransformRectangle(ByRef rct As RectangleF, ByVal szMinimum As Size)
+        rct = Geometry.TransformRectangle(m_objTransformation, rct)
+        If rct.Width < szMinimum.Width Then rct.Width = szMinimum.Width
+        If rct.Height < szMinimum.Height Then rct.Height = szMinimum.Height
+    End Sub
 
     ''' <summary>
     ''' A length after the transformation (scaled as the matrix scales).
@@ -231,7 +239,8 @@ Public MustInherit Class Transformation
     ''' An angle after the transformation (turned as the matrix turns).
     ''' </summary>
     Public Overridable Sub TransformAngle(ByRef sngAngle As Single)
-        Dim aVectors() As PointF = {New PointF(CSng(Math.Cos(sngAngle)), CSng(Math.Sin(sngAngle)))}
+        Dim szUnit As SizeF = Geometry.ScalarToVector(1, sngAngle)
+        Dim aVectors() As PointF = {New PointF(szUnit.Width, szUnit.Height)}
         m_objTransformation.TransformVectors(aVectors)
         sngAngle = Geometry.VectorAngle(New SizeF(aVectors(0).X, aVectors(0).Y))
     End Sub

@@ -347,7 +347,7 @@ Public Const MAXIMUMPIECES As Integer = 200
         If Not Lined.WireFrame OrElse objResources.Buffer = StaticView.InvalidationBuffer.NotApplicable Then
           ' Full opacity draws without image attributes. Partial opacity needs alpha attributes.
           If objResources.FillAlpha = 255 Then
-            gr.DrawImage(m_img, Bounds, Nothing)
+            gr.DrawImage(m_img, Bounds)
           Else
             gr.DrawImage(m_img, Bounds, GUIUtilities.GetImageAttrForAlpha(objResources.FillAlpha))
           End If

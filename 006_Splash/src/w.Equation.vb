@@ -18,8 +18,6 @@ Partial Public Class Equation
   Partial Private Class RootFragment
     Inherits EquationFragment
 
-    Private Const TICKSIZERATIO As Single = 0.1F
-    Private Const SPACING As Single = 0.8F
     ''' <summary>Calculates the relative ypos of the centre of the contents</summary>
     Public Overrides Function VerticalCentreDistance() As Single
       ' The contents start below the surd's top bar, past the spacing and line width, so their
