@@ -43,8 +43,8 @@ Public Class FloatingHint
         Public Sub TriggerHint(ByVal strText As String, ByVal fnLocation As LocationFunction, Optional ByVal sngWidth As Single = 1 / 2)
             ' The text key doubles as a config flag. It is cleared before the hint is built, so
             ' each hint appears at most once. The tick saves the flag.
-            If Not SystemConfig.ReadBooleanEx(strText) Then Return
-            SystemConfig.Write(strText, False)
+            If Not Config.SystemConfig.ReadBooleanEx(strText) Then Return
+            Config.SystemConfig.Write(strText, False)
             m_tmrHints.Enabled = True
             Dim objForm As New FloatingHint(Me, Strings.Item(strText, False), sngWidth, fnLocation)
             m_colHints.Add(objForm)
@@ -211,7 +211,7 @@ Public Class FloatingHint
     Public Shared Sub SetAllHintsActive()
         Dim arrKeys() As String = {Keys.MenuChangeProfiles, Keys.MenuProfiles, Keys.MenuMenu, Keys.MenuEdit, Keys.MenuBack}
         For Each strKey As String In arrKeys
-            SystemConfig.Write(strKey, True)
+            Config.SystemConfig.Write(strKey, True)
         Next strKey
         AM.SaveSystemConfig()
     End Sub

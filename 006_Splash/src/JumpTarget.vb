@@ -128,7 +128,7 @@ Public Class JumpTarget
             Index = intIndex
             ' Assumes the jump-target verbs are consecutive, so index 0 maps to SelectJumpTarget1,
             ' index 1 to the verb after it, and so on.
-            Dim eKey As Keys = Misc.AM.CurrentConfig.GetFirstKeyForAction(New Config.Action(frmMain.Verbs.SelectJumpTarget1 + Index))
+            Dim eKey As Keys = Misc.AM.CurrentConfig.GetFirstKeyForAction(New Config.Action(CType(frmMain.Verbs.SelectJumpTarget1 + Index, frmMain.Verbs)))
             m_strKey = ParameterSupport.KeyShortDescription(eKey)
         End If
 

@@ -1132,6 +1132,6 @@ Public Class NumberArcLine
     Protected Overrides Sub InternalDraw(gr As Canvas, objResources As DrawResources)
         If objResources.MainPen IsNot Nothing Then gr.DrawLine(Vertices(0), Vertices(1), objResources.MainPen)
         ' The arrow is drawn only into the base buffer.
-        If Backwards AndAlso objResources.Buffer = StaticView.InvalidationBuffer.Base AndAlso Arcs.Count = 0 Then gr.DrawImage("LeftRedArrrow", 32, BackwardsRectangle(), Nothing)
+        If Backwards AndAlso objResources.Buffer = StaticView.InvalidationBuffer.Base AndAlso Arcs.Count = 0 Then gr.DrawImage("LeftRedArrrow", 32, BackwardsRectangle())
     End Sub
 End Class

@@ -88,6 +88,14 @@ Partial Public MustInherit Class Shape
         End Sub
 
         ''' <summary>
+        ''' A spot with a focus (the fixed point it is dragged relative to).
+        ''' </summary>
+        Public Sub New(ByVal objShape As Shape, ByVal eType As GrabTypes, ByVal ptPosition As PointF, ByVal ptFocus As PointF)
+            Me.New(objShape, eType, ptPosition, -1)
+            Focus = ptFocus
+        End Sub
+
+        ''' <summary>
         ''' Whether a page point is on the spot (sngScale: pixels per page unit).
         ''' </summary>
         Public Function HitTest(ByVal pt As PointF, ByVal sngScale As Single) As Boolean
@@ -123,9 +131,30 @@ Partial Public MustInherit Class Shape
             Transaction = objPosition.Transaction
         End Sub
 
-        Public ReadOnly Property SnapMode As SnapModes
+        Public Property SnapMode As SnapModes
             Get
                 Return Current.SnapMode
+            End Get
+            Set(ByVal value As SnapModes)
+                Current.SnapMode = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Where the spot was when the drag started.
+        ''' </summary>
+        Public ReadOnly Property Position As PointF
+            Get
+                Return Start
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The drag as a move of the whole shape (for grabs which move it).
+        ''' </summary>
+        Public ReadOnly Property Transform As Transformation
+            Get
+                Return Transformation.CreateTranslation(Vector)
             End Get
         End Property
 

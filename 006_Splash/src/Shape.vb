@@ -895,6 +895,27 @@ Public MustInherit Class Shape
         Return col
     End Function
 
+    ''' <summary>
+    ''' The point on line ptA-ptB of objShape nearest the floating point, as a target (Nothing if
+    ''' the nearest point is beyond the ends, or already among colExisting).
+    ''' </summary>
+    Public Shared Function GenerateTargetOnOneLine(ByVal objShape As Shape, ByVal objFloat As UserSocket, ByVal ptA As PointF, ByVal ptB As PointF, ByVal colExisting As List(Of Target), ByVal intIndex As Integer) As Target
+        If objFloat Is Nothing OrElse Geometry.ApproxEqual(ptA, ptB) Then Return Nothing
+        Dim szLine As SizeF = Geometry.VectorTo(ptA, ptB)
+        Dim sngT As Single = Geometry.ProjectionScalar(Geometry.VectorTo(ptA, objFloat.Position), szLine) / Geometry.Length(szLine)
+        If sngT < 0 OrElse sngT > 1 Then Return Nothing
+        Dim pt As PointF = ptA + Geometry.MultiplyBy(szLine, sngT)
+        If colExisting IsNot Nothing AndAlso colExisting.Any(Function(X) Geometry.ApproxEqual(X.Position, pt)) Then Return Nothing
+        Return New Target(objShape, pt, Target.Types.Line, objFloat, Target.Priorities.Standard, Geometry.VectorAngle(szLine), intIndex)
+    End Function
+
+    ''' <summary>
+    ''' Draws the line on which a target lies, to show the user what is being snapped to.
+    ''' </summary>
+    Public Shared Sub DrawLineTargetGivenPoints(ByVal gr As Graphics, ByVal pn As Pen, ByVal intActivePhase As Integer, ByVal ptTarget As PointF, ByVal ptA As PointF, ByVal ptB As PointF)
+        gr.DrawLine(pn, ptA, ptB)
+    End Sub
+
     Public Overridable Sub DrawLineTarget(ByVal objTarget As Target, ByVal gr As Graphics, ByVal pn As Pen, ByVal intSize As Integer)
     End Sub
 
