@@ -116,14 +116,16 @@ Public Class NetCanvas
     Private Shared g_objMeasurement As NetCanvas
 
     ''' <summary>
-    ''' A canvas for measuring text in page units (millimetres) when no drawing is under way.
+    ''' A canvas for measuring text when no drawing is under way. Like the views it measures in pixel
+    ''' units at the system DPI, in which fonts made for page units (points divided by DPI/25.4) come
+    ''' out in millimetres.
     ''' </summary>
     Public Shared ReadOnly Property MeasurementInstance As NetCanvas
         Get
             If g_objMeasurement Is Nothing Then
-                Dim gr As Graphics = Graphics.FromImage(New Bitmap(1, 1))
-                gr.PageUnit = GraphicsUnit.Millimeter
-                g_objMeasurement = New NetCanvas(gr, False)
+                Dim bmp As New Bitmap(1, 1)
+                bmp.SetResolution(GUIUtilities.SystemDPI, GUIUtilities.SystemDPI)
+                g_objMeasurement = New NetCanvas(Graphics.FromImage(bmp), False)
             End If
             Return g_objMeasurement
         End Get

@@ -68,19 +68,6 @@ Partial Public MustInherit Class Shape
         ReindexFragments()
     End Sub
 
-    Public Sub InsertFragment(ByVal intIndex As Integer, ByVal objFragment As Fragment)
-        If m_colFragments Is Nothing Then m_colFragments = New List(Of Fragment)
-        m_colFragments.Insert(Math.Min(intIndex, m_colFragments.Count), objFragment)
-        ReindexFragments()
-    End Sub
-
-    Public Sub ReplaceFragment(ByVal objOld As Fragment, ByVal objNew As Fragment)
-        Dim intIndex As Integer = m_colFragments.IndexOf(objOld)
-        If intIndex < 0 Then Return
-        m_colFragments(intIndex) = objNew
-        objNew.Index = intIndex
-    End Sub
-
     Protected Sub ReindexFragments()
         For intIndex As Integer = 0 To m_colFragments.Count - 1
             m_colFragments(intIndex).Index = intIndex
@@ -92,7 +79,7 @@ Partial Public MustInherit Class Shape
     ''' </summary>
     Protected Overridable Function TextFragmentFont(ByVal objFragment As Fragment, Optional ByVal sngSize As Single = -1) As Font
         If sngSize <= 0 Then Return Font
-        Return New Font(Font.FontFamily, sngSize, Font.Style, GraphicsUnit.Point)
+        Return New Font(Font.FontFamily, sngSize / (GUIUtilities.SystemDPI / 25.4!), Font.Style)
     End Function
 
     ''' <summary>
@@ -132,17 +119,12 @@ Partial Public MustInherit Class Shape
     End Function
 
     ''' <summary>
-    ''' Measures text in page units (millimetres) with the shape's font.
+    ''' Measures text in page units (millimetres) with a font made for pages.
     ''' </summary>
     Protected Shared Function MeasureText(ByVal strText As String, ByVal fnt As Font) As SizeF
-        Using bmp As New Bitmap(1, 1)
-            Using gr As Graphics = Graphics.FromImage(bmp)
-                gr.PageUnit = GraphicsUnit.Millimeter
-                Dim sz As SizeF = gr.MeasureString(If(String.IsNullOrEmpty(strText), "W", strText), fnt, PointF.Empty, StringFormat.GenericTypographic)
-                If String.IsNullOrEmpty(strText) Then sz.Width = 0
-                Return sz
-            End Using
-        End Using
+        Dim sz As SizeF = NetCanvas.MeasurementInstance.Underlying.MeasureString(If(String.IsNullOrEmpty(strText), "W", strText), fnt, PointF.Empty, StringFormat.GenericTypographic)
+        If String.IsNullOrEmpty(strText) Then sz.Width = 0
+        Return sz
     End Function
 
     ''' <summary>
@@ -259,7 +241,7 @@ Partial Public MustInherit Class Shape
     Protected Sub CaretRealculateCoordinates(ByVal bolForceDisplay As Boolean)
         If Caret.Fragment IsNot Nothing Then
             Caret.Location = New PointF(Caret.Fragment.Bounds.X + Caret.Fragment.CharacterOffsetWithin(Caret.CharacterOffset, Me), Caret.Fragment.Bounds.Y)
-            If Caret.LineHeight <= 0 Then Caret.LineHeight = Math.Max(Caret.Fragment.Bounds.Height, Font.SizeInPoints * 0.3528!)
+            If Caret.LineHeight <= 0 Then Caret.LineHeight = Math.Max(Caret.Fragment.Bounds.Height, TextStyle.Size * 0.3528!)
         End If
         If bolForceDisplay Then
             g_bolCaretAnimateState = True

@@ -24,13 +24,15 @@ Public Class TextStyleC
     End Sub
 
     ''' <summary>
-    ''' The font, sized in points (page units are millimetres: 1 point = 0.3528 mm).
+    ''' The font for drawing on pages, where a unit is a millimetre: the size in points is divided
+    ''' by DPI / 25.4, so that drawn in pixel units scaled to millimetres it has its size in points.
     ''' </summary>
     Public Function CreateFont() As Font
+        Dim sngSize As Single = Math.Max(0.5!, Size) / (GUIUtilities.SystemDPI / 25.4!)
         Try
-            Return New Font(Face, Size, Style, GraphicsUnit.Point)
+            Return New Font(Face, sngSize, Style)
         Catch ex As ArgumentException
-            Return New Font(FontFamily.GenericSansSerif, Size, Style, GraphicsUnit.Point)
+            Return New Font(FontFamily.GenericSansSerif, sngSize, Style)
         End Try
     End Function
 
@@ -39,7 +41,7 @@ Public Class TextStyleC
     ''' callers' drawing scale; the font is in points either way.
     ''' </summary>
     Public Sub EnsureFont(ByRef fnt As Font, ByVal sngCoordScale As Single)
-        If fnt IsNot Nothing AndAlso fnt.Name = Face AndAlso Math.Abs(fnt.SizeInPoints - Size) < 0.01 AndAlso fnt.Style = Style Then Return
+        If fnt IsNot Nothing AndAlso fnt.Name = Face AndAlso Math.Abs(fnt.SizeInPoints * GUIUtilities.SystemDPI / 25.4! - Size) < 0.01 AndAlso fnt.Style = Style Then Return
         fnt = CreateFont()
     End Sub
 
