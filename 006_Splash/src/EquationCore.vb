@@ -42,7 +42,7 @@ Partial Public Class Equation
   ''' <summary>
   ''' The fragment holding the caret.
   ''' </summary>
-  Private ReadOnly Property CaretEquationFragment As EquationFragment
+  Private Shared ReadOnly Property CaretEquationFragment As EquationFragment
     Get
       Return TryCast(Caret.Fragment, EquationFragment)
     End Get
@@ -78,6 +78,41 @@ Partial Public Class Equation
     End If
     ReindexFragments()
   End Sub
+
+  ''' <summary>
+  ''' Takes objOld out of the tree, objNew (one of its children) taking its place.
+  ''' </summary>
+  Private Sub ReplaceFragment(ByVal objOld As EquationFragment, ByVal objNew As EquationFragment)
+    Dim objParent As EquationFragment = objOld.Parent
+    If objParent IsNot Nothing Then
+      objParent.Children(objParent.IndexOf(objOld)) = objNew
+    ElseIf m_colFragments.IndexOf(objOld) = 0 Then
+      m_colFragments.Remove(objNew)
+      m_colFragments.Insert(0, objNew)
+    End If
+    If objNew IsNot Nothing Then
+      objNew.Parent = objParent
+      Dim intIndex As Integer = objOld.IndexOf(objNew)
+      If intIndex >= 0 Then objOld.Children(intIndex) = Nothing
+    End If
+    RemoveFragment(objOld, False)
+  End Sub
+
+  Partial Private MustInherit Class EquationFragment
+    ''' <summary>
+    ''' Whether the fragment has no text and no content in its slots (bolIgnoreContinuation: the
+    ''' fragment following it on the line, slot 0, is not counted).
+    ''' </summary>
+    Public ReadOnly Property IsEmpty(ByVal bolIgnoreContinuation As Boolean) As Boolean
+      Get
+        If Text <> "" Then Return False
+        For intIndex As Integer = If(bolIgnoreContinuation, 1, 0) To UBound(Children)
+          If Children(intIndex) IsNot Nothing AndAlso Not Children(intIndex).IsEmpty Then Return False
+        Next
+        Return True
+      End Get
+    End Property
+  End Class
 
   ''' <summary>
   ''' Puts objNew in the place of objExisting (which then follows it: objNew's continuation).
@@ -206,19 +241,6 @@ Partial Public Class Equation
     m_rctBounds = RectangleF.Empty
   End Sub
 
-  Protected Overrides Function TextFragmentFont(ByVal objFragment As Fragment, Optional ByVal sngSizeReduce As Single = -1) As Font
-    Dim objEquationFragment As EquationFragment = TryCast(objFragment, EquationFragment)
-    Dim intLevel As Integer = If(objEquationFragment Is Nothing, 0, objEquationFragment.TextLevel)
-    Dim eType As GlyphTypes = GlyphTypes.Standard
-    If TypeOf objFragment Is LinearFragment Then
-      Select Case DirectCast(objFragment, LinearFragment).FragmentType
-        Case EquationFragment.Types.LinearSymbol : eType = GlyphTypes.SymbolFont
-        Case EquationFragment.Types.LinearTimesItalic : eType = GlyphTypes.TimesItalic
-        Case EquationFragment.Types.LinearGlyph : eType = GlyphTypes.Other
-      End Select
-    End If
-    Return GetFont2(intLevel, eType, sngSizeReduce)
-  End Function
 #End Region
 
 #Region " Making and editing "

@@ -818,7 +818,7 @@ Public Class NumberArcLine
             ' Continues from the most recently created arc, not the rightmost one.
             ptView = m_colArcs.OfType(Of NumberArc).Last.Vertices(1)
         Else
-            Dim objNearest = m_colArcs.Select(Function(a) CType(a, NumberArc)).OrderBy(Function(a) Min(Math.Abs(a.Vertices(0).X - ptView.X), Math.Abs(a.Vertices(1).X - ptView.X))).FirstOrDefault()
+            Dim objNearest = m_colArcs.Select(Function(a) CType(a, NumberArc)).OrderBy(Function(a) Math.Min(Math.Abs(a.Vertices(0).X - ptView.X), Math.Abs(a.Vertices(1).X - ptView.X))).FirstOrDefault()
             If objNearest IsNot Nothing Then
                 Dim ptEnd As PointF = If(Math.Abs(objNearest.Vertices(0).X - ptView.X) < Math.Abs(objNearest.Vertices(1).X - ptView.X), objNearest.Vertices(0), objNearest.Vertices(1))
                 If Math.Abs(ptEnd.X - ptView.X) < 4.0! Then ptView = ptEnd
