@@ -339,9 +339,9 @@ Public Class frmMain
                 If String.IsNullOrEmpty(strFile) Then Return False
                 PDFSupport.ExportPage(pnlView.CurrentPage, strFile)
             Case Verbs.NextDocument, Verbs.PreviousDocument
-                If Misc.AM Is Nothing OrElse Misc.AM.Count <= 1 Then Return False
-                Dim intIndex As Integer = Misc.AM.IndexOf(m_objDocument) + If(eVerb = Verbs.NextDocument, 1, -1)
-                If intIndex < 0 OrElse intIndex >= Misc.AM.Count Then Return False
+                If Misc.AM Is Nothing OrElse Misc.AM.DocumentsCount <= 1 Then Return False
+                Dim intIndex As Integer = Misc.AM.DocumentIndex + If(eVerb = Verbs.NextDocument, 1, -1)
+                If intIndex < 0 OrElse intIndex >= Misc.AM.DocumentsCount Then Return False
                 Misc.AM.SelectDocument(intIndex)
                 DisplayDocument(Misc.AM.CurrentDocument, Misc.AM.CurrentDocument.CurrentPage)
             Case Else
