@@ -461,7 +461,7 @@ Public Class WizardBackFileState
                 objPage.BackgroundImageMode = Page.BackgroundImageModes.FitWithin
                 objPage.Paper = Paper.CreateNew(Paper.Papers.Plain, objPage.Paper)
 
-                Document.BothSettings.Write(XMLConst.Tally.AlwaysGrid, False)
+                Document.BothSettings.Write(Config.Tally_AlwaysGrid, False)
             Catch ex As Exception
                 LogSubError(ex)
                 ' The page number in the message is 1-based.

@@ -10,7 +10,7 @@ Public Class cfgIntroActivity
         Select Case m_eLevel
             Case Config.Levels.ActivityUser
                 ' Adjust help texts to user terminology
-                lblIntroActivity.Text = Strings("Config_Intro_Activity").Replace("%0", Activities.GetActivityText(False))
+                lblIntroActivity.Text = Strings.Item("Config_Intro_Activity").Replace("%0", Activities.GetActivityText(False))
 
                 ' Hide off limits features
                 pnlActivityIcon.Visible = False
@@ -21,7 +21,7 @@ Public Class cfgIntroActivity
 
             Case Config.Levels.ActivityBoth
                 ' Adjust help texts to user terminology
-                lblIntroActivity.Text = Strings("Config_Intro_Activity").Replace("%0", Activities.GetActivityText(False))
+                lblIntroActivity.Text = Strings.Item("Config_Intro_Activity").Replace("%0", Activities.GetActivityText(False))
 
                 ' Fill activity icon
                 pnlActivityIcon.Visible = Licence.CurrentLevel >= Licence.Levels.Serious
@@ -105,10 +105,10 @@ Public Class cfgIntroActivity
         ' nothing to reset.
         Dim strFile As String = Misc.AM.ConfigFolder & Path.DirectorySeparatorChar & "Activities" & Path.DirectorySeparatorChar & gidActivity.ToString() & ".amvcfg"
         If Not File.Exists(strFile) Then
-            Call MessageBox.Show(Strings("Config_Activity_ResetNone"))
+            Call MessageBox.Show(Strings.Item("Config_Activity_ResetNone"))
             Return
         End If
-        If MsgBox(Strings("Config_Activity_Reset"), MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+        If MsgBox(Strings.Item("Config_Activity_Reset"), MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             ' Properly reset the activity configuration
             Form.PostSaveCode =
                 Sub()

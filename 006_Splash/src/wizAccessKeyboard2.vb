@@ -13,9 +13,9 @@ Public Class wizAccessKeyboard2
 
     Public Function Commit(ByVal objExistingNext As IWizardPage) As IWizardPage Implements IWizardPage.Commit
         If Me.chkSplitCursors.Checked Then
-            m_objState.Config.Write("Show_MouseStepButton", True)
+            m_objState.Config.Write("Separate_Cursors", True)
         Else
-            m_objState.Config.RemoveValue("Show_MouseStepButton")
+            m_objState.Config.RemoveValue("Separate_Cursors")
         End If
         ' Reusing a matching next page keeps its state when the user steps back and forward.
         If TypeOf objExistingNext Is wizAccessVI Then
@@ -29,7 +29,7 @@ Public Class wizAccessKeyboard2
         m_objState = objState
 
         ' Only a stored TriState.True checks the box. Any other result leaves it cleared.
-        Me.chkSplitCursors.Checked = (m_objState.Config.ReadBoolean("Show_MouseStepButton") = TriState.True)
+        Me.chkSplitCursors.Checked = (m_objState.Config.ReadBoolean("Separate_Cursors") = TriState.True)
         objState.PageTitle = Strings.Item("Config_Access_Method_Keyboard") & " " & Strings.Item("Wizard_Access_MethodSettings")
         objState.Image = My.Resources.AM.Wizard_Access_SplitCursors_160
         objState.ProgressValue = 4

@@ -20,7 +20,7 @@ Public Class wizAccessVI
             m_objState.Config.Write("Show_PageList", False)
             ' Access_Method defaults to Touch_Navigation when unset, so only an explicit scanning
             ' method takes the else branch.
-            If m_objState.Config.ReadInteger("Access_Method", AccessMethod.Touch_Navigation) <> AccessMethod.Scanning_Electromech Then
+            If m_objState.Config.ReadInteger("Access_Method", Config.AccessMethods.Both) <> Config.AccessMethods.Eyegaze Then
                 m_objState.Config.Write("Shape_Resize", False)
                 m_objState.Config.Write("Tooltips", False)
                 m_objState.Config.RemoveValue("Smaller_Tools")
@@ -40,7 +40,7 @@ Public Class wizAccessVI
             m_objState.Config.RemoveValue("Measure_Large_Text")
             m_objState.Config.RemoveValue("Show_InfoMeasurement")
             m_objState.Config.RemoveValue("Show_PageList")
-            If m_objState.Config.ReadInteger("Access_Method", AccessMethod.Touch_Navigation) <> AccessMethod.Scanning_Electromech Then
+            If m_objState.Config.ReadInteger("Access_Method", Config.AccessMethods.Both) <> Config.AccessMethods.Eyegaze Then
                 m_objState.Config.RemoveValue("Shape_Resize")
                 m_objState.Config.RemoveValue("Tooltips")
             Else
@@ -84,7 +84,7 @@ Public Class wizAccessVI
     Private Sub rdoYes_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoYes.CheckedChanged
         tblMain.SuspendLayout()
         ' Matches Commit, which skips wizAccessVI2 under scanning.
-        If m_objState.Config.ReadInteger("Access_Method", AccessMethod.Touch_Navigation) = AccessMethod.Scanning_Electromech Then
+        If m_objState.Config.ReadInteger("Access_Method", Config.AccessMethods.Both) = Config.AccessMethods.Eyegaze Then
             bullet4.Visible = False
             lblInfo4.Visible = False
         End If

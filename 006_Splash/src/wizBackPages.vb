@@ -69,7 +69,7 @@ Public Class wizBackPages
 
         If m_bolFilling = False Then
 
-            lblPage.Text = Strings("WizardBackFile_PageNumber", False).Replace("%0", scrPage.Value.ToString). _
+            lblPage.Text = Strings.Item("WizardBackFile_PageNumber", False).Replace("%0", scrPage.Value.ToString). _
               Replace("%1", m_objState.ImageFiles.Count.ToString)
 
             ' Remove old state image

@@ -27,7 +27,7 @@ Public Class wizWorksheetOptions
         End If
 
         If Not chkInfoLine.Checked Then
-            objDoc.UserSettings.Write(Config.InfoMeasurement, False)
+            objDoc.UserSettings.Write(Config.Show_InfoMeasurement, False)
         End If
 
         ' Only the document's first item gets the typed-answers flag.

@@ -34,7 +34,7 @@ Public Class wizWorksheetStart
         rdoScreen.Checked = Not m_objState.A4
 
         objState.Image = My.Resources.AM.Start_Create_Custom
-        objState.Explain = Strings("WizardWorksheetFull_SideBar", False)
+        objState.Explain = Strings.Item("WizardWorksheetFull_SideBar", False)
 
     End Sub
 
