@@ -99,6 +99,12 @@ Public Class Document
             writer.Write(CInt(UserFlag))
         End Sub
 
+        Public ReadOnly Property SubjectName As String
+            Get
+                Return Strings.Item("Subject_" & Subject.ToString, False)
+            End Get
+        End Property
+
         Public Function Clone() As WorksheetInfo
             Return DirectCast(MemberwiseClone(), WorksheetInfo)
         End Function
@@ -325,12 +331,20 @@ Public Class Document
     End Property
 
     Private m_strUntitled As String
+    ''' <summary>
+    ''' A name given to the document itself (e.g. an activity's), "" for none.
+    ''' </summary>
+    Private m_strName As String = ""
 
     ''' <summary>
-    ''' The name: the file's title, the palette's description, or "Untitled n".
+    ''' The name: the name given, the palette's description, the file's title, or "Untitled n".
     ''' </summary>
-    Public ReadOnly Property Name As String
+    Public Property Name As String
+        Set(ByVal value As String)
+            m_strName = If(value, "")
+        End Set
         Get
+            If m_strName <> "" Then Return m_strName
             If IsPaletteWithin Then Return PaletteDescription
             If FileTitle <> "" Then Return FileTitle
             If m_strUntitled Is Nothing Then m_strUntitled = Strings.Item("Document_Untitled", False) & " " & NextUntitledIndex.ToString
@@ -499,6 +513,7 @@ Public Class Document
         ShowWorksheetPrompt = reader.ReadBoolean
         SnapMode = CType(reader.ReadInt32, Shape.SnapModes)
         PaletteDescription = reader.ReadString
+        m_strName = reader.ReadString
         Dim intPurpose As Integer = reader.ReadInt32
         PalettePurpose = If(intPurpose = Integer.MinValue, Nothing, New Palette.Purpose(intPurpose))
         UserSettings = DirectCast(reader.ReadData(FileMarkers.Config), Config)
@@ -523,6 +538,7 @@ Public Class Document
         writer.Write(ShowWorksheetPrompt)
         writer.Write(CInt(SnapMode))
         writer.Write(If(PaletteDescription, ""))
+        writer.Write(If(m_strName, ""))
         writer.Write(If(PalettePurpose Is Nothing, Integer.MinValue, PalettePurpose.Value))
         writer.Write(UserSettings)
         writer.Write(BothSettings)
@@ -561,6 +577,7 @@ Public Class Document
         ShowWorksheetPrompt = objDocument.ShowWorksheetPrompt
         SnapMode = objDocument.SnapMode
         PaletteDescription = objDocument.PaletteDescription
+        m_strName = objDocument.m_strName
         PalettePurpose = objDocument.PalettePurpose
         Filename = objDocument.Filename
         CurrentPage = objDocument.CurrentPage

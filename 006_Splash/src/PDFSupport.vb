@@ -84,4 +84,28 @@ Module PDFSupport
         End Select
     End Function
 
+    ''' <summary>
+    ''' Writes one page of a document as a PDF file: the page's background, paper and shapes drawn
+    ''' through PDFCanvas onto an Obmevel report canvas the size of the page.
+    ''' </summary>
+    Public Sub ExportPage(ByVal objPage As Page, ByVal strFile As String)
+        ' Report units are points; page units are millimetres.
+        Const POINTSPERMM As Single = 72.0F / 25.4F
+        Dim sngWidth As Single = objPage.Size.Width * POINTSPERMM, sngHeight As Single = objPage.Size.Height * POINTSPERMM
+        Dim objReport As New Obmevel.Report.Report
+        Dim objSection As Obmevel.Report.ISection = objReport.AddSection()
+        objSection.Size = New Obmevel.Report.PageSize(sngWidth, sngHeight)
+        Dim objCanvas As Obmevel.Report.ICanvas = objSection.AddCanvas()
+        objCanvas.Width = New Obmevel.Report.DirectWidth(sngWidth)
+        objCanvas.Height = New Obmevel.Report.DirectHeight(sngHeight)
+        Dim gr As New PDFCanvas(objCanvas, objReport)
+        gr.PageUnit = GraphicsUnit.Pixel
+        ' The page runs from Y -height to 0; the canvas from 0 down to its height.
+        gr.MultiplyTransform(New Drawing2D.Matrix(POINTSPERMM, 0, 0, POINTSPERMM, 0, sngHeight), Drawing2D.MatrixOrder.Prepend)
+        objPage.DrawBackground(gr, POINTSPERMM, True, True)
+        objPage.DrawShapes(gr, 1, POINTSPERMM, Nothing)
+        gr.EndTransform()
+        objReport.Publish(strFile, Obmevel.Report.FileFormat.PDF)
+    End Sub
+
 End Module

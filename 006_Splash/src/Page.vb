@@ -71,6 +71,24 @@ Public Class Page
         End Get
     End Property
 
+    ''' <summary>
+    ''' Answers are typed into the worksheet's shapes (rather than drawn).
+    ''' </summary>
+    Public TypedAnswers As Boolean = False
+
+    ''' <summary>
+    ''' The page size as shown in lists, e.g. "A4 portrait" or "200 x 150 mm".
+    ''' </summary>
+    Public ReadOnly Property SizeName As String
+        Get
+            For Each objKnown As KeyValuePair(Of String, SizeF) In {New KeyValuePair(Of String, SizeF)("A4", A4), New KeyValuePair(Of String, SizeF)("A5", New SizeF(148, 210))}
+                If Geometry.ApproxEqual(objKnown.Value, m_szSize) Then Return objKnown.Key & " " & Strings.Item("Page_Portrait", False)
+                If Geometry.ApproxEqual(Geometry.Flip(objKnown.Value), m_szSize) Then Return objKnown.Key & " " & Strings.Item("Page_Landscape", False)
+            Next
+            Return CInt(m_szSize.Width).ToString & " x " & CInt(m_szSize.Height).ToString & " mm"
+        End Get
+    End Property
+
     Public Sub SetSize(ByVal sz As SizeF, ByVal sngMargin As Single)
         If sz.Width <= 0 OrElse sz.Height <= 0 Then sz = A4
         m_szSize = sz
@@ -400,9 +418,20 @@ Public Class Page
     ''' </summary>
     Public ReadOnly Property Thumbnail As Image
         Get
-            Return GenerateThumbnail(FILEDOCUMENTTHUMBNAILSIZE, 96)
+            If m_imgThumbnail Is Nothing Then EnsureThumbnail(FILEDOCUMENTTHUMBNAILSIZE)
+            Return m_imgThumbnail
         End Get
     End Property
+
+    Private m_imgThumbnail As Image
+
+    ''' <summary>
+    ''' Makes the preview again (at the given size) for Thumbnail.
+    ''' </summary>
+    Public Sub EnsureThumbnail(ByVal intSize As Integer)
+        If m_imgThumbnail IsNot Nothing Then m_imgThumbnail.Dispose()
+        m_imgThumbnail = GenerateThumbnail(intSize, 96)
+    End Sub
 
     ''' <summary>
     ''' The whole page drawn to a bitmap (intSize: the longer side in pixels).
@@ -478,6 +507,7 @@ Public Class Page
         MyBase.Load(reader)
         m_szSize = New SizeF(reader.ReadSingle, reader.ReadSingle)
         m_sngMargin = reader.ReadSingle
+        TypedAnswers = reader.ReadBoolean
         Paper = DirectCast(reader.ReadData(FileMarkers.Undetermined), Paper)
         If Paper Is Nothing Then Paper = Paper.CreateNew(Paper.Papers.Plain, Nothing)
         BackgroundImageMode = CType(reader.ReadInt32, BackgroundImageModes)
@@ -512,6 +542,7 @@ Public Class Page
         writer.Write(m_szSize.Width)
         writer.Write(m_szSize.Height)
         writer.Write(m_sngMargin)
+        writer.Write(TypedAnswers)
         writer.Write(Paper)
         writer.Write(CInt(BackgroundImageMode))
         writer.Write(If(BackgroundImage Is Nothing, Guid.Empty, BackgroundImage.ID))
@@ -524,6 +555,7 @@ Public Class Page
         Dim objPage As Page = DirectCast(objOther, Page)
         m_szSize = objPage.m_szSize
         m_sngMargin = objPage.m_sngMargin
+        TypedAnswers = objPage.TypedAnswers
         Paper = DirectCast(objPage.Paper.Clone(mapID), Paper)
         BackgroundImage = objPage.BackgroundImage
         BackgroundImageMode = objPage.BackgroundImageMode

@@ -214,6 +214,14 @@ Public MustInherit Class Shape
     End Property
 
     ''' <summary>
+    ''' The tools a user can be given (those with a class of their own).
+    ''' </summary>
+    Public Shared ReadOnly UserShapes() As Shapes = {Shapes.Selector, Shapes.Line, Shapes.InfiniteLine, Shapes.Pie, Shapes.Protractor, Shapes.NumberLine,
+        Shapes.NumberArcLine, Shapes.NumberGrid, Shapes.HundredGrid, Shapes.Equation, Shapes.Splatter, Shapes.Stamp, Shapes.Crayon, Shapes.Acrylic,
+        Shapes.Chalk, Shapes.Scissors, Shapes.TransformMove, Shapes.TransformCopy, Shapes.TransformMoveVH, Shapes.TransformRotate, Shapes.TransformScale,
+        Shapes.TransformLinearScale}
+
+    ''' <summary>
     ''' An empty shape of the kind, for loading or for a tool; Nothing for a kind which has no
     ''' class of its own (or needs arguments, as the transient tools do).
     ''' </summary>

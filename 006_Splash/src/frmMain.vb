@@ -77,10 +77,7 @@ Public Class frmMain
     ''' <summary>
     ''' The tools on the toolbar: the kinds of shape which have a class.
     ''' </summary>
-    Private Shared ReadOnly g_aTools() As Shape.Shapes = {Shape.Shapes.Selector, Shape.Shapes.Line, Shape.Shapes.Pie, Shape.Shapes.InfiniteLine,
-        Shape.Shapes.Protractor, Shape.Shapes.NumberLine, Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid,
-        Shape.Shapes.Equation, Shape.Shapes.Splatter, Shape.Shapes.Stamp, Shape.Shapes.Crayon, Shape.Shapes.Scissors,
-        Shape.Shapes.TransformRotate, Shape.Shapes.TransformScale}
+    Private Shared ReadOnly g_aTools() As Shape.Shapes = Shape.UserShapes.Where(Function(X) X <> Shape.Shapes.TransformCopy AndAlso X <> Shape.Shapes.TransformMoveVH AndAlso X <> Shape.Shapes.TransformLinearScale AndAlso X <> Shape.Shapes.Acrylic AndAlso X <> Shape.Shapes.Chalk).ToArray
     Private Shared ReadOnly g_aToolbarVerbs() As Verbs = {Verbs.Undo, Verbs.Redo, Verbs.Delete, Verbs.PagePrevious, Verbs.PageNext, Verbs.PageInsertAfter,
         Verbs.ZoomIn, Verbs.ZoomOut, Verbs.ZoomPage, Verbs.Open, Verbs.Save, Verbs.ExportPDF}
 
