@@ -280,12 +280,30 @@ Public Class EditableView
     ''' else selecting (bolExtend adds to the selection).
     ''' </summary>
     Public Sub ClickAt(ByVal pt As PointF, ByVal eSource As ClickPosition.Sources, ByVal bolExtend As Boolean, ByVal bolDouble As Boolean)
+        If m_objGrab IsNot Nothing Then EndGrab()
+        If m_colMoving IsNot Nothing Then EndMove()
         If m_shpCurrent IsNot Nothing Then
             Dim objPosition As ClickPosition = CreatePosition(pt, eSource)
             HandleResult(If(bolDouble, m_shpCurrent.Complete(objPosition), m_shpCurrent.Choose(objPosition)), objPosition)
             Return
         End If
         If Tool <> Shape.Shapes.Selector AndAlso Tool <> Shape.Shapes.Undefined Then
+            ' A click on a selected shape of the tool's kind goes to that shape (e.g. stepping a
+            ' number line on).
+            Dim objExisting As Shape = CurrentPage.HitTest(pt, Zoom, Page.HitTestMode.StartSelectionFilled)
+            If objExisting IsNot Nothing AndAlso objExisting.Shape = Tool AndAlso CurrentPage.IsShapeSelected(objExisting) Then
+                Dim objTransaction As New Transaction
+                objTransaction.Edit(objExisting)
+                Dim objPosition As ClickPosition = CreatePosition(pt, eSource)
+                objPosition.Transaction = objTransaction
+                Dim eResult As Shape.VerbResult = objExisting.ClickExisting(objPosition)
+                If eResult <> Shape.VerbResult.Unexpected AndAlso eResult <> Shape.VerbResult.Rejected Then
+                    If Not objTransaction.Empty Then RaiseEvent NewTransaction(objTransaction)
+                    Invalidate()
+                    Return
+                End If
+                objTransaction.Cancel()
+            End If
             Dim objShape As Shape = Shape.CreateShape(Tool)
             If objShape IsNot Nothing Then
                 objShape.DefaultStylesApplied()

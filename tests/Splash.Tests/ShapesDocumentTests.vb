@@ -1,0 +1,66 @@
+''' <summary>
+''' Issue 11, job 3: worksheets saved and opened again, with the shapes of the files on them.
+''' </summary>
+Public Class ShapesDocumentTests
+
+    Private Shared Function Click(ByVal objPage As Page, ByVal x As Single, ByVal y As Single) As EditableView.ClickPosition
+        Return New EditableView.ClickPosition(New PointF(x, y), objPage, 4, Shape.SnapModes.Off, Shape.SnapModes.Off, Nothing, EditableView.ClickPosition.Sources.Pointer)
+    End Function
+
+    ''' <summary>
+    ''' Shapes made through their verbs, as the editor makes them.
+    ''' </summary>
+    Private Shared Function Make(ByVal objShape As Shape, ByVal objPage As Page, ByVal ParamArray aClicks() As PointF) As Shape
+        objShape.DefaultStylesApplied()
+        Assert.NotEqual(Shape.VerbResult.Rejected, objShape.Start(Click(objPage, aClicks(0).X, aClicks(0).Y)))
+        Dim eResult As Shape.VerbResult = Shape.VerbResult.Continuing
+        For intIndex As Integer = 1 To aClicks.Length - 1
+            objShape.Float(Click(objPage, aClicks(intIndex).X, aClicks(intIndex).Y))
+            eResult = objShape.Choose(Click(objPage, aClicks(intIndex).X, aClicks(intIndex).Y))
+        Next
+        Assert.True(eResult = Shape.VerbResult.Completed OrElse eResult = Shape.VerbResult.Spawn, objShape.Shape.ToString & " " & eResult.ToString)
+        objPage.AddNew(objShape, Nothing)
+        Return objShape
+    End Function
+
+    <Fact>
+    Public Sub Document_SavedAndReopened_Equal()
+        TestApplication.Create("Ann")
+        Dim objDocument As New Document(False)
+        Dim objPage As Page = objDocument(0)
+        objPage.Paper = Paper.CreateNew(Paper.Papers.Graph, Nothing)
+        Dim objLine As Shape = Make(New Arrow, objPage, New PointF(10, -20), New PointF(90, -40))
+        Make(New Pie, objPage, New PointF(100, -100), New PointF(130, -100), New PointF(100, -70))
+        Make(New NumberLine, objPage, New PointF(20, -200), New PointF(180, -200))
+        Dim objEquation As Shape = Make(New Equation, objPage, New PointF(30, -150))
+        objEquation.TextType("x+1")
+        Shape.CaretDestroy()
+        objDocument.AddPage(objPage, Nothing)
+        objDocument.Info.Topic = "Fractions"
+
+        Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "test" & Document.EXTENSION)
+        objDocument.SaveToFile(strFile)
+        Dim objRead As Document = Document.FromFile(strFile, False)
+
+        Assert.True(objRead.IdenticalTo(objDocument))
+        Assert.Equal(2, objRead.Count)
+        Assert.Equal({Shape.Shapes.Line, Shape.Shapes.Pie, Shape.Shapes.NumberLine, Shape.Shapes.Equation}, objRead(0).Shapes.Select(Function(X) X.Shape).ToArray)
+        Assert.Equal(objLine.Vertices, objRead(0)(0).Vertices)
+        Assert.Equal("x+1", objRead(0)(3).Text)
+        Assert.Equal("Fractions", objRead.Info.Topic)
+        Assert.Equal(Paper.Papers.Graph, objRead(0).Paper.PaperType)
+        Assert.Same(objRead(0), objRead(0)(1).Parent)
+        ' The file carries a preview of the first page.
+        Assert.NotNull(Document.GetFilePreview(strFile))
+        Assert.True(Document.IsSplashExtension(Path.GetExtension(strFile)))
+    End Sub
+
+    <Fact>
+    Public Sub Document_NotSplash_Refused()
+        TestApplication.Create("Ann")
+        Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "other.splash")
+        File.WriteAllText(strFile, "not a worksheet at all")
+        Assert.ThrowsAny(Of Exception)(Sub() Document.FromFile(strFile, False))
+    End Sub
+
+End Class

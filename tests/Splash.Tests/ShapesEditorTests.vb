@@ -1,0 +1,133 @@
+''' <summary>
+''' Issue 11, job 2: the editor — shapes made with a tool, selected, moved and undone through
+''' frmMain's view and verbs — and the rules it rests on (hit testing, snapping, intersections).
+''' </summary>
+Public Class ShapesEditorTests
+
+    Private Shared Function OpenEditor(ByRef objView As EditableView) As frmMain
+        TestApplication.Create("Ann")
+        Dim frm As New frmMain With {.Size = New Size(800, 600)}
+        Dim objDocument As New Document(False)
+        frm.DisplayDocument(objDocument)
+        objView = frm.Controls.OfType(Of EditableView).Single
+        objView.FitPage = False
+        objView.Zoom = 2
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub Line_MadeSelectedMovedAndUndone()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            ' The line tool: two clicks make a line, which is then on the page and selected.
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(80, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(80, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objLine As Shape = objPage.Shapes.Single
+            Assert.IsType(Of Line)(objLine)
+            Assert.True(objPage.IsShapeSelected(objLine))
+            Assert.True(frm.CanUndo)
+
+            ' The selector: a click on the line selects it, a click elsewhere clears the selection.
+            frm.PerformAction(New Config.Action(Shape.Shapes.Selector))
+            objView.ClickAt(New PointF(50, -90), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.Equal(0, objPage.SelectedCount)
+            objView.ClickAt(New PointF(50, -50.5F), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.True(objPage.IsShapeSelected(objLine))
+
+            ' Dragging the end's grab spot moves it; undo puts it back, redo again.
+            objView.ClickAt(New PointF(80, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(80, -10), EditableView.ClickPosition.Sources.Pointer)
+            objView.ConcludeOngoing(True)
+            Assert.Equal(New PointF(80, -10), objLine.Vertices(1))
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Equal(New PointF(80, -50), objLine.Vertices(1))
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Redo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Equal(New PointF(80, -10), objLine.Vertices(1))
+
+            ' Deleting takes it off the page; undo puts it back.
+            objPage.SelectOnly(objLine)
+            frm.PerformVerb(frmMain.Verbs.Delete, EditableView.ClickPosition.Sources.VerbButton)
+            Assert.Empty(objPage.Shapes)
+            frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
+            Assert.Same(objLine, objPage.Shapes.Single)
+            ' Undoing the line's creation takes it away.
+            frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
+            frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
+            Assert.Empty(objPage.Shapes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Style_SetOnSelection_AndUndone()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ClickAt(New PointF(80, -60), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objLine As Shape = objView.CurrentPage.Shapes.Single
+            frm.PerformAction(New Config.Action(Parameters.LineColour, Color.Red.ToArgb))
+            Assert.Equal(Color.Red.ToArgb, objLine.LineStyle.Colour.ToArgb)
+            frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
+            Assert.Equal(Color.Black.ToArgb, objLine.LineStyle.Colour.ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HitTest_TopShapeFirst_AndOutlineTolerance()
+        TestApplication.Create("Ann")
+        Dim objPage As New Page
+        Dim objA As New Line With {.Vertices = New List(Of PointF) From {New PointF(0, -50), New PointF(100, -50)}}
+        Dim objB As New Line With {.Vertices = New List(Of PointF) From {New PointF(50, 0), New PointF(50, -100)}}
+        objPage.AddNew(objA, Nothing)
+        objPage.AddNew(objB, Nothing)
+        ' Where both cross, the one added last (on top) is found; HitTestAll finds both.
+        Assert.Same(objB, objPage.HitTest(New PointF(50, -50), 1))
+        Assert.Equal(2, objPage.HitTestAll(New PointF(50, -50), 1).Count)
+        ' A few pixels away still hits at a low zoom, not at a high one.
+        Assert.Same(objA, objPage.HitTest(New PointF(10, -51.5F), 2))
+        Assert.Null(objPage.HitTest(New PointF(10, -51.5F), 20))
+        ' A protected shape is not selected.
+        objB.Protect = Shape.ProtectOptions.Protect
+        Assert.Same(objA, objPage.HitTest(New PointF(50, -50), 1))
+    End Sub
+
+    <Fact>
+    Public Sub Intersections_RecordedOnBothShapes()
+        TestApplication.Create("Ann")
+        Dim objPage As New Page
+        Dim objA As New Line With {.Vertices = New List(Of PointF) From {New PointF(0, -50), New PointF(100, -50)}}
+        Dim objB As New Line With {.Vertices = New List(Of PointF) From {New PointF(30, 0), New PointF(30, -100)}}
+        objPage.AddNew(objA, Nothing)
+        objPage.AddNew(objB, Nothing)
+        Dim objCrossing As Intersection = objA.Intersections.Single
+        Assert.Same(objCrossing, objB.Intersections.Single)
+        Assert.True(Geometry.ApproxEqual(New PointF(30, -50), objCrossing.Position))
+        Assert.Same(objB, objCrossing.OtherShape(objA))
+        ' Deleting one shape takes the crossing off the other.
+        objPage.Delete(objB, Nothing)
+        Assert.Empty(objA.Intersections)
+    End Sub
+
+    <Fact>
+    Public Sub Snapping_ToGridAndToShapes()
+        TestApplication.Create("Ann")
+        Dim objPage As New Page
+        objPage.Paper = Paper.CreateNew(Paper.Papers.Square, Nothing)
+        Dim objGrid As New EditableView.ClickPosition(New PointF(23, -38), objPage, 2, Shape.SnapModes.Grid, Shape.SnapModes.Grid, Nothing, EditableView.ClickPosition.Sources.Pointer)
+        Assert.Equal(New PointF(20, -40), objGrid.Snapped)
+        Dim objLine As New Line With {.Vertices = New List(Of PointF) From {New PointF(10, -10), New PointF(90, -10)}}
+        objPage.AddNew(objLine, Nothing)
+        ' Near the end of the line the point snaps to it; far away it stays.
+        Dim objNear As New EditableView.ClickPosition(New PointF(91, -11), objPage, 2, Shape.SnapModes.Shape, Shape.SnapModes.Shape, Nothing, EditableView.ClickPosition.Sources.Pointer)
+        Assert.Equal(New PointF(90, -10), objNear.Snapped)
+        Dim objFar As New EditableView.ClickPosition(New PointF(50, -60), objPage, 2, Shape.SnapModes.Shape, Shape.SnapModes.Shape, Nothing, EditableView.ClickPosition.Sources.Pointer)
+        Assert.Equal(New PointF(50, -60), objFar.Snapped)
+        ' Angles snap to 15 degree steps about the base point.
+        Dim ptSnapped As PointF = Geometry.AngleSnapPoint(New PointF(100, -2), New PointF(0, 0), -1)
+        Assert.True(Geometry.ApproxEqual(New PointF(100, 0), ptSnapped))
+    End Sub
+
+End Class

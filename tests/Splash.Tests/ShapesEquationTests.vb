@@ -1,0 +1,60 @@
+''' <summary>
+''' The equation: typed text and structures laid out as a tree of fragments.
+''' </summary>
+Public Class ShapesEquationTests
+
+    Private Shared Function NewEquation(ByVal objPage As Page) As Equation
+        Dim objEquation As New Equation
+        objEquation.Start(New EditableView.ClickPosition(New PointF(20, -40), objPage, 2, Shape.SnapModes.Off, Shape.SnapModes.Off, Nothing, EditableView.ClickPosition.Sources.Pointer))
+        objPage.AddNew(objEquation, Nothing)
+        Return objEquation
+    End Function
+
+    <Fact>
+    Public Sub Typing_GrowsTheLine_AndBackspaceDeletes()
+        TestApplication.Create("Ann")
+        Dim objPage As New Page
+        Dim objEquation As Equation = NewEquation(objPage)
+        Assert.True(objEquation.HasCaret)
+        Dim sngEmpty As Single = objEquation.Bounds.Width
+        For Each ch As Char In "3+4"
+            objEquation.CombinedKey(Keys.None, ch, objPage, False, Nothing)
+        Next
+        Assert.Equal("3+4", objEquation.Text)
+        Assert.True(objEquation.Bounds.Width > sngEmpty)
+        ' The equation starts where it was clicked.
+        Assert.True(Math.Abs(objEquation.Bounds.Left - 20) < 2)
+        objEquation.CombinedKey(Keys.Back, ChrW(0), objPage, False, Nothing)
+        Assert.Equal("3+", objEquation.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Fraction_NumeratorAboveDenominator()
+        TestApplication.Create("Ann")
+        Dim objPage As New Page
+        Dim objEquation As Equation = NewEquation(objPage)
+        Dim objPosition As New EditableView.ClickPosition(PointF.Empty, objPage, 2, Shape.SnapModes.Off, Shape.SnapModes.Off, Nothing, EditableView.ClickPosition.Sources.VerbButton)
+        Assert.Equal(Shape.VerbResult.Continuing, objEquation.OtherVerb(objPosition, frmMain.Verbs.EquationDivide))
+        objEquation.TextType("1")
+        objEquation.CombinedKey(Keys.Down, ChrW(0), objPage, False, Nothing)
+        objEquation.TextType("2")
+        ' Two text fragments: the numerator "1" above the denominator "2", each centred over the other.
+        Dim objNumerator As Shape.Fragment = Nothing, objDenominator As Shape.Fragment = Nothing
+        For Each objFragment As Shape.Fragment In GetFragments(objEquation)
+            If objFragment.Text = "1" Then objNumerator = objFragment
+            If objFragment.Text = "2" Then objDenominator = objFragment
+        Next
+        Assert.NotNull(objNumerator)
+        Assert.NotNull(objDenominator)
+        Assert.True(objNumerator.Bounds.Bottom <= objDenominator.Bounds.Top + 0.01)
+        Assert.True(Math.Abs((objNumerator.Bounds.Left + objNumerator.Bounds.Right) - (objDenominator.Bounds.Left + objDenominator.Bounds.Right)) < 1)
+        ' Saved and read back, the fraction is the same.
+        Dim objCopy As Shape = objEquation.Clone
+        Assert.True(objCopy.IdenticalTo(objEquation))
+    End Sub
+
+    Private Shared Function GetFragments(ByVal objShape As Shape) As List(Of Shape.Fragment)
+        Return DirectCast(GetType(Shape).GetField("m_colFragments", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(objShape), List(Of Shape.Fragment))
+    End Function
+
+End Class

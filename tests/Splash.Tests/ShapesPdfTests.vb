@@ -1,0 +1,29 @@
+''' <summary>
+''' Issue 13, job 6: a page exported as PDF through Obmevel.
+''' </summary>
+Public Class ShapesPdfTests
+
+    <Fact>
+    Public Sub Page_ExportedAsPdf_WithItsText()
+        TestApplication.Create("Ann")
+        Dim objPage As New Page
+        objPage.AddNew(New Line With {.Vertices = New List(Of PointF) From {New PointF(10, -10), New PointF(190, -280)}}, Nothing)
+        Dim objEquation As New Equation
+        objEquation.Start(New EditableView.ClickPosition(New PointF(30, -60), objPage, 2, Shape.SnapModes.Off, Shape.SnapModes.Off, Nothing, EditableView.ClickPosition.Sources.Pointer))
+        objEquation.TextType("12345")
+        Shape.CaretDestroy()
+        objPage.AddNew(objEquation, Nothing)
+
+        Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "page.pdf")
+        PDFSupport.ExportPage(objPage, strFile)
+
+        Assert.True(File.ReadAllText(strFile).StartsWith("%PDF"))
+        Dim objInfo As New ProcessStartInfo("pdftotext", """" & strFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using objProcess As Process = Process.Start(objInfo)
+            Dim strText As String = objProcess.StandardOutput.ReadToEnd
+            objProcess.WaitForExit()
+            Assert.Contains("12345", strText)
+        End Using
+    End Sub
+
+End Class
