@@ -18,8 +18,8 @@ Public Class ShapesPdfTests
         PDFSupport.ExportPage(objPage, strFile)
 
         Assert.True(File.ReadAllText(strFile).StartsWith("%PDF"))
-        Dim objInfo As New ProcessStartInfo("pdftotext", """" & strFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using objProcess As Process = Process.Start(objInfo)
+        Dim objInfo As New Diagnostics.ProcessStartInfo("pdftotext", """" & strFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using objProcess As Diagnostics.Process = Diagnostics.Process.Start(objInfo)
             Dim strText As String = objProcess.StandardOutput.ReadToEnd
             objProcess.WaitForExit()
             Assert.Contains("12345", strText)
