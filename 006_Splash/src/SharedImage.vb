@@ -40,9 +40,25 @@ Public Class SharedImage
         End Get
     End Property
 
-    Public Function GetImage() As Image
-        If IsLightweight Then Return DirectCast(GUIUtilities.RM.GetObject(m_strResourceName), Image)
-        Return m_objMemoryImage.GetImage
+    Private ReadOnly m_colSized As New Dictionary(Of Integer, Image)
+
+    ''' <summary>
+    ''' The image, or with intSize a copy no larger than intSize pixels either way (kept for reuse).
+    ''' </summary>
+    Public Function GetImage(Optional ByVal intSize As Integer = 0) As Image
+        Dim img As Image
+        If IsLightweight Then
+            img = DirectCast(GUIUtilities.RM.GetObject(m_strResourceName), Image)
+        Else
+            img = m_objMemoryImage.GetImage
+        End If
+        If intSize <= 0 OrElse img Is Nothing OrElse (img.Width <= intSize AndAlso img.Height <= intSize) Then Return img
+        If Not m_colSized.ContainsKey(intSize) Then
+            Dim szSmall As New Size(intSize, intSize)
+            GUIUtilities.CalcDestSize(img.Size, szSmall, 1)
+            m_colSized.Add(intSize, GUIUtilities.ResizeImage(img, New Size(Math.Max(1, szSmall.Width), Math.Max(1, szSmall.Height))))
+        End If
+        Return m_colSized(intSize)
     End Function
 
     Public ReadOnly Property Size As Size
