@@ -23,6 +23,10 @@ Public Class Line
         Return Strings.Item("Info_Length", False) & ": " & Measure.FormatLength(Geometry.DistanceBetween(Vertices(0), Vertices(1)))
     End Function
 
+    Public Overrides Sub LegacyLoad(ByVal objFile As LegacyReader)
+        LegacyLoadLineData(objFile, LegacyReader.ShapeStructure.LoadShape(objFile))
+    End Sub
+
     Public Overrides Function Cut(ByVal objScissors As Scissors, ByVal objTransaction As Transaction) As List(Of Shape)
         If Vertices.Count <> 2 Then Return Nothing
         Dim sngParam As Single

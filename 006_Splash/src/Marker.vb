@@ -70,6 +70,16 @@ Public Class Marker
         End Select
     End Sub
 
+    Public Overrides Sub LegacyLoad(ByVal objFile As LegacyReader)
+        Dim objStructure As LegacyReader.ShapeStructure = LegacyReader.ShapeStructure.LoadPoint(objFile)
+        Vertices = New List(Of PointF) From {objStructure.SinglePoint}
+        m_intDefinedVertices = 1
+        MarkerStyle.MarkerType = CType(CByte(objStructure.wStyle Mod 5), MarkerStyleC.Types)
+        MarkerStyle.Size = CByte(Math.Max(1, Math.Min(255, objStructure.wSize \ 10)))
+        LineStyle.Colour = objStructure.dwColour
+        Status = StatusValues.Complete
+    End Sub
+
     Public Overrides Sub Load(ByVal reader As DataReader)
         MyBase.Load(reader)
         MarkerStyle.MarkerType = CType(reader.ReadByte, MarkerStyleC.Types)

@@ -57,38 +57,43 @@ Public MustInherit Class Shape
     ''' </summary>
     Public Enum Shapes As Integer
         Undefined = 0
-        Selector = 1
-        Line = 2
-        Arc = 3
-        Circle = 4
-        Semicircle = 5
-        Ellipse = 6
-        Pie = 7
-        Marker = 8
-        TextLine = 9
-        InfiniteLine = 10
-        Scissors = 11
-        Protractor = 12
-        NumberLine = 13
-        NumberArcLine = 14
-        NumberArc = 15
-        NumberGrid = 16
-        HundredGrid = 17
-        Equation = 18
-        Splatter = 19
-        Stamp = 20
-        Ant = 21
-        JigsawPiece = 22
-        Crayon = 23
-        Acrylic = 24
-        Chalk = 25
-        TransformMove = 40
-        TransformCopy = 41
-        TransformMirror = 42
-        TransformRotate = 43
-        TransformScale = 44
-        TransformLinearScale = 45
-        TransformMoveVH = 46
+        ' The kinds which existed in the old file format keep its record numbers (LegacyReader
+        ' reads a record of type n as Shapes n).
+        Selector = 2
+        Line = 4
+        ' Old files' arrows, loaded as lines with an arrowhead.
+        Arrow = 6
+        Circle = 16
+        Ellipse = 17
+        Semicircle = 18
+        TextLine = 19
+        Pie = 38
+        Marker = 39
+        ' Later kinds, above the old record numbers.
+        Arc = 60
+        InfiniteLine = 61
+        Scissors = 62
+        Protractor = 63
+        NumberLine = 64
+        NumberArcLine = 65
+        NumberArc = 66
+        NumberGrid = 67
+        HundredGrid = 68
+        Equation = 69
+        Splatter = 70
+        Stamp = 71
+        Ant = 72
+        JigsawPiece = 73
+        Crayon = 74
+        Acrylic = 75
+        Chalk = 76
+        TransformMove = 80
+        TransformCopy = 81
+        TransformMirror = 82
+        TransformRotate = 83
+        TransformScale = 84
+        TransformLinearScale = 85
+        TransformMoveVH = 86
     End Enum
 
     Public Enum VerbResult
@@ -228,6 +233,8 @@ Public MustInherit Class Shape
     Public Shared Function CreateShape(ByVal eShape As Shapes) As Shape
         Select Case eShape
             Case Shapes.Line : Return New Line
+            Case Shapes.Arrow : Return New Arrow
+            Case Shapes.Marker : Return New Marker
             Case Shapes.InfiniteLine : Return New InfiniteLine
             Case Shapes.Scissors : Return New Scissors
             Case Shapes.Pie : Return New Pie
