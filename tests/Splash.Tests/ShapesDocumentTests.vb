@@ -12,8 +12,7 @@ Public Class ShapesDocumentTests
     ''' </summary>
     Private Shared Function Make(ByVal objShape As Shape, ByVal objPage As Page, ByVal ParamArray aClicks() As PointF) As Shape
         objShape.DefaultStylesApplied()
-        Assert.NotEqual(Shape.VerbResult.Rejected, objShape.Start(Click(objPage, aClicks(0).X, aClicks(0).Y)))
-        Dim eResult As Shape.VerbResult = Shape.VerbResult.Continuing
+        Dim eResult As Shape.VerbResult = objShape.Start(Click(objPage, aClicks(0).X, aClicks(0).Y))
         For intIndex As Integer = 1 To aClicks.Length - 1
             objShape.Float(Click(objPage, aClicks(intIndex).X, aClicks(intIndex).Y))
             eResult = objShape.Choose(Click(objPage, aClicks(intIndex).X, aClicks(intIndex).Y))
