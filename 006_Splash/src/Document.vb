@@ -38,16 +38,17 @@ Public Class Document
     End Enum
 
     ''' <summary>
-    ''' What the resource lists show of a worksheet: ages, subject, topic and flags.
+    ''' What the resource lists show of a worksheet: ages, subject, topic and flags (a value, copied
+    ''' into the package indexes).
     ''' </summary>
-    Public Class WorksheetInfo
+    Public Structure WorksheetInfo
         ''' <summary>
         ''' The ages, e.g. "5-7" (or "" for any).
         ''' </summary>
-        Public AgeRange As String = ""
-        Public Subject As Subjects = Subjects.Maths
-        Public Topic As String = ""
-        Public UserFlag As UserFlags = UserFlags.None
+        Public AgeRange As String
+        Public Subject As Subjects
+        Public Topic As String
+        Public UserFlag As UserFlags
 
         Public ReadOnly Property MinimumAge As Integer
             Get
@@ -105,10 +106,7 @@ Public Class Document
             End Get
         End Property
 
-        Public Function Clone() As WorksheetInfo
-            Return DirectCast(MemberwiseClone(), WorksheetInfo)
-        End Function
-    End Class
+    End Structure
 #End Region
 
 #Region " Fields "
@@ -569,7 +567,7 @@ Public Class Document
     Public Overrides Sub CopyFrom(ByVal objOther As Datum, ByVal eDepth As CopyDepth, ByVal mapID As Mapping)
         MyBase.CopyFrom(objOther, eDepth, mapID)
         Dim objDocument As Document = DirectCast(objOther, Document)
-        Info = objDocument.Info.Clone
+        Info = objDocument.Info
         ActivityID = objDocument.ActivityID
         ActivityIcon = objDocument.ActivityIcon
         ProtectionMode = objDocument.ProtectionMode
