@@ -8,6 +8,7 @@ Public Class ShapesEditorTests
         TestApplication.Create("Ann")
         Dim frm As New frmMain With {.Size = New Size(800, 600)}
         Dim objDocument As New Document(False)
+        Misc.AM.CurrentDocument = objDocument
         frm.DisplayDocument(objDocument)
         objView = frm.Controls.OfType(Of EditableView).Single
         objView.FitPage = False
@@ -57,6 +58,38 @@ Public Class ShapesEditorTests
             frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
             frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
             Assert.Empty(objPage.Shapes)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Every tool of the toolbar places its shape with clicks in the view, and the page with all
+    ''' of them draws.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryTool_PlacesAShape_AndThePageDraws()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            Dim intY As Single = -20
+            For Each eTool As Shape.Shapes In {Shape.Shapes.Line, Shape.Shapes.InfiniteLine, Shape.Shapes.Pie, Shape.Shapes.Protractor, Shape.Shapes.NumberLine,
+                                                Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid, Shape.Shapes.Equation}
+                Dim intBefore As Integer = objPage.Count
+                frm.PerformAction(New Config.Action(eTool))
+                objView.ClickAt(New PointF(20, intY), EditableView.ClickPosition.Sources.Pointer, False, False)
+                ' Typed content, which cells and equations need (other shapes ignore it).
+                objView.KeyPressed(Keys.None, "7"c, False)
+                objView.FloatAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer)
+                objView.ClickAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer, False, False)
+                objView.FloatAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer)
+                objView.ClickAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer, False, False)
+                objView.ConcludeOngoing(True)
+                Assert.True(objPage.Count > intBefore, eTool.ToString)
+                Assert.Contains(objPage.Shapes, Function(X) X.Shape = eTool)
+                intY -= 30
+            Next
+            Using bmp As Image = objPage.GenerateThumbnail(400, 96)
+                Assert.Equal(400, Math.Max(bmp.Width, bmp.Height))
+            End Using
         End Using
     End Sub
 
