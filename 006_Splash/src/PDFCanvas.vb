@@ -71,7 +71,7 @@ Public Class PDFCanvas
 
         Public Sub New(ByVal col As Color, Optional ByVal sngWidth As Single = 1.0F)
 
-            Pen = New Obmevel.Graphics.Pen(col, sngWidth, Obmevel.Graphics.DashStyle.Solid, Obmevel.Graphics.LineCap.Butt, Obmevel.Graphics.LineJoin.Miter, 10.0F)
+            Pen = New Obmevel.Graphics.Pen(col, sngWidth, Obmevel.Graphics.DashStyle.Solid, Obmevel.Graphics.LineCap.Flat, Obmevel.Graphics.LineJoin.Miter, 10.0F)
 
         End Sub
 
@@ -101,10 +101,10 @@ Public Class PDFCanvas
 
         Public Overrides Property EndCap() As Drawing2D.LineCap
             Get
-                Return Pen.Cap
+                Return PDFSupport.ToNet(Pen.Cap)
             End Get
             Set(ByVal value As Drawing2D.LineCap)
-                Pen = New Obmevel.Graphics.Pen(Pen.Color, Pen.Width, Pen.Style, value, Pen.Join, Pen.MiterLimit)
+                Pen = New Obmevel.Graphics.Pen(Pen.Color, Pen.Width, Pen.Style, PDFSupport.ToObmevel(value), Pen.Join, Pen.MiterLimit)
             End Set
         End Property
 
@@ -581,7 +581,7 @@ Public Class PDFCanvas
 
         ' objStroke must be a PDFStroke from CreateStroke, because its Pen is read directly.
         m_objCanvas.Pen = CType(objStroke, PDFStroke).Pen
-        m_objCanvas.DrawArc(rctBounds.X, rctBounds.Y, rctBounds.Width, rctBounds.Height, sngStartAngle, sngEndAngle, Obmevel.Graphics.PaintMode.Outline)
+        m_objCanvas.DrawArc(rctBounds.X, rctBounds.Y, rctBounds.Width, rctBounds.Height, sngStartAngle, sngEndAngle, Obmevel.Graphics.PaintMode.Stroke)
 
     End Sub
 
@@ -623,8 +623,8 @@ Public Class PDFCanvas
         ' means outline and fill. With neither, the shape is filled with whatever brush was
         ' last set.
         m_objCanvas.DrawEllipse(rct, If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                        If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                           Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                        If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                           Obmevel.Graphics.PaintMode.FillStroke)))
 
     End Sub
 
@@ -642,8 +642,8 @@ Public Class PDFCanvas
         If Not objFill Is Nothing Then SetBrush(objFill)
 
         m_objCanvas.StartShape(If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                 If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                    Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                 If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                    Obmevel.Graphics.PaintMode.FillStroke)))
 
         ' A figure start moves to the element's first point before its segment is added.
         ' Points(0) is always the segment start, so lines and curves read from index 1.
@@ -670,8 +670,8 @@ Public Class PDFCanvas
         If Not objStroke Is Nothing Then m_objCanvas.Pen = CType(objStroke, PDFStroke).Pen
         If Not objFill Is Nothing Then SetBrush(objFill)
         m_objCanvas.DrawPolygon(New Obmevel.Graphics.PointCollection(aPoints), If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                                                         If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                                                            Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                                                         If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                                                            Obmevel.Graphics.PaintMode.FillStroke)))
 
     End Sub
 
@@ -680,8 +680,8 @@ Public Class PDFCanvas
         If Not objStroke Is Nothing Then m_objCanvas.Pen = CType(objStroke, PDFStroke).Pen
         If Not objFill Is Nothing Then SetBrush(objFill)
         m_objCanvas.DrawRectangle(rct, If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                          If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                             Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                          If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                             Obmevel.Graphics.PaintMode.FillStroke)))
 
     End Sub
 

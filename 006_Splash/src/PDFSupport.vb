@@ -8,7 +8,7 @@ Module PDFSupport
     End Function
 
     <DebuggerStepThrough()> Public Function ToObmevel(ByVal pt As PointF) As Obmevel.Graphics.Point
-        Return New Obmevel.Graphics.Point(pt)
+        Return New Obmevel.Graphics.Point(pt.X, pt.Y)
     End Function
 
     <DebuggerStepThrough()> Public Function ToNet(ByVal col As Obmevel.Graphics.Color) As Color
@@ -19,9 +19,7 @@ Module PDFSupport
     <DebuggerStepThrough()> Public Function ToObmevelHorizontal(ByVal eAlignment As StringAlignment) As Obmevel.Report.HorizontalAlignment
         Select Case eAlignment
             Case StringAlignment.Near : Return Obmevel.Report.HorizontalAlignment.Left
-            ' Obmevel spells this member Centred for horizontal alignment but Centre for vertical
-            ' alignment.
-            Case StringAlignment.Center : Return Obmevel.Report.HorizontalAlignment.Centred
+            Case StringAlignment.Center : Return Obmevel.Report.HorizontalAlignment.Center
             Case StringAlignment.Far : Return Obmevel.Report.HorizontalAlignment.Right
             Case Else : Throw New ArgumentException
         End Select
@@ -30,7 +28,7 @@ Module PDFSupport
     <DebuggerStepThrough()> Public Function ToObmevelVertical(ByVal eAlignment As StringAlignment) As Obmevel.Report.VerticalAlignment
         Select Case eAlignment
             Case StringAlignment.Near : Return Obmevel.Report.VerticalAlignment.Top
-            Case StringAlignment.Center : Return Obmevel.Report.VerticalAlignment.Centre
+            Case StringAlignment.Center : Return Obmevel.Report.VerticalAlignment.Middle
             Case StringAlignment.Far : Return Obmevel.Report.VerticalAlignment.Bottom
             Case Else : Throw New ArgumentException
         End Select
@@ -85,6 +83,27 @@ Module PDFSupport
     End Function
 
     ''' <summary>
+    ''' The three caps Obmevel draws map one to one.
+    ''' </summary>
+    <DebuggerStepThrough()> Public Function ToObmevel(ByVal eCap As Drawing2D.LineCap) As Obmevel.Graphics.LineCap
+        Select Case eCap
+            Case Drawing2D.LineCap.Flat : Return Obmevel.Graphics.LineCap.Flat
+            Case Drawing2D.LineCap.Round : Return Obmevel.Graphics.LineCap.Round
+            Case Drawing2D.LineCap.Square : Return Obmevel.Graphics.LineCap.Square
+            Case Else : Throw New ArgumentException
+        End Select
+    End Function
+
+    <DebuggerStepThrough()> Public Function ToNet(ByVal eCap As Obmevel.Graphics.LineCap) As Drawing2D.LineCap
+        Select Case eCap
+            Case Obmevel.Graphics.LineCap.Flat : Return Drawing2D.LineCap.Flat
+            Case Obmevel.Graphics.LineCap.Round : Return Drawing2D.LineCap.Round
+            Case Obmevel.Graphics.LineCap.Square : Return Drawing2D.LineCap.Square
+            Case Else : Throw New ArgumentException
+        End Select
+    End Function
+
+    ''' <summary>
     ''' Writes one page of a document as a PDF file: the page's background, paper and shapes drawn
     ''' through PDFCanvas onto an Obmevel report canvas the size of the page.
     ''' </summary>
@@ -93,7 +112,7 @@ Module PDFSupport
         Const POINTSPERMM As Single = 72.0F / 25.4F
         Dim sngWidth As Single = objPage.Size.Width * POINTSPERMM, sngHeight As Single = objPage.Size.Height * POINTSPERMM
         Dim objReport As New Obmevel.Report.Report
-        Dim objSection As Obmevel.Report.ISection = objReport.AddSection()
+        Dim objSection As Obmevel.Report.Section.ISection = objReport.AddSection()
         objSection.Size = New Obmevel.Report.PageSize(sngWidth, sngHeight)
         Dim objCanvas As Obmevel.Report.ICanvas = objSection.AddCanvas()
         objCanvas.Width = New Obmevel.Report.DirectWidth(sngWidth)

@@ -10,9 +10,9 @@ Public Class ShapesPdfTests
         objPage.AddNew(New Line With {.Vertices = New List(Of PointF) From {New PointF(10, -10), New PointF(190, -280)}}, Nothing)
         Dim objEquation As New Equation
         objEquation.Start(New EditableView.ClickPosition(New PointF(30, -60), objPage, 2, Shape.SnapModes.Off, Shape.SnapModes.Off, Nothing, EditableView.ClickPosition.Sources.Pointer))
+        objPage.AddNew(objEquation, Nothing)
         objEquation.TextType("12345")
         Shape.CaretDestroy()
-        objPage.AddNew(objEquation, Nothing)
 
         Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "page.pdf")
         PDFSupport.ExportPage(objPage, strFile)
