@@ -472,6 +472,12 @@ Public Class PDFCanvas
         Try
             Using objFonts As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion\Fonts", False)
 
+                ' Without the Windows list (other systems), fontconfig lists the font files.
+                If objFonts Is Nothing Then
+                    ScanFontconfig()
+                    Return
+                End If
+
                 For Each strFont As String In objFonts.GetValueNames()
 
                     If Not strFont = "" AndAlso Not strFont.Contains("(OpenType)") AndAlso strFont.Contains("(TrueType)") Then
@@ -506,6 +512,28 @@ Public Class PDFCanvas
         Catch ex As Exception
             Misc.LogSubError("Failed to scan fonts in registry for PDF: " & ex.ToString(), False, False)
         End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' Records the TrueType files which fontconfig lists (fc-list), by family and style as the
+    ''' registry scan does.
+    ''' </summary>
+    Private Shared Sub ScanFontconfig()
+
+        Dim objInfo As New ProcessStartInfo("fc-list", "--format ""%{family[0]}|%{style[0]}|%{file}\n""") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using objProcess As Process = Process.Start(objInfo)
+            For Each strLine As String In objProcess.StandardOutput.ReadToEnd().Split(ChrW(10))
+                Dim aParts() As String = strLine.Split("|"c)
+                If aParts.Length <> 3 OrElse Not aParts(2).EndsWith(".ttf", StringComparison.OrdinalIgnoreCase) Then Continue For
+                Dim eStyle As FontStyle = FontStyle.Regular
+                If aParts(1).Contains("Bold") Then eStyle = eStyle Or FontStyle.Bold
+                If aParts(1).Contains("Italic") OrElse aParts(1).Contains("Oblique") Then eStyle = eStyle Or FontStyle.Italic
+                Dim intKey As Integer = FontKey(aParts(0), eStyle)
+                If Not FontFiles.ContainsKey(intKey) Then FontFiles.Add(intKey, aParts(2))
+            Next
+            objProcess.WaitForExit()
+        End Using
 
     End Sub
 
