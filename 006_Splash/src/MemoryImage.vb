@@ -6,7 +6,7 @@ Imports System.IO
 ''' </summary>
 Public Class MemoryImage
 
-    Private ReadOnly m_aData() As Byte
+    Private m_aData() As Byte
     Private m_img As Image
 
     Public Sub New(ByVal aData() As Byte)
@@ -85,7 +85,27 @@ Public Class MemoryImage
     End Property
 
     ''' <summary>
-    ''' The bytes are never changed, so the copy shares them.
+    ''' Replaces the image by a PNG of the given size, which it fills, scaled and cropped at the centre.
+    ''' </summary>
+    Public Sub ChangeToBitmap(ByVal szNew As Size)
+        Dim img As Image = GetImage()
+        Dim sngScale As Single = CSng(Math.Max(szNew.Width / img.Width, szNew.Height / img.Height))
+        Dim szScaled As New SizeF(img.Width * sngScale, img.Height * sngScale)
+        Using bmp As New Bitmap(szNew.Width, szNew.Height, Imaging.PixelFormat.Format32bppArgb)
+            Using gr As Graphics = Graphics.FromImage(bmp)
+                gr.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                gr.DrawImage(img, (szNew.Width - szScaled.Width) / 2, (szNew.Height - szScaled.Height) / 2, szScaled.Width, szScaled.Height)
+            End Using
+            Using objStream As New MemoryStream
+                bmp.Save(objStream, Imaging.ImageFormat.Png)
+                m_aData = objStream.ToArray
+            End Using
+        End Using
+        m_img = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' The bytes are never changed in place (ChangeToBitmap replaces them), so the copy shares them.
     ''' </summary>
     Public Function Clone() As MemoryImage
         Return New MemoryImage(m_aData)
