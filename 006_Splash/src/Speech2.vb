@@ -29,10 +29,11 @@ Public Class Speech2
     ''' <summary>
     ''' Starts speaking the text, stopping anything still being spoken
     ''' </summary>
-    Public Sub Speak(ByVal strText As String)
+    ''' <param name="objConfig">Settings to speak with; the current ones if not given</param>
+    Public Sub Speak(ByVal strText As String, Optional ByVal objConfig As AppliedConfig = Nothing)
         If m_objEngine Is Nothing Then Exit Sub
         Try
-            Dim objConfig As AppliedConfig = Misc.AM.CurrentConfig
+            If objConfig Is Nothing Then objConfig = Misc.AM.CurrentConfig
             Dim intVoice As Integer = Voices.IndexOf(objConfig.ReadString(Config.Speech_Voice))
             If intVoice >= 0 Then m_objEngine.SelectVoice(intVoice)
             m_objEngine.SetVolume(objConfig.ReadInteger(Config.Speech_Volume, 100))

@@ -143,7 +143,7 @@ Public Class cfgShapeSequence
             m_objConfig.ShapeSequence = Nothing
         Else
             ' The visual order of lstSequence becomes the saved order.
-            m_objConfig.ShapeSequence = (From t As ShapeTile In lstSequence Select t.ID).ToArray
+            m_objConfig.ShapeSequence = (From t As ShapeTile In lstSequence.Cast(Of ShapeTile)() Select t.ID).ToArray
         End If
         ' Reset m_bolChanged
         m_bolChanged = False

@@ -600,7 +600,7 @@ Public Class cfgShapes
 
     Private Sub SetAllShapes(ByVal eState As TriState)
 
-        For Each eShape As Shapes In UserShapes
+        For Each eShape As Shapes In w.UserShapes
             ' The Selector shape is never forced on or off by the bulk action; it can only be
             ' reset to default.
             If eShape <> Shapes.Selector Or eState = TriState.UseDefault Then

@@ -2,6 +2,7 @@ Public Class frmEditConfig
     'To set advanced mode and pass it back again
     Friend Shared Advanced As Boolean = False
     Enum Sections
+        None = -1
         Intro
         Access
         Shapes
