@@ -107,6 +107,7 @@ Public Class Config
     Friend Const Pinch_Zoom As String = "Pinch_Zoom"
     Friend Const Tally_AlwaysGrid As String = "Tally_AlwaysGrid"
     Friend Const Measure_Indicator_Colour As String = "Measure_Indicator_Colour"
+    Friend Const Length_Multiplier As String = "Length_Multiplier"
 
     Public Shared SystemConfig As Config
 
@@ -322,6 +323,16 @@ Public Class Config
             Return Picture.GetImage
         End If
     End Function
+
+    ''' <summary>
+    ''' The factor by which lengths on the document's pages are scaled; 1 unless set.
+    ''' </summary>
+    Public ReadOnly Property LengthMultiplier As Single
+        Get
+            If Not HasValue(Length_Multiplier) Then Return 1
+            Return ReadSingle(Length_Multiplier)
+        End Get
+    End Property
 
     Public Function HasValue(strKey As String) As Boolean
         Return Values.ContainsKey(strKey)
