@@ -81,12 +81,12 @@ Public Class cfgDisplay
 
     ' Link to customise action buttons
     Private Sub lnkButtonStyleAction_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkButtonStyleAction.LinkClicked
-        frmUserButtonStyle.Display(m_objConfig, frmUserButtonStyle.enumButtonStyle.ActionButtons)
+        If frmUserButtonStyle.Display(m_objConfig, frmUserButtonStyle.enumButtonStyle.ActionButtons) = DialogResult.OK Then WrittenToCurrent()
     End Sub
 
     ' Link to customise selected-object buttons
     Private Sub lnkButtonStyleSelection_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkButtonStyleSelection.LinkClicked
-        frmUserButtonStyle.Display(m_objConfig, frmUserButtonStyle.enumButtonStyle.SelectionButtons)
+        If frmUserButtonStyle.Display(m_objConfig, frmUserButtonStyle.enumButtonStyle.SelectionButtons) = DialogResult.OK Then WrittenToCurrent()
     End Sub
 
     ' Toolbar size combo changed
