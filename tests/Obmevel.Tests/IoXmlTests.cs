@@ -13,6 +13,11 @@ namespace Obmevel.Tests
     /// </summary>
     public class IoXmlTests
     {
+        /// <summary>
+        /// A one-pixel PNG.
+        /// </summary>
+        private const string RedPixel = "iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAIAAACQd1PeAAAADElEQVR4nGP4z8AAAAMBAQDJ/pLvAAAAAElFTkSuQmCC";
+
         private static Report.Report Sample()
         {
             var report = new Report.Report();
@@ -23,6 +28,19 @@ namespace Obmevel.Tests
             var text = section.AddText();
             text.AddContent("Plain words and ");
             text.AddContent("bold words.", new Style(new ArialBold(14), Brushes.Black), null);
+
+            section.AddHeader().AddPageNumber(500, 20);
+            var list = section.AddList();
+            list.AddItem().AddText().AddContent("First item");
+            list.AddItem().AddText().AddContent("Second item");
+            section.AddImage(new Obmevel.Graphics.Image(new MemoryStream(Convert.FromBase64String(RedPixel))));
+            var canvas = section.AddCanvas();
+            canvas.Height = Height.Parse("40");
+            canvas.Pen = Pens.Black;
+            canvas.DrawLine(0, 0, 100, 30);
+            canvas.Font = new Arial(10);
+            canvas.Brush = Brushes.Black;
+            canvas.DrawString(10, 20, "Canvas words");
 
             var grid = section.AddGrid();
             grid.AddColumn();
@@ -101,6 +119,8 @@ namespace Obmevel.Tests
             Assert.Contains("Plain words and bold words.", text);
             Assert.Contains("Apples", text);
             Assert.Contains("Inside a box.", text);
+            Assert.Contains("Second item", text);
+            Assert.Contains("Canvas words", text);
         }
 
         [Fact]
