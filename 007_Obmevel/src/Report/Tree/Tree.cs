@@ -4,7 +4,7 @@ namespace Obmevel.Report.Tree
     /// Root of a tree. It is measured like a Node but adds width, spacings and an optional fixed
     /// location. Every Node below it uses its Indent and Interval.
     /// </summary>
-    class Tree : Node, ITree
+    class Tree : Node, ITree, IChain
     {
         #region DefaultLines Property
         public static Lines DefaultLines
@@ -217,7 +217,7 @@ namespace Obmevel.Report.Tree
 
                 MeasureResult result = element.Measure(area, graphics, currentBreakApart);
 
-                if (result != MeasureResult.None)
+                if (result != MeasureResult.All)
                 {
                     if (_keepSolid && !breakApart)
                     {
@@ -294,7 +294,7 @@ namespace Obmevel.Report.Tree
             {
                 MeasureResult result = _nodes[i].Measure(area, graphics, workingBreakApart);
 
-                if (result != MeasureResult.None)
+                if (result != MeasureResult.All)
                 {
                     if (_keepSolid && !breakApart)
                     {
