@@ -22,6 +22,16 @@ namespace Obmevel.Tests
             }
         }
 
+        /// <summary>
+        /// The page margins keep the text clear of the evaluation notice in the top corner.
+        /// </summary>
+        private static Report.Text.IText NewText(Report.Report report)
+        {
+            var section = report.AddSection();
+            section.Spacings = new Spacings(36);
+            return section.AddText();
+        }
+
         private static void AssertPublished(Report.Report report, string words)
         {
             string file = System.IO.Path.GetTempFileName();
@@ -42,7 +52,7 @@ namespace Obmevel.Tests
         public void HtmlFragmentBecomesStyledText()
         {
             var report = new Report.Report();
-            report.AddSection().AddText().AddHTMLContent("<p>Fish &amp; <b>chips</b> <i>today</i></p>");
+            NewText(report).AddHTMLContent("<p>Fish &amp; <b>chips</b> <i>today</i></p>");
 
             AssertPublished(report, "Fish & chips today");
         }
@@ -52,7 +62,7 @@ namespace Obmevel.Tests
         {
             var report = new Report.Report();
             string rtf = @"{\rtf1\ansi{\fonttbl{\f0\fswiss Arial;}}\f0\fs24 Fish and {\b chips} today\par}";
-            report.AddSection().AddText().AddRTFContent(new MemoryStream(Encoding.ASCII.GetBytes(rtf)));
+            NewText(report).AddRTFContent(new MemoryStream(Encoding.ASCII.GetBytes(rtf)));
 
             AssertPublished(report, "Fish and chips today");
         }

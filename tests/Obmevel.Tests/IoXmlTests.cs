@@ -24,6 +24,8 @@ namespace Obmevel.Tests
             report.Info.Title = "XML sample";
             report.Info.Created = report.Info.Modified = new DateTime(2020, 1, 2, 3, 4, 5);
             var section = report.AddSection();
+            // The margins keep the text clear of the evaluation notice in the top corner.
+            section.Spacings = new Spacings(36);
 
             var text = section.AddText();
             text.AddContent("Plain words and ");
