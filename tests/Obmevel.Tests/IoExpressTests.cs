@@ -66,6 +66,7 @@ namespace Obmevel.Tests
                 string text = CoreOutputTests.PdfText(file);
                 Assert.Contains("Plain words and bold words.", text);
                 Assert.Contains("A label", text);
+                Assert.Contains("[evaluation version]", text);
             }
             finally
             {

@@ -208,6 +208,8 @@ namespace Obmevel.Express
 			foreach (Element element in _content) {
 				element.Draw(graphics);
 			}
+			// Every drawn page carries the evaluation notice, as the report writer's pages do.
+			Obmevel.Misc.Eval.Draw(graphics);
 		}
 
 		//-------------------------------------------------
