@@ -35,6 +35,16 @@ namespace Obmevel.Tests
             var list = section.AddList();
             list.AddItem().AddText().AddContent("First item");
             list.AddItem().AddText().AddContent("Second item");
+            var node = section.AddTree().AddNode();
+            node.AddText().AddContent("Tree node");
+            node.AddNode().AddText().AddContent("Child node");
+            var flow = section.AddFlow();
+            flow.AddColumn();
+            flow.AddColumn();
+            flow.AddText().AddContent("Left column");
+            flow.AddColumnBreak();
+            flow.AddText().AddContent("Right column");
+            section.AddSlot().AddCell().AddText().AddContent("Slot cell");
             section.AddImage(new Obmevel.Graphics.Image(new MemoryStream(Convert.FromBase64String(RedPixel))));
             var canvas = section.AddCanvas();
             canvas.Height = Height.Parse("40");
@@ -123,6 +133,8 @@ namespace Obmevel.Tests
             Assert.Contains("Inside a box.", text);
             Assert.Contains("Second item", text);
             Assert.Contains("Canvas words", text);
+            Assert.Contains("Child node", text);
+            Assert.Contains("Right column", text);
         }
 
         [Fact]
