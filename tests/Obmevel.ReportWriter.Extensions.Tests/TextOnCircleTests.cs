@@ -16,6 +16,8 @@ namespace Obmevel.ReportWriter.Extensions.Tests
         private static Report.Report Sample()
         {
             var report = new Report.Report();
+            // XML keeps whole seconds, so fixed dates let the saved report compare with its reload.
+            report.Info.Created = report.Info.Modified = new DateTime(2020, 1, 2, 3, 4, 5);
             report.RegisterExtensionFactory("circle", new TextOnCircleFactory("circle"));
             var section = report.AddSection();
             // Page margins keep the content clear of the evaluation notice in the top corner.
