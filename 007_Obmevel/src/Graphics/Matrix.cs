@@ -118,7 +118,7 @@ namespace Obmevel.Graphics
             // is a to f and the right operand is g to l. Prepend computes matrix times this, and
             // Append computes this times matrix.
             float a, b, c, d, e, f, g, h, i, j, k, l;
-            if (order == MatrixOrder.Prepend)
+            if (order == MatrixOrder.Append)
             {
                 a = this.M11;
                 b = this.M12;
