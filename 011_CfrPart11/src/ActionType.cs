@@ -31,5 +31,9 @@ namespace CfrPart11
         /// the approval of this item has been undone
         /// </summary>
         UndoApprove,
+        /// <summary>
+        /// the item was created: the same entry as AddImage, the first version
+        /// </summary>
+        Creation = AddImage,
     }
 }

@@ -1,3 +1,4 @@
+using System;
 using System.Diagnostics;
 using System.IO;
 using System.Reflection;
@@ -23,6 +24,10 @@ namespace CfrPart11
 			{
 				Process process = new Process ();
 				process.StartInfo = new ProcessStartInfo(exe, arguments);
+				// Mono cannot shell-open a document, so off Windows a file that is not a program goes
+				// to the desktop's opener.
+				if (Environment.OSVersion.Platform == PlatformID.Unix && !exe.EndsWith(".exe", StringComparison.OrdinalIgnoreCase))
+					process.StartInfo = new ProcessStartInfo("xdg-open", "\"" + exe + "\"") { UseShellExecute = false };
 				process.Start();
 				return process;
 			}

@@ -118,7 +118,7 @@ namespace CfrPart11
                 string zippedFileName = ZipEntry.CleanName(file.Name);
                 if (file.Directory != null && file.DirectoryName != null && file.Directory.Extension == ".dir")
                 {
-                    zippedFileName = Path.Combine(file.DirectoryName.Substring(file.DirectoryName.LastIndexOf("\\") + 1), zippedFileName);
+                    zippedFileName = Path.Combine(file.DirectoryName.Substring(file.DirectoryName.LastIndexOf(Path.DirectorySeparatorChar) + 1), zippedFileName);
                 }
 
                 // create a new zip entry for the current file

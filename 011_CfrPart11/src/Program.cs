@@ -35,7 +35,8 @@ namespace CfrPart11
 				MutexAccessRule rule		= new MutexAccessRule(new SecurityIdentifier(WellKnownSidType.WorldSid, null), MutexRights.FullControl, AccessControlType.Allow ); 
 				MutexSecurity	 mSec	= new MutexSecurity();  
 				mSec.AddAccessRule(rule); 
-				app_mutex.SetAccessControl(mSec); 
+				// Mono has no mutex ACLs (and shares no Global\ mutex between processes).
+				try { app_mutex.SetAccessControl(mSec); } catch (PlatformNotSupportedException) { }
 
 				bool mutexAvailable = false; 
 
