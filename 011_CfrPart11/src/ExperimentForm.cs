@@ -422,7 +422,7 @@ namespace CfrPart11
 		    return false;
 		}
 
-		private void experimentView_RowEnter( object sender, DataGridViewCellEventArgs e ) //ExperimentForm
+		private void experimentView_RowEnter( object sender, EventArgs e ) //ExperimentForm
 		{
 			EnableButtons();
 	    }
@@ -758,7 +758,8 @@ namespace CfrPart11
 			this.experimentView.ReadOnly = true;
 			this.experimentView.RowHeadersVisible = false;
 			this.experimentView.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect;
-			this.experimentView.RowEnter += new System.Windows.Forms.DataGridViewCellEventHandler( this.experimentView_RowEnter );
+			// RowEnter comes before the row is selected, so the buttons follow the selection instead.
+			this.experimentView.SelectionChanged += new System.EventHandler( this.experimentView_RowEnter );
 			// 
 			// Image
 			// 

@@ -355,7 +355,8 @@ namespace CfrPart11 {
         /// <param name="sender"></param>
         /// <param name="e"></param>
         private void experimentView_RowEnter(object sender, DataGridViewCellEventArgs e) {
-            DataGridViewRow row = GetSelectedRow();
+            // RowEnter comes before the row is selected, so the entered row is read by its index.
+            DataGridViewRow row = experimentView.Rows[e.RowIndex];
             // Version 0 is the first Creation or CheckIn row, and its data report is not offered.
             // Every other value, including -1, enables the button.
             if (Convert.ToInt32(row.Cells[0].Value,CultureInfo.InvariantCulture) == 0) {

@@ -78,7 +78,7 @@ namespace CfrPart11.Tests
         internal static List<string> Answering(Action<Form> answer, Action action)
         {
             var messages = new List<string>();
-            var seen = new HashSet<Form>();
+            var seen = new HashSet<Form>(Application.OpenForms.Cast<Form>());
             var timer = new Timer { Interval = 50 };
             timer.Tick += (s, e) =>
             {
