@@ -44,6 +44,7 @@ namespace CfrPart11
 			this.SuspendLayout();
 			this.disclaimerBox.Multiline = true;
 			this.disclaimerBox.ReadOnly = true;
+			this.disclaimerBox.TabStop = false;
 			this.disclaimerBox.Dock = DockStyle.Fill;
 			this.disclaimerBox.Text = "This program keeps an audit trail of every change to the experiments it stores. "
 				+ "Sign in only with your own account: your name, the time and your comment are recorded with each action "

@@ -113,5 +113,32 @@ namespace CfrPart11.Tests
                 Assert.True(Ui.Get<Button>(form, "DataReport").Enabled);
             }
         }
+
+        [Fact]
+        public void ThePrintPreviewShowsTheVersionListUnderTheTitle()
+        {
+            var experiment = AddImage();
+            using (var form = new HistoryForm(experiment))
+            {
+                form.Show();
+                int pages = 0;
+                string title = null;
+                Ui.Answering(preview =>
+                {
+                    var bar = preview.Controls.OfType<PrintBar>().Single();
+                    for (int i = 0; i < 100 && pages == 0; i++)
+                    {
+                        Application.DoEvents();
+                        System.Threading.Thread.Sleep(20);
+                        pages = Ui.Get<int>(bar, "noOfPages");
+                    }
+                    title = preview.Text;
+                    preview.Close();
+                }, () => Ui.Call(form, "PrintPreview_Click", null, null));
+
+                Assert.Equal(1, pages);
+                Assert.Equal("History of gel1.tif", title);
+            }
+        }
     }
 }

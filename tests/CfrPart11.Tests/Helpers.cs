@@ -85,11 +85,11 @@ namespace CfrPart11.Tests
                 foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
                 {
                     if (!form.Visible || !seen.Add(form)) continue;
-                    if (form.GetType().Assembly == typeof(Form).Assembly)
+                    // Mono's message box paints its text itself.
+                    var text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
+                    if (text != null)
                     {
-                        // Mono's message box paints its text itself.
-                        var text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-                        messages.Add(text != null ? (string)text.GetValue(form) : form.Text);
+                        messages.Add((string)text.GetValue(form));
                         form.Close();
                     }
                     else
