@@ -34,7 +34,7 @@ namespace CfrPart11.Tests
             FolderSettings.Folder = Store;
         }
 
-        public void Dispose()
+        public virtual void Dispose()
         {
             if (before != null) FolderSettings.Folder = before;
             Directory.Delete(Path.GetDirectoryName(Store), true);

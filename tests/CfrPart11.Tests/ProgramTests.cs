@@ -12,6 +12,12 @@ namespace CfrPart11.Tests
     {
         private const string Key = "Software\\CydaTra\\ImageQuant TL\\IQTLSecurITy\\v8.10";
 
+        public override void Dispose()
+        {
+            using (var key = Registry.CurrentUser.CreateSubKey(Key)) key.DeleteValue("DontShowDlg", false);
+            base.Dispose();
+        }
+
         private static string[] AuditEntries()
         {
             if (!EventLog.Exists("IQTLSecurity")) return new string[0];
