@@ -1,10 +1,7 @@
 using System.Collections;
 
 using Obmevel.Report;
-using Obmevel.Report.Common;
-using Obmevel.Report.DataView;
 using Obmevel.Report.Section;
-using Obmevel.Report.Template;
 
 namespace CfrPart11
 {
@@ -46,7 +43,7 @@ namespace CfrPart11
                 section.AddPageBreak();
                 laneReportSection.CreateReportSection(laneIndex, section);
             }
-            report.Publish(reportFileName, FileFormat.Pdf);
+            report.Publish(reportFileName, FileFormat.PDF);
         }
     }
 }

@@ -954,21 +954,21 @@ namespace CfrPart11
 			// reported as no calibration.
 			if(quantity != "0")
 			{
-				this.AddGridRow(this.quantityGrid, "Calibration Method:", type);
-				this.AddGridRow(this.quantityGrid, "Calibration Unit:", unit);
-				this.AddGridRow(this.quantityGrid, "Quantity:", quantity);
+				AddGridRow(this.quantityGrid, "Calibration Method:", type);
+				AddGridRow(this.quantityGrid, "Calibration Unit:", unit);
+				AddGridRow(this.quantityGrid, "Quantity:", quantity);
 				if(selectedQuantityLane)
 				{
-					this.AddGridRow(this.quantityGrid, "Lane Number:", selectedLane.ToString(CultureInfo.InvariantCulture));
+					AddGridRow(this.quantityGrid, "Lane Number:", selectedLane.ToString(CultureInfo.InvariantCulture));
 				}
 				else
 				{
-					this.AddGridRow(this.quantityGrid, "Quantifying Bands:", bands);
+					AddGridRow(this.quantityGrid, "Quantifying Bands:", bands);
 				}
 			}
 			else
 			{
-				this.AddGridRow(this.quantityGrid, "No Quantity Calibration", String.Empty);
+				AddGridRow(this.quantityGrid, "No Quantity Calibration", String.Empty);
 			}
 		}
 		/// <summary>

@@ -138,7 +138,7 @@ namespace CfrPart11
             deconvTitle.AddContent(Properties.Resources.DeconvTableTitle);
 
             deconvTableGrid = section.AddGrid();
-            deconvTableGrid.Header.Repeat = true;
+            deconvTableGrid.AddHeader().Repeat = true;
 
             AddColumn(deconvTableGrid, "Band");
             AddColumn(deconvTableGrid, "Gauss Height");
@@ -160,7 +160,7 @@ namespace CfrPart11
             bandTitle.AddContent(Properties.Resources.BandTableTitle);
 
             bandTableGrid = section.AddGrid();
-            bandTableGrid.Header.Repeat = true;
+            bandTableGrid.AddHeader().Repeat = true;
 
             if (numberChannels > 1)
             {

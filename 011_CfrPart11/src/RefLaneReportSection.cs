@@ -45,7 +45,7 @@ namespace CfrPart11
             grid.AddContent(Properties.Resources.BandTableTitle);
 
             bandTableGrid = section.AddGrid();
-            bandTableGrid.Header.Repeat = true;
+            bandTableGrid.AddHeader().Repeat = true;
             
             AddColumn(bandTableGrid, "Band");
 

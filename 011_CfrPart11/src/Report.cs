@@ -6,6 +6,7 @@ using Obmevel.Graphics;
 using Obmevel.Report;
 using Obmevel.Report.Section;
 using Obmevel.Report.Text;
+using Fonts = Obmevel.Graphics.Fonts;
 
 using CfrPart11.Properties;
 
@@ -85,20 +86,19 @@ namespace CfrPart11
 			section = report.AddSection ();
 
 			// Set page size to A4
-			section.PageSize	= PageSizes.A4;
+			section.Size	= PageSize.A4;
 
 			// Set margins
-			section.PageSpacings.All	= 35F;
+			section.Spacings.All	= 35F;
 
-			// Page Numbering for Header
-			section.PageNumbering					= new PageNumbering();
-			section.PageNumbering.Style		= new Style (Fonts.Arial, Brushes.Black);
+			// Page Numbering: drawn in a footer repeated on every page, the first included, at the
+			// bottom right, counted from 1.
+			IPageNumber pageNumbering			= section.AddFooter ().AddPageNumber (0F, 0F);
+			pageNumbering.Style		= new Style (new Fonts.Arial (12F), Brushes.Black);
 			// i18n: reportnumbering
-			section.PageNumbering.Template= Resources.ReportNumbering;
-			section.PageNumbering.Continue	= true;
-			section.PageNumbering.SkipFirst	= false;
-			section.PageNumbering.Alignment	= PageNumberAlignment.Right;
-			section.PageNumbering.OffsetX		= -10F;
+			pageNumbering.Template= Resources.ReportNumbering;
+			pageNumbering.Alignment	= NumberAlignment.Right;
+			pageNumbering.Spacings.Right		= 10F;
 		}
 
 		/// <summary>
@@ -108,13 +108,13 @@ namespace CfrPart11
 		{
 			// Initialise Header
 			header				= section.AddHeader ();
-			header.Height = 50;
+			header.Height = new DirectHeight (50);
 			header.Repeat	= true;
 
 			Obmevel.Graphics.Image image	= new Obmevel.Graphics.Image (logoFileName);
 			// Right-aligns the logo inside the right margin: with page width 600, margin 35 and
 			// image width 100, x = 465.
-			header.AddImage (image, section.PageSize.Width - section.PageSpacings.Right - image.Width, 0);
+			header.AddImage (image, section.Size.Width - section.Spacings.Right - image.Width, 0);
 
 			// Add Version info and date to Header
 			Assembly assembly = Assembly.GetExecutingAssembly ();
@@ -157,6 +157,6 @@ namespace CfrPart11
 		/// <summary>
 		/// Static, so every report shares the same header style.
 		/// </summary>
-		protected static Style headerStyle = new Style (new Font ("Arial", 8), Brushes.Black);
+		protected static Style headerStyle = new Style (new Fonts.Arial (8), Brushes.Black);
 	}
 }

@@ -14,6 +14,8 @@ using Obmevel.Report;
 using Obmevel.Report.Grid;
 using Obmevel.Report.Section;
 using Obmevel.Report.Text;
+using Fonts = Obmevel.Graphics.Fonts;
+using GridHeader = Obmevel.Report.Grid.IHeader;
 
 namespace CfrPart11
 {
@@ -109,7 +111,7 @@ namespace CfrPart11
         {
             IGap gap = section.AddGap( );
             // A fixed gap of 10 units between blocks.
-            gap.Height = new FixedHeight( 10f );
+            gap.Height = new DirectHeight( 10f );
         }
 
         ///<summary>
@@ -181,7 +183,7 @@ namespace CfrPart11
         {
             ICell cell = row.AddCell( );
             cell.Paddings.All = 1;
-            cell.Alignment.Vertical = Alignment.Middle;
+            cell.Alignment.Vertical = VerticalAlignment.Middle;
 
             IText report_text = cell.AddText( );
             report_text.Style = style;
@@ -196,15 +198,17 @@ namespace CfrPart11
             IColumn tableColumn = table.AddColumn( );
             // Every column is a fixed 60 units wide, so the table grows wider with each column
             // added.
-            tableColumn.Width = new FixedWidth( 60 );
+            tableColumn.Width = new DirectWidth( 60 );
 
             // Adding a column also adds its header cell, which keeps headers matched to columns in
             // the order they were added.
-            ICell tableCell = table.Header.AddCell( );
+            // The grid's one header row, made with its first column.
+            GridHeader gridHeader = (GridHeader) table.Find( element => element is GridHeader );
+            ICell tableCell = ( (IRow) gridHeader.Find( element => element is IRow ) ?? gridHeader.AddRow( ) ).AddCell( );
             tableCell.Borders = new Borders( Pens.Black );
             tableCell.Paddings.All = 3f;
             tableCell.Background.Brush = tableHeaderBrush;
-            tableCell.Alignment.Vertical = Alignment.Bottom;
+            tableCell.Alignment.Vertical = VerticalAlignment.Bottom;
 
             IText tableHeaderText = tableCell.AddText( );
             tableHeaderText.Style = tableTitleStyle;
@@ -220,7 +224,7 @@ namespace CfrPart11
             ICell cell = row.AddCell( );
             cell.Borders = new Borders( Pens.Black );
             cell.Paddings.All = 1;
-            cell.Alignment.Vertical = Alignment.Bottom;
+            cell.Alignment.Vertical = VerticalAlignment.Bottom;
 
             if( edited )
             { 
@@ -326,17 +330,17 @@ namespace CfrPart11
         /// Styles and brushes are static, so every section shares them.
         /// </summary>
         protected static Style titleStyle = new Style( 
-            new Font( "Arial", 16, FontStyle.Bold ), Brushes.Black );
+            new Fonts.ArialBold( 16 ), Brushes.Black );
         protected static Style subTitleStyle = new Style( 
-            new Font( "Arial", 10, FontStyle.Bold ), Brushes.Black  );
+            new Fonts.ArialBold( 10 ), Brushes.Black  );
         protected static Style valueStyle = new Style( 
-            new Font( "Arial", 8 ), Brushes.Black  );
+            new Fonts.Arial( 8 ), Brushes.Black  );
         protected static Style typeStyle = new Style( 
-            new Font( "Arial", 8, FontStyle.Bold ), Brushes.Black  );
+            new Fonts.ArialBold( 8 ), Brushes.Black  );
         protected static Style channelStyle = new Style( 
-            new Font( "Arial", 8, FontStyle.Underline ), Brushes.Black  );
+            new Fonts.Arial( 8 ), Brushes.Black  ) { Underline = Pens.Black };
         protected static Style tableTitleStyle = new Style( 
-            new Font( "Arial", 8, FontStyle.Bold ), Brushes.White );
+            new Fonts.ArialBold( 8 ), Brushes.White );
         protected static Brush tableHeaderBrush = Brushes.SaddleBrown;
         protected static Brush editedBrush = Brushes.LightGray;
 

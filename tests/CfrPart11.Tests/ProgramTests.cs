@@ -10,7 +10,7 @@ namespace CfrPart11.Tests
 {
     public class ProgramTests : StoreTest
     {
-        private const string Key = "Software\\CydaTra\\ImageQuant TL\\IQTLSecurITy\\v8.10";
+        internal const string Key = "Software\\CydaTra\\ImageQuant TL\\IQTLSecurITy\\v8.10";
 
         public override void Dispose()
         {
