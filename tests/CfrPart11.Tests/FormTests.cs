@@ -56,6 +56,28 @@ namespace CfrPart11.Tests
         }
 
         [Fact]
+        public void CheckingInAsksForACommentAndFreesTheExperiment()
+        {
+            AddImage().CheckOut("daemon", "Dana Admin", Work);
+            File.WriteAllText(Path.Combine(Work, "gel1.xml"), "<Experiment/>");
+            using (var form = Open("daemon", UserType.Administrator))
+            {
+                Ui.Answering(f =>
+                {
+                    Ui.Get<TextBox>(f, "commentBox").Text = "bands picked";
+                    Ui.Click(f, "okButton");
+                }, () => Ui.Call(form, "CheckIn_Click", null, null));
+
+                var stored = Experiment.ReadAuditFile(new FileInfo(Path.Combine(Store, "gel1.tif.xml")));
+                Assert.Equal(1, stored.GetNumberCheckIns());
+                Assert.Equal("bands picked", stored.actions.Last().comment);
+                var row = Ui.Get<DataGridView>(form, "experimentView").Rows[0];
+                Assert.Null(row.Cells[2].Value);
+                Assert.Equal(new[] { "CheckOut", "Approve", "Archive", "Restore", "GetExperiment", "DataReport", "History" }, Enabled(form));
+            }
+        }
+
+        [Fact]
         public void ApprovingNeedsThePasswordAgainAndAComment()
         {
             var experiment = AddImage();
