@@ -10,7 +10,13 @@ using Obmevel.Utils.Inflater;
 
 namespace Obmevel.Express
 {
-	internal class Reader
+    using PDF = Obmevel.Report.Preferences.PDF;
+    using XPS = Obmevel.Report.Preferences.XPS;
+    using FontVariant = Obmevel.Report.FontVariant;
+    using TextAlignment = Obmevel.Report.TextAlignment;
+    using Orientation = Obmevel.Report.Orientation;
+
+	internal class Reader : Obmevel.Report.IO.ReaderBase
 	{
         private static Dictionary<string, short> _resourceFonts;
         private static Dictionary<string, short> _reportSymbols;
@@ -42,11 +48,10 @@ namespace Obmevel.Express
         private static Dictionary<string, short> _pathSymbols;
 
         private Report _report;
-        private XmlTextReader _reader;
         private Dictionary<string, MemoryStream> _resources;
         private Dictionary<string, Style> _styles;
         private Dictionary<string, Font> _fonts;
-        private Dictionary<string, Image> _images;
+        private Dictionary<string, Obmevel.Graphics.Image> _images;
         private Dictionary<Brush, Brush> _brushes;
         private Dictionary<Pen, Pen> _pens;
         private Engine _compressor;
@@ -254,7 +259,7 @@ namespace Obmevel.Express
             _resources = new Dictionary<string, MemoryStream>(25);
             _styles = new Dictionary<string, Style>(25);
             _fonts = new Dictionary<string, Font>(25);
-            _images = new Dictionary<string, Image>(25);
+            _images = new Dictionary<string, Obmevel.Graphics.Image>(25);
             _brushes = new Dictionary<Brush, Brush>(25);
             _pens = new Dictionary<Pen, Pen>(25);
 
@@ -310,7 +315,7 @@ namespace Obmevel.Express
             info.Keywords = GetAttribute("Keywords", info.Keywords);
             info.Comments = GetAttribute("Comments", info.Comments);
             info.Created = GetAttribute("Created", info.Created);
-            info.Modified = GetAttribute("Modified", info.Modified);
+            info.Modified = GetAttribute("Modified", info.Created);
 
             if (_reader.IsEmptyElement)
                 return;
@@ -371,9 +376,9 @@ namespace Obmevel.Express
 			}
         }
 
-        private void LoadPreferences(Obmevel.Express.PDF.IPreferences preferences)
+        private void LoadPreferences(PDF.IPreferences preferences)
 		{
-			preferences.ColorSpace = (Obmevel.Express.PDF.ColorSpace) Enum.Parse(typeof(Obmevel.Express.PDF.ColorSpace), GetAttribute("ColorSpace", "RGB"));
+			preferences.ColorSpace = (PDF.ColorSpace) Enum.Parse(typeof(PDF.ColorSpace), GetAttribute("ColorSpace", "RGB"));
 			
 			if (_reader.IsEmptyElement) 
 				return;
@@ -402,13 +407,13 @@ namespace Obmevel.Express
 			}
 		}
 
-		private void LoadInfo(Obmevel.Express.PDF.IInfo info)
+		private void LoadInfo(PDF.IInfo info)
 		{
-            info.AuthorType = (Obmevel.Express.PDF.AuthorType)Enum.Parse(typeof(Obmevel.Express.PDF.AuthorType), GetAttribute("AuthorType", "Author"));
+            info.AuthorType = (PDF.AuthorType)Enum.Parse(typeof(PDF.AuthorType), GetAttribute("AuthorType", "Author"));
 			info.ShowCreator = GetAttribute("ShowCreator", info.ShowCreator);
 		}
 
-		private void LoadViewer(Obmevel.Express.PDF.IViewer viewer)
+		private void LoadViewer(PDF.IViewer viewer)
 		{
 			viewer.HideToolbar = GetAttribute("HideToolbar", viewer.HideToolbar);
 			viewer.HideMenubar = GetAttribute("HideMenubar", viewer.HideMenubar);
@@ -418,7 +423,7 @@ namespace Obmevel.Express
 			viewer.DisplayDocTitle = GetAttribute("DisplayDocTitle", viewer.DisplayDocTitle);
 		}
 
-		private void LoadEncryptor(Obmevel.Express.PDF.IEncryptor encryptor)
+		private void LoadEncryptor(PDF.IEncryptor encryptor)
 		{
 			if (_reader.IsEmptyElement) 
 				return;
@@ -446,13 +451,13 @@ namespace Obmevel.Express
 			}
 		}
 
-		private void LoadPassword(Obmevel.Express.PDF.IPassword password)
+		private void LoadPassword(PDF.IPassword password)
 		{
 			password.Owner = GetAttribute("Owner", password.Owner);
 			password.User = GetAttribute("User", password.User);
 		}
 
-		private void LoadPermissions(Obmevel.Express.PDF.IPermissions permissions)
+		private void LoadPermissions(PDF.IPermissions permissions)
 		{
 			permissions.Add = GetAttribute("Add", permissions.Add);
 			permissions.Copy = GetAttribute("Copy", permissions.Copy);
@@ -460,7 +465,7 @@ namespace Obmevel.Express
 			permissions.Print = GetAttribute("Print", permissions.Print);
 		}
 
-        private void LoadPreferences(Obmevel.Express.XPS.IPreferences preferences)
+        private void LoadPreferences(XPS.IPreferences preferences)
         {
             if (_reader.IsEmptyElement)
                 return;
@@ -485,9 +490,9 @@ namespace Obmevel.Express
             }
         }
 
-        private void LoadInfo(Obmevel.Express.XPS.IInfo info)
+        private void LoadInfo(XPS.IInfo info)
         {
-            info.CreatorType = (Obmevel.Express.XPS.CreatorType)Enum.Parse(typeof(Obmevel.Express.XPS.CreatorType), GetAttribute("CreatorType", "Creator"));
+            info.CreatorType = (XPS.CreatorType)Enum.Parse(typeof(XPS.CreatorType), GetAttribute("CreatorType", "Creator"));
         }
 
         private void LoadResources()
@@ -777,19 +782,19 @@ namespace Obmevel.Express
 			return font;
 		}
 
-        private Image GetImage(string source)
+        private Obmevel.Graphics.Image GetImage(string source)
         {
 			if (_images.ContainsKey(source))
 				return _images[source];			
 				
-			Image image = null;
+			Obmevel.Graphics.Image image = null;
 
             if (_resources.ContainsKey(source)) // resources
-                image = new Image(_resources[source]);
+                image = new Obmevel.Graphics.Image(_resources[source]);
 			else if (_report.Callback != null) // callback
-				image = new Image(_report.Callback.ResolvePath(source));			
+				image = new Obmevel.Graphics.Image(_report.Callback.ResolvePath(source));			
 			else // file
-				image = new Image(source);
+				image = new Obmevel.Graphics.Image(source);
 				
 			_images.Add(source, image);
 			
@@ -973,7 +978,7 @@ namespace Obmevel.Express
                         ColorBlend blend2 = (ColorBlend) properties.GetValue(category + "Blend", (object)null);
                         if (blend2 != null)
                         {
-                            Rectangle rectangle = GetRectangle(category + "Rectangle", properties);
+                            Obmevel.Graphics.Rectangle rectangle = GetRectangle(category + "Rectangle", properties);
                             Matrix matrix = GetMatrix(category + "Transform", properties);
                             return new LinearGradientDirectBrush(blend2, rectangle, matrix);
                         }
@@ -1009,7 +1014,7 @@ namespace Obmevel.Express
                     case BrushType.Texture:
                         // Texture Brush
                         string source6 = properties.GetValue(category + "Source", (string)null);
-                        Image image6 = GetImage(source6);                        
+                        Obmevel.Graphics.Image image6 = GetImage(source6);                        
                         float angle6 = properties.GetValue(category + "Angle", 0F);
                         float scale6 = properties.GetValue(category + "Scale", 1F);
                         Point offset6 = GetPoint(category + "Offset", properties);
@@ -1017,7 +1022,7 @@ namespace Obmevel.Express
                     case BrushType.TextureDirect:
                         // Direct texture brush
                         string source7 = properties.GetValue(category + "Source", (string)null);
-                        Image image7 = GetImage(source7);                        
+                        Obmevel.Graphics.Image image7 = GetImage(source7);                        
                         Matrix matrix7 = GetMatrix(category + "Transform", properties);
                         return new TextureDirectBrush(image7, matrix7);
                 }
@@ -1892,157 +1897,6 @@ namespace Obmevel.Express
             path.Brush = GetBrush("Brush", properties);
         }
 
-        private void SetPoint(string category, PropertyCollection properties, float x, float y)
-        {
-            category += '.';
-
-            properties.SetValue(category + "X", properties.GetValue(category + "X", x));
-            properties.SetValue(category + "Y", properties.GetValue(category + "Y", y));
-        }
-
-        private void LoadPoint(string category, PropertyCollection properties, string[] values)
-        {
-            if (values == null || values.Length < 2)
-                return;
-
-            category += '.';
-            
-            properties.SetValue(category + "X", Obmevel.Utils.Converter.ToPoints(values[0]));
-            properties.SetValue(category + "Y", Obmevel.Utils.Converter.ToPoints(values[1]));
-        }
-
-        private void LoadPoint(string category, string path, PropertyCollection properties)
-        {
-            category += '.';
-            if (path != string.Empty)
-                path += '.';
-
-            properties.SetValue(category + "X", GetAttribute(path + "X", properties.GetValue(category + "X", 0F)));
-            properties.SetValue(category + "Y", GetAttribute(path + "Y", properties.GetValue(category + "Y", 0F)));
-        }
-
-        private Point GetPoint(string category, PropertyCollection properties)
-        {
-            category += '.';
-
-            float x = properties.GetValue(category + "X", 0F);
-            float y = properties.GetValue(category + "Y", 0F);
-
-            return new Point(x, y);
-        }
-
-        private void LoadRectangle(string category, PropertyCollection properties, string[] values)
-        {
-            if (values == null || values.Length < 4)
-                return;
-
-            category += '.';
-
-            properties.SetValue(category + "X", Obmevel.Utils.Converter.ToPoints(values[0]));
-            properties.SetValue(category + "Y", Obmevel.Utils.Converter.ToPoints(values[1]));
-            properties.SetValue(category + "Width", Obmevel.Utils.Converter.ToPoints(values[2]));
-            properties.SetValue(category + "Height", Obmevel.Utils.Converter.ToPoints(values[3]));
-        }
-
-        private void LoadRectangle(string category, string path, PropertyCollection properties)
-        {
-            category += '.';
-            if (path != string.Empty)
-                path += '.';
-
-            properties.SetValue(category + "X", GetAttribute(path + "X", properties.GetValue(category + "X", 0F)));
-            properties.SetValue(category + "Y", GetAttribute(path + "Y", properties.GetValue(category + "Y", 0F)));
-            properties.SetValue(category + "Width", GetAttribute(path + "Width", properties.GetValue(category + "Width", 0F)));
-            properties.SetValue(category + "Height", GetAttribute(path + "Height", properties.GetValue(category + "Height", 0F)));
-        }
-
-        private Rectangle GetRectangle(string category, PropertyCollection properties)
-        {
-            category += '.';
-
-            float x = properties.GetValue(category + "X", 0F);
-            float y = properties.GetValue(category + "Y", 0F);
-            float width = properties.GetValue(category + "Width", 0F);
-            float height = properties.GetValue(category + "Height", 0F);
-
-            return new Rectangle(x, y, width, height);
-        }
-
-        private void LoadMatrix(string category, PropertyCollection properties, string[] values)
-         {
-            if (values == null || values.Length < 6)
-                return;
-
-            category += '.';
-
-            properties.SetValue(category + "M11", Convert.ToSingle(values[0], Obmevel.Utils.Converter.NumberFormatInfo));
-            properties.SetValue(category + "M12", Convert.ToSingle(values[1], Obmevel.Utils.Converter.NumberFormatInfo));
-            properties.SetValue(category + "M21", Convert.ToSingle(values[2], Obmevel.Utils.Converter.NumberFormatInfo));
-            properties.SetValue(category + "M22", Convert.ToSingle(values[3], Obmevel.Utils.Converter.NumberFormatInfo));
-            properties.SetValue(category + "OffsetX", Obmevel.Utils.Converter.ToPoints(values[4]));
-            properties.SetValue(category + "OffsetY", Obmevel.Utils.Converter.ToPoints(values[5]));
-        }
-
-        private void LoadMatrix(string category, string path, PropertyCollection properties)
-        {
-            category += '.';
-            if (path != string.Empty)
-                path += '.';
-
-            properties.SetValue(category + "M11", GetAttribute(path + "M11", properties.GetValue(category + "M11", 1F)));
-            properties.SetValue(category + "M12", GetAttribute(path + "M12", properties.GetValue(category + "M12", 0F)));
-            properties.SetValue(category + "M21", GetAttribute(path + "M21", properties.GetValue(category + "M21", 0F)));
-            properties.SetValue(category + "M22", GetAttribute(path + "M22", properties.GetValue(category + "M22", 1F)));
-            properties.SetValue(category + "OffsetX", GetAttribute(path + "OffsetX", properties.GetValue(category + "OffsetX", 0F)));
-            properties.SetValue(category + "OffsetY", GetAttribute(path + "OffsetY", properties.GetValue(category + "OffsetY", 0F)));
-        }
-
-        private Matrix GetMatrix(string category, PropertyCollection properties)
-        {
-            category += '.';
-
-            float m11 = properties.GetValue(category + "M11", 1F);
-            float m12 = properties.GetValue(category + "M12", 0F);
-            float m21 = properties.GetValue(category + "M21", 0F);
-            float m22 = properties.GetValue(category + "M22", 1F);
-            float offsetX = properties.GetValue(category + "OffsetX", 0F);
-            float offsetY = properties.GetValue(category + "OffsetY", 0F);
-
-            return new Matrix(m11, m12, m21, m22, offsetX, offsetY);
-        }
-
-        private void LoadAlignment(string category, PropertyCollection properties, string[] values)
-        {
-            if (values == null || values.Length == 0)
-                return;
-
-            category += '.';
-
-            string align = values[0];
-            if (align == "Top" || align == "Middle" || align == "Bottom")
-                properties.SetValue(category + "Vertical", align);
-            else
-                properties.SetValue(category + "Horizontal", align);
-
-            if (values.Length == 1)
-                return;
-                
-			properties.SetValue(category + "Vertical", values[1]);
-        }
-
-        private void LoadAlignment(string category, string path, PropertyCollection properties)
-        {
-            category += '.';
-			if (path != string.Empty)
-				path += '.';
-			
-			if (ContainsAttribute(path + "Horizontal"))
-				properties.SetValue(category + "Horizontal", GetAttribute(path + "Horizontal", "Left"));
-
-			if (ContainsAttribute(path + "Vertical"))
-				properties.SetValue(category + "Vertical", GetAttribute(path + "Vertical", "Top"));           
-        }
-
         private Style LoadStyle(Style defaultValue)
         {
             string id = _reader.GetAttribute("Style");
@@ -2056,163 +1910,6 @@ namespace Obmevel.Express
             if (id != null && _styles.ContainsKey(id))
                 return _styles[id];
             return Text.DefaultStyle;
-        }
-
-		private bool Next()
-		{
-            while (!_reader.EOF)
-            {
-                _reader.Read();
-                XmlNodeType type = _reader.NodeType;
-                if (type == XmlNodeType.Element || type == XmlNodeType.EndElement)
-                    return true;
-            }
-            
-            return false;
-		}
-		
-		private bool ContainsAttribute(string name)
-		{
-			string value = _reader.GetAttribute(name);
-			if (value != null)
-				return true;
-
-			return false;
-		}
-
-		private bool ContainsAttribute(string name, string value)
-		{
-			if (value == _reader.GetAttribute(name))
-				return true;
-
-			return false;
-		}
-
-        private string GetAttribute(string name, string defaultValue)
-        {
-            string value = _reader.GetAttribute(name);
-            if (value != null)
-                return value;
-
-            return defaultValue;
-        }
-
-        private int GetAttribute(string name, int defaultValue)
-        {
-            string value = _reader.GetAttribute(name);
-            if (value != null)
-                return Convert.ToInt32(value);
-
-            return defaultValue;
-        }
-
-        private float GetAttribute(string name, float defaultValue)
-        {
-            string value = _reader.GetAttribute(name);
-            if (value != null)
-                return Obmevel.Utils.Converter.ToPoints(value);
-
-            return defaultValue;
-        }
-
-        private bool GetAttribute(string name, bool defaultValue)
-        {
-            string value = _reader.GetAttribute(name);
-            if (value != null)
-                return Convert.ToBoolean(value);
-
-            return defaultValue;
-        }
-
-		private DateTime GetAttribute(string name, DateTime defaultValue)
-		{
-			string value = _reader.GetAttribute(name);
-			if (value != null)
-				return Convert.ToDateTime(value, Obmevel.Utils.Converter.DateTimeFormatInfo);
-
-			return defaultValue;
-		}
-		
-		private Color GetAttribute(string name, Color defaultValue)
-		{
-			string value = _reader.GetAttribute(name);
-			if (value != null)
-			{
-				Color color = Color.Parse(value);
-				if (color != null)
-					return color;
-			}
-
-			return defaultValue;
-		}
-
-        private class PropertyCollection : Dictionary<string, object>
-        {
-            public object GetValue(string key, object defaultValue)
-            {
-                if (this.ContainsKey(key))
-                    return this[key];
-
-                return defaultValue;
-            }
-
-            public string GetValue(string key, string defaultValue)
-            {
-                return (string) GetValue(key, defaultValue as object);
-            }
-
-            public int GetValue(string key, int defaultValue)
-            {
-                return (int) GetValue(key, defaultValue as object);
-            }
-
-            public float GetValue(string key, float defaultValue)
-            {
-                return (float) GetValue(key, defaultValue as object);
-            }
-
-            public bool GetValue(string key, bool defaultValue)
-            {
-                return (bool) GetValue(key, defaultValue as object);
-            }
-
-            public Color GetValue(string key, Color defaultValue)
-            {
-                return (Color) GetValue(key, defaultValue as object);
-            }
-
-			public void SetValue(string key, object value)
-			{
-				if (this.ContainsKey(key))
-					this[key] = value;
-				else
-					this.Add(key, value);
-			}
-
-			public void SetValue(string key, string value)
-			{
-				this.SetValue(key, value as object);
-			}
-
-			public void SetValue(string key, int value)
-			{
-				this.SetValue(key, value as object);
-			}
-
-			public void SetValue(string key, float value)
-			{
-				this.SetValue(key, value as object);
-			}
-
-			public void SetValue(string key, bool value)
-			{
-				this.SetValue(key, value as object);
-			}
-
-			public void SetValue(string key, Color value)
-			{
-				this.SetValue(key, value as object);
-			}
         }
 	}
 }
