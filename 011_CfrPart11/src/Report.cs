@@ -91,14 +91,16 @@ namespace CfrPart11
 			// Set margins
 			section.Spacings.All	= 35F;
 
-			// Page Numbering: drawn in a footer repeated on every page, the first included, at the
-			// bottom right, counted from 1.
-			IPageNumber pageNumbering			= section.AddFooter ().AddPageNumber (0F, 0F);
+			// Page Numbering: in a footer repeated on every page, the first included, counted from 1.
+			// The number takes no room, so the footer is given its height; right-aligned 10 points
+			// inside the right margin.
+			IFooter footer = section.AddFooter ();
+			footer.Height = new DirectHeight (20);
+			IPageNumber pageNumbering			= footer.AddPageNumber (section.Size.Width - section.Spacings.Left - section.Spacings.Right - 10F, 0F);
 			pageNumbering.Style		= new Style (new Fonts.Arial (12F), Brushes.Black);
 			// i18n: reportnumbering
 			pageNumbering.Template= Resources.ReportNumbering;
 			pageNumbering.Alignment	= NumberAlignment.Right;
-			pageNumbering.Spacings.Right		= 10F;
 		}
 
 		/// <summary>

@@ -70,6 +70,7 @@ namespace CfrPart11.Tests
             Assert.Contains("Reference Lane Audit Report: gel1.tif - Marker A", text);
             Assert.Contains("Lane Audit Report: gel1.tif - Lane 1", text);
             Assert.Contains("Lane Audit Report: gel1.tif - Lane 2", text);
+            Assert.Contains("Page 4 of 4", text);
             Assert.Contains("1 out of 1", text);
             Assert.Contains("Not Approved", text);
         }
