@@ -13,16 +13,46 @@ namespace Obmevel.Tests
     /// </summary>
     public class IoXmlTests
     {
+        /// <summary>
+        /// A one-pixel PNG.
+        /// </summary>
+        private const string RedPixel = "iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAIAAACQd1PeAAAADElEQVR4nGP4z8AAAAMBAQDJ/pLvAAAAAElFTkSuQmCC";
+
         private static Report.Report Sample()
         {
             var report = new Report.Report();
             report.Info.Title = "XML sample";
             report.Info.Created = report.Info.Modified = new DateTime(2020, 1, 2, 3, 4, 5);
             var section = report.AddSection();
+            // The margins keep the text clear of the evaluation notice in the top corner.
+            section.Spacings = new Spacings(36);
 
             var text = section.AddText();
             text.AddContent("Plain words and ");
             text.AddContent("bold words.", new Style(new ArialBold(14), Brushes.Black), null);
+
+            section.AddHeader().AddPageNumber(500, 20);
+            var list = section.AddList();
+            list.AddItem().AddText().AddContent("First item");
+            list.AddItem().AddText().AddContent("Second item");
+            var node = section.AddTree().AddNode();
+            node.AddText().AddContent("Tree node");
+            node.AddNode().AddText().AddContent("Child node");
+            var flow = section.AddFlow();
+            flow.AddColumn();
+            flow.AddColumn();
+            flow.AddText().AddContent("Left column");
+            flow.AddColumnBreak();
+            flow.AddText().AddContent("Right column");
+            section.AddSlot().AddCell().AddText().AddContent("Slot cell");
+            section.AddImage(new Obmevel.Graphics.Image(new MemoryStream(Convert.FromBase64String(RedPixel))));
+            var canvas = section.AddCanvas();
+            canvas.Height = Height.Parse("40");
+            canvas.Pen = Pens.Black;
+            canvas.DrawLine(0, 0, 100, 30);
+            canvas.Font = new Arial(10);
+            canvas.Brush = Brushes.Black;
+            canvas.DrawString(10, 20, "Canvas words");
 
             var grid = section.AddGrid();
             grid.AddColumn();
@@ -101,6 +131,10 @@ namespace Obmevel.Tests
             Assert.Contains("Plain words and bold words.", text);
             Assert.Contains("Apples", text);
             Assert.Contains("Inside a box.", text);
+            Assert.Contains("Second item", text);
+            Assert.Contains("Canvas words", text);
+            Assert.Contains("Child node", text);
+            Assert.Contains("Right column", text);
         }
 
         [Fact]
