@@ -98,7 +98,9 @@ Public MustInherit Class Datum
             Case FileMarkers.WorksheetList : Return New WorksheetList
             Case FileMarkers.SharedBitmap : Return New SharedImage
         End Select
-        Dim objType As Type = GetType(Datum).Assembly.GetType("Splash." & CType(bytType, FileMarkers).ToString)
+        ' E5_WorksheetFile shares Document's value, so that name is given here.
+        Dim strName As String = If(bytType = FileMarkers.Document, "Document", CType(bytType, FileMarkers).ToString)
+        Dim objType As Type = GetType(Datum).Assembly.GetType("Splash." & strName)
         If objType Is Nothing OrElse Not GetType(Datum).IsAssignableFrom(objType) Then
             Throw New InvalidDataException("Unknown data type: " & bytType.ToString)
         End If

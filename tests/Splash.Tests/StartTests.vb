@@ -20,9 +20,10 @@ Public Class StartTests
     Public Sub Start_SetsUpSharedFolder_AndRestsAtLicenceCheck()
         Dim strTemp As String = NewTempFolder("SplashStart")
         Dim strProgram As String = Path.Combine(strTemp, "program")
-        Dim strShared As String = Path.Combine(strTemp, "shared")
+        Dim strShared As String = Path.Combine(strTemp, "Splash2")
         Directory.CreateDirectory(strProgram)
-        Dim strBin As String = Path.GetDirectoryName(GetType(AMApplication).Assembly.Location)
+        ' The test folder itself, not the shadow copy that holds only the assemblies loaded so far
+        Dim strBin As String = AppDomain.CurrentDomain.BaseDirectory
         For Each strFile As String In Directory.GetFiles(strBin)
             If {".exe", ".dll", ".config"}.Contains(Path.GetExtension(strFile).ToLower) Then File.Copy(strFile, Path.Combine(strProgram, Path.GetFileName(strFile)))
         Next

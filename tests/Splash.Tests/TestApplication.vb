@@ -15,8 +15,10 @@ Friend Module TestApplication
         ' Field initialisers do not run without the constructor.
         objApp.Log = New NullLogger
         objApp.LogPermanent = New NullLogger
-        objApp.EXEFolder = Path.GetDirectoryName(GetType(AMApplication).Assembly.Location)
-        objApp.InternalFolder = objApp.EXEFolder
+        objApp.EXEFolder = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
+        ' The install folder, with the activities folder that the program's own has
+        objApp.InternalFolder = Path.Combine(strShared, "install")
+        Directory.CreateDirectory(Path.Combine(objApp.InternalFolder, "Activities"))
         objApp.SharedFolder = strShared
         objApp.ConfigFolder = strShared
         objApp.Usernames = New List(Of String)
@@ -25,6 +27,7 @@ Friend Module TestApplication
         objApp.CombinedResources = New WorksheetList
         GetType(AMApplication).GetField("m_colDocuments", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(objApp, New List(Of Document) From {Nothing})
         Misc.AM = objApp
+        Directory.CreateDirectory(Activities.ActivityConfigFolder)
 
         Config.SystemConfig = New Config
         Config.User(1) = New Config
