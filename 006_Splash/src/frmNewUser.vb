@@ -18,7 +18,7 @@ Public Class frmNewUser
     ''' </summary>
     ''' <param name="eAge">Age group offered first; returns the one chosen</param>
     ''' <param name="strPicture">Returns the picture file chosen, or ""</param>
-    Public Shared Function Display(ByRef eAge As LicenceBlock.Products, ByRef strPicture As String) As String
+    Friend Shared Function Display(ByRef eAge As LicenceBlock.Products, ByRef strPicture As String) As String
         Using frm As New frmNewUser(eAge)
             If frm.ShowDialog <> DialogResult.OK Then Return ""
             If frm.m_bolImport Then Return "(import)"
