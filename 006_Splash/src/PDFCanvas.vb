@@ -71,7 +71,7 @@ Public Class PDFCanvas
 
         Public Sub New(ByVal col As Color, Optional ByVal sngWidth As Single = 1.0F)
 
-            Pen = New Obmevel.Graphics.Pen(col, sngWidth, Obmevel.Graphics.DashStyle.Solid, Obmevel.Graphics.LineCap.Butt, Obmevel.Graphics.LineJoin.Miter, 10.0F)
+            Pen = New Obmevel.Graphics.Pen(col, sngWidth, Obmevel.Graphics.DashStyle.Solid, Obmevel.Graphics.LineCap.Flat, Obmevel.Graphics.LineJoin.Miter, 10.0F)
 
         End Sub
 
@@ -101,10 +101,10 @@ Public Class PDFCanvas
 
         Public Overrides Property EndCap() As Drawing2D.LineCap
             Get
-                Return Pen.Cap
+                Return PDFSupport.ToNet(Pen.Cap)
             End Get
             Set(ByVal value As Drawing2D.LineCap)
-                Pen = New Obmevel.Graphics.Pen(Pen.Color, Pen.Width, Pen.Style, value, Pen.Join, Pen.MiterLimit)
+                Pen = New Obmevel.Graphics.Pen(Pen.Color, Pen.Width, Pen.Style, PDFSupport.ToObmevel(value), Pen.Join, Pen.MiterLimit)
             End Set
         End Property
 
@@ -472,6 +472,12 @@ Public Class PDFCanvas
         Try
             Using objFonts As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows NT\CurrentVersion\Fonts", False)
 
+                ' Without the Windows list (other systems), fontconfig lists the font files.
+                If objFonts Is Nothing Then
+                    ScanFontconfig()
+                    Return
+                End If
+
                 For Each strFont As String In objFonts.GetValueNames()
 
                     If Not strFont = "" AndAlso Not strFont.Contains("(OpenType)") AndAlso strFont.Contains("(TrueType)") Then
@@ -506,6 +512,28 @@ Public Class PDFCanvas
         Catch ex As Exception
             Misc.LogSubError("Failed to scan fonts in registry for PDF: " & ex.ToString(), False, False)
         End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' Records the TrueType files which fontconfig lists (fc-list), by family and style as the
+    ''' registry scan does.
+    ''' </summary>
+    Private Shared Sub ScanFontconfig()
+
+        Dim objInfo As New ProcessStartInfo("fc-list", "--format ""%{family[0]}|%{style[0]}|%{file}\n""") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using objProcess As Process = Process.Start(objInfo)
+            For Each strLine As String In objProcess.StandardOutput.ReadToEnd().Split(ChrW(10))
+                Dim aParts() As String = strLine.Split("|"c)
+                If aParts.Length <> 3 OrElse Not aParts(2).EndsWith(".ttf", StringComparison.OrdinalIgnoreCase) Then Continue For
+                Dim eStyle As FontStyle = FontStyle.Regular
+                If aParts(1).Contains("Bold") Then eStyle = eStyle Or FontStyle.Bold
+                If aParts(1).Contains("Italic") OrElse aParts(1).Contains("Oblique") Then eStyle = eStyle Or FontStyle.Italic
+                Dim intKey As Integer = FontKey(aParts(0), eStyle)
+                If Not FontFiles.ContainsKey(intKey) Then FontFiles.Add(intKey, aParts(2))
+            Next
+            objProcess.WaitForExit()
+        End Using
 
     End Sub
 
@@ -581,7 +609,7 @@ Public Class PDFCanvas
 
         ' objStroke must be a PDFStroke from CreateStroke, because its Pen is read directly.
         m_objCanvas.Pen = CType(objStroke, PDFStroke).Pen
-        m_objCanvas.DrawArc(rctBounds.X, rctBounds.Y, rctBounds.Width, rctBounds.Height, sngStartAngle, sngEndAngle, Obmevel.Graphics.PaintMode.Outline)
+        m_objCanvas.DrawArc(rctBounds.X, rctBounds.Y, rctBounds.Width, rctBounds.Height, sngStartAngle, sngEndAngle, Obmevel.Graphics.PaintMode.Stroke)
 
     End Sub
 
@@ -623,8 +651,8 @@ Public Class PDFCanvas
         ' means outline and fill. With neither, the shape is filled with whatever brush was
         ' last set.
         m_objCanvas.DrawEllipse(rct, If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                        If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                           Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                        If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                           Obmevel.Graphics.PaintMode.FillStroke)))
 
     End Sub
 
@@ -642,8 +670,8 @@ Public Class PDFCanvas
         If Not objFill Is Nothing Then SetBrush(objFill)
 
         m_objCanvas.StartShape(If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                 If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                    Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                 If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                    Obmevel.Graphics.PaintMode.FillStroke)))
 
         ' A figure start moves to the element's first point before its segment is added.
         ' Points(0) is always the segment start, so lines and curves read from index 1.
@@ -670,8 +698,8 @@ Public Class PDFCanvas
         If Not objStroke Is Nothing Then m_objCanvas.Pen = CType(objStroke, PDFStroke).Pen
         If Not objFill Is Nothing Then SetBrush(objFill)
         m_objCanvas.DrawPolygon(New Obmevel.Graphics.PointCollection(aPoints), If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                                                         If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                                                            Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                                                         If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                                                            Obmevel.Graphics.PaintMode.FillStroke)))
 
     End Sub
 
@@ -680,8 +708,8 @@ Public Class PDFCanvas
         If Not objStroke Is Nothing Then m_objCanvas.Pen = CType(objStroke, PDFStroke).Pen
         If Not objFill Is Nothing Then SetBrush(objFill)
         m_objCanvas.DrawRectangle(rct, If(objStroke Is Nothing, Obmevel.Graphics.PaintMode.Fill,
-                                          If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Outline,
-                                             Obmevel.Graphics.PaintMode.OutlineAndFill)))
+                                          If(objFill Is Nothing, Obmevel.Graphics.PaintMode.Stroke,
+                                             Obmevel.Graphics.PaintMode.FillStroke)))
 
     End Sub
 

@@ -14,6 +14,9 @@ using ColorSpace = Obmevel.Report.Preferences.PDF.ColorSpace;
 
 namespace Obmevel.Report.IO
 {
+    using Image = Obmevel.Graphics.Image;
+    using Metafile = Obmevel.Graphics.Metafile;
+
     internal partial class Reader
     {
         public Reader(Report report)
@@ -160,7 +163,7 @@ namespace Obmevel.Report.IO
             info.Keywords = this.GetAttribute("Keywords", info.Keywords);
             info.Comments = this.GetAttribute("Comments", info.Comments);
             info.Created = this.GetAttribute("Created", info.Created);
-            info.Modified = this.GetAttribute("Modified", info.Modified);
+            info.Modified = this.GetAttribute("Modified", info.Created);
 
             if (this._reader.IsEmptyElement)
             {
