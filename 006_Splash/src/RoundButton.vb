@@ -69,12 +69,19 @@ Public Class RoundButton
     Public Overridable Sub AttachParameter(ByVal eParameter As Parameters, ByVal intValue As Integer)
         m_eParameter = eParameter
         m_intParameterValue = intValue
+        If Not m_bolParameterAttached Then AddHandler Engine.ParameterChanged, AddressOf ParameterChanged
         m_bolParameterAttached = True
         ParameterChanged(eParameter)
     End Sub
 
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        If m_bolParameterAttached Then RemoveHandler Engine.ParameterChanged, AddressOf ParameterChanged
+        m_bolParameterAttached = False
+        MyBase.Dispose(disposing)
+    End Sub
+
     ''' <summary>
-    ''' Call when a parameter value changes; the button shows whether it now holds this button's value
+    ''' Called when a parameter value changes; the button shows whether it now holds this button's value
     ''' </summary>
     Protected Overridable Sub ParameterChanged(ByVal eParameter As Parameters)
         If m_bolParameterAttached AndAlso eParameter = m_eParameter Then Selected = (Engine.ParameterValue(eParameter) = m_intParameterValue)
