@@ -107,6 +107,7 @@ Public Class Config
     Friend Const Pinch_Zoom As String = "Pinch_Zoom"
     Friend Const Tally_AlwaysGrid As String = "Tally_AlwaysGrid"
     Friend Const Measure_Indicator_Colour As String = "Measure_Indicator_Colour"
+    Friend Const Length_Multiplier As String = "Length_Multiplier"
 
     Public Shared SystemConfig As Config
 
@@ -179,6 +180,12 @@ Public Class Config
         System
         _Last = System
         _Count
+        ' Names the configuration pages use: the activity levels and below belong to the application,
+        ' and the defaults-off options are kept at the document level where their boxes show.
+        Application = ActivityBoth
+        [Default] = DocumentUser
+        Administrator = DocumentUser
+        Parent = DocumentUser
     End Enum
     Public Enum AccessMethods
         Both = 0
@@ -317,6 +324,16 @@ Public Class Config
         End If
     End Function
 
+    ''' <summary>
+    ''' The factor by which lengths on the document's pages are scaled; 1 unless set.
+    ''' </summary>
+    Public ReadOnly Property LengthMultiplier As Single
+        Get
+            If Not HasValue(Length_Multiplier) Then Return 1
+            Return ReadSingle(Length_Multiplier)
+        End Get
+    End Property
+
     Public Function HasValue(strKey As String) As Boolean
         Return Values.ContainsKey(strKey)
     End Function
@@ -375,7 +392,7 @@ Public Class Config
                     Return "Font"
                 ' The head and tail style and angle share one fragment, so one setting covers all
                 ' four palettes.
-                Case Parameters.HeadStyle, Parameters.TailStyle, Parameters.HeadAngle, Parameters.TailAngle
+                Case Parameters.ArrowheadEndType, Parameters.ArrowheadStartType, Parameters.ArrowheadEndSize, Parameters.ArrowheadStartSize
                     Return "ArrowheadEndType"
                 Case Else
                     ' Unknown parameters give "ignore", which callers check for instead of
@@ -1176,7 +1193,7 @@ Public Class Config
         End Try
 
         ' A preferred age that is licensed wins outright.
-        If ePreferredAge >= 0 AndAlso Licence.HasLicence(ePreferredAge, 0) Then
+        If ePreferredAge >= 0 AndAlso Licence.HasLicence(ePreferredAge, LicenceBlock.FeatureFlags.None) Then
             Misc.AM.NominalProduct = ePreferredAge
             Licence.CurrentApplication = Licences(ePreferredAge)
         Else
@@ -1551,7 +1568,7 @@ Public Class Config
                     ' A custom placeholder value shows a question mark. Any other value must parse
                     ' as an integer.
                     If TextValue = CUSTOMVALUE Then
-                        Return My.Resources.GreyQuestion_32
+                        Return My.Resources.AM.GreyQuestion_32
                     Else
                         Return ParameterSupport.CreateParameterSampleImage(Me.Change, CInt(TextValue))
                     End If
@@ -1633,7 +1650,6 @@ Public Class Config
         End Sub
 
         Public Shared Empty As New Action(Parameters.None, 0)
-
 #Region " Save and load "
         ''' <summary>
         ''' Must stay in the same order as the reader constructor below.

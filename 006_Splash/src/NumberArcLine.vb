@@ -818,7 +818,7 @@ Public Class NumberArcLine
             ' Continues from the most recently created arc, not the rightmost one.
             ptView = m_colArcs.OfType(Of NumberArc).Last.Vertices(1)
         Else
-            Dim objNearest = m_colArcs.Select(Function(a) CType(a, NumberArc)).OrderBy(Function(a) Min(Math.Abs(a.Vertices(0).X - ptView.X), Math.Abs(a.Vertices(1).X - ptView.X))).FirstOrDefault()
+            Dim objNearest = m_colArcs.Select(Function(a) CType(a, NumberArc)).OrderBy(Function(a) Math.Min(Math.Abs(a.Vertices(0).X - ptView.X), Math.Abs(a.Vertices(1).X - ptView.X))).FirstOrDefault()
             If objNearest IsNot Nothing Then
                 Dim ptEnd As PointF = If(Math.Abs(objNearest.Vertices(0).X - ptView.X) < Math.Abs(objNearest.Vertices(1).X - ptView.X), objNearest.Vertices(0), objNearest.Vertices(1))
                 If Math.Abs(ptEnd.X - ptView.X) < 4.0! Then ptView = ptEnd
@@ -1054,7 +1054,7 @@ Public Class NumberArcLine
     Shadows Sub NotifyIndirectChange(objShape As Shape, eAffected As IShapeParent.ChangeAffects, rctArea As RectangleF) Implements IShapeParent.NotifyIndirectChange
         Parent.NotifyIndirectChange(objShape, eAffected, rctArea)
     End Sub
-    Function AllowClick(ptTarget As PointF) As Boolean Implements IShapeParent.AllowClick
+    Function AllowClick(ptTarget As PointF) As Boolean Implements IShapeContainer.AllowClick
         Return True
     End Function
     Public ReadOnly Property Contents() As List(Of Shape) Implements IShapeContainer.Contents
@@ -1132,6 +1132,6 @@ Public Class NumberArcLine
     Protected Overrides Sub InternalDraw(gr As Canvas, objResources As DrawResources)
         If objResources.MainPen IsNot Nothing Then gr.DrawLine(Vertices(0), Vertices(1), objResources.MainPen)
         ' The arrow is drawn only into the base buffer.
-        If Backwards AndAlso objResources.Buffer = StaticView.InvalidationBuffer.Base AndAlso Arcs.Count = 0 Then gr.DrawImage("LeftRedArrrow", 32, BackwardsRectangle(), Nothing)
+        If Backwards AndAlso objResources.Buffer = StaticView.InvalidationBuffer.Base AndAlso Arcs.Count = 0 Then gr.DrawImage("LeftRedArrrow", 32, BackwardsRectangle())
     End Sub
 End Class

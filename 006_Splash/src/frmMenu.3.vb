@@ -116,7 +116,7 @@ Partial Public Class frmMenu
     End Sub
 
     Private Sub btnUserSettingsLeft_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUserSettingsLeft.Click
-        If frmEditConfig.EditConfig(Config.Levels.User, , Config.User(0)) = Windows.Forms.DialogResult.OK Then
+        If frmEditConfig.EditConfig(Config.Levels.User, Nothing, Config.User(0)) = Windows.Forms.DialogResult.OK Then
             Engine.OnSettingsChanged()
             DisplayPage(m_objPage)
         End If
@@ -699,10 +699,13 @@ Partial Public Class frmMenu
         If Me.SelectedUser < 0 Then Exit Sub
 
         AM.SelectUser(m_intSelected)
-        frmEditConfig.EditConfig(Config.Levels.User, , Config.User(0))
+        frmEditConfig.EditConfig(Config.Levels.User, Nothing, Config.User(0))
     End Sub
 
 #Region "Software"
+
+    Private Const CSIDL_COMMON_STARTMENU As Integer = &H16
+    Private Declare Auto Function SHGetSpecialFolderPath Lib "shell32.dll" (ByVal hwndOwner As IntPtr, ByVal lpszPath As StringBuilder, ByVal nFolder As Integer, ByVal fCreate As Boolean) As Boolean
 
     Private Sub PopulateSoftwareList()
         m_tmSoftware = Now

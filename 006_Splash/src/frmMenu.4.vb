@@ -65,10 +65,6 @@ Partial Public Class frmMenu
 
 #Region " Initialisation "
 
-    Private m_objTeacherRoot As StartRoot
-    Private m_objPage As StartPage
-    Private m_colHistory As List(Of StartPage)
-    Private m_bolAutoPage As Boolean
 #End Region
 
 #Region " Edit button panel "
@@ -76,7 +72,6 @@ Partial Public Class frmMenu
 #Region " Animate edit button panel "
 #Region " Variables "
     Private Const EDITOPENGAP As Integer = 96
-    Private m_bolEditOpen As Boolean
 #End Region
 
     Private Sub InitialiseEditInserts()
@@ -381,8 +376,6 @@ Partial Public Class frmMenu
             e.Graphics.DrawRectangle(objPen, 1, 1, pnlSender.Width, pnlSender.Height - 2)
         End Using
     End Sub
-    Private m_objPlacing As StartItem
-    Private m_colPlacingHistory As List(Of StartPage)
     Private Sub btnPlacingOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPlacingOK.Click
         If m_objPlacing Is Nothing Then
             pnlPlacing.Visible = False
@@ -513,7 +506,7 @@ Partial Public Class frmMenu
         If m_bolNavigateIsRemove = False Then
             ' The current time is recorded before opening the item as if it had been
             ' double-clicked.
-            StartButton.IgnoreFastClickFrom = Now
+            Splash.StartButton.IgnoreFastClickFrom = Now
             StartButton_DoubleClick(Me(m_intSelected), EventArgs.Empty)
         Else
             Try
@@ -544,7 +537,7 @@ Partial Public Class frmMenu
 
     Private Sub btnChooseStartCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChooseStartCancel.Click
         ' Cancelling reverts the start type to the default splash and saves it immediately.
-        Config.SystemConfig.Write("Start_Type", Launch.DefaultSplash)
+        Config.SystemConfig.Write("Start_Type", Config.StartTypes.ChooseUser)
         Misc.AM.SaveSystemConfig()
         MsgBox(Strings.Item("Start_Document_Cancelled", False))
         IsChoosingStartDocument = False

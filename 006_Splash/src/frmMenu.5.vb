@@ -31,14 +31,12 @@ Partial Public Class frmMenu
         ChooseStart ' rather than one of the above
     End Enum
 
-    Private m_bolToggleEditHover As Boolean
-
     Private Sub mnuSequence_Click(sender As System.Object, e As System.EventArgs) Handles mnuSequence.Click
         ' Start a sequence of the files that are contained on this page
         Dim lstDocs As New List(Of Document)
         ' Create a list of all of the active files in this page
         Dim bolFiles As Boolean = False
-        For Each item In m_objPage.Items
+        For Each item As StartItem In m_objPage.Items
             Dim doc As Document = item.GetDocument
             If doc Is Nothing Then
                 bolFiles = True
