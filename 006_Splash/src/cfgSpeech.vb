@@ -61,7 +61,7 @@ Public Class cfgSpeech
             cmbVoice.Items.Clear()
             cmbVoice.Items.Add(Strings.Item("Config_Speech_DefaultVoice", False))
             If Misc.AM.Speech IsNot Nothing Then cmbVoice.Items.AddRange(Misc.AM.Speech.Voices.ToArray)
-            cmbVoice.SelectedIndex = Math.Max(0, cmbVoice.Items.IndexOf(m_objApplied.ReadString(Config.Speech_Voice)))
+            cmbVoice.SelectedIndex = Math.Max(0, cmbVoice.Items.IndexOf(If(m_objApplied.ReadString(Config.Speech_Voice), "")))
             trkVolume.Value = m_objApplied.ReadInteger(Config.Speech_Volume, 100)
             trkSpeed.Value = m_objApplied.ReadInteger(Config.Speech_Speed, 0)
             trkPitch.Value = m_objApplied.ReadInteger(Config.Speech_Pitch, 0)
