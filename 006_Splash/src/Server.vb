@@ -15,7 +15,7 @@ Public Class Server
 
 	Public Const MAXSYNCHRONOUSCHUNK As Integer = 50000						' The bigbest block of data that can go to the server in one operation
 
-	Friend Shared Language2 As String = System.Globalization.CultureInfo.CurrentUICulture.Name.Substring(0, 2)
+	Friend Shared Language2 As String = System.Globalization.CultureInfo.CurrentUICulture.TwoLetterISOLanguageName
 
 
 	Friend Shared ReadOnly Property TechURL As String
