@@ -41,7 +41,7 @@ Public Class WizardWorksheetFull
             szPage = New SizeF(Page.A4.Height, Page.A4.Height * rctScreen.Height / rctScreen.Width)
         End If
         For Each objPage As Page In Document.Pages
-            objPage.SetSize(szPage, AppliedConfig.READABOVE)
+            objPage.SetSize(szPage, objPage.Margin)
         Next
     End Sub
 

@@ -92,19 +92,25 @@ Public Class frmWizard
     End Sub
 
 #Region "Pages"
+    ''' <summary>
+    ''' Replaces the page shown. Pages see VisibleChanged as they are shown and hidden.
+    ''' </summary>
     Private Sub ShowPage(ByVal objPage As IWizardPage)
+        For Each ctrOld As Control In pnlPage.Controls
+            ctrOld.Visible = False
+        Next
+        pnlPage.Controls.Clear()
         m_objPage = objPage
         Dim ctr As Control = CType(objPage, Control)
-        pnlPage.SuspendLayout()
-        pnlPage.Controls.Clear()
+        ctr.Visible = False
         ctr.Dock = DockStyle.Fill
         pnlPage.Controls.Add(ctr)
-        pnlPage.ResumeLayout()
         Strings.Translate(ctr, ttMain)
         m_objState.CanContinue = True
         objPage.Display(m_objState)
         m_intStep = m_colHistory.Count + 1
         UpdateDisplay()
+        ctr.Visible = True
         ctr.Select()
     End Sub
 

@@ -7,7 +7,7 @@ Public Class wizBackPages
 
     Private m_objState As WizardBackFileState
     Private m_objImage As Image
-    Private m_bolFilling As Boolean
+    Private m_bolFilling As Boolean = True ' Until displayed: Mono raises ValueChanged while InitializeComponent sets the scroll bar up
 
     Public Sub Display(ByVal objState As WizardState) Implements IWizardPage.Display
 

@@ -62,6 +62,18 @@ Friend Module FormsDriver
     End Function
 
     ''' <summary>
+    ''' Lets the dialog run until the condition holds (at most 60 seconds)
+    ''' </summary>
+    Friend Sub WaitFor(ByVal fnCondition As Func(Of Boolean))
+        Dim dtEnd As Date = Now.AddSeconds(60)
+        Do Until fnCondition()
+            If Now > dtEnd Then Throw New TimeoutException("Condition not reached")
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>
     ''' Clicks the control as the user would
     ''' </summary>
     Friend Sub Click(ByVal ctr As Control)
