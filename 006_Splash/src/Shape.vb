@@ -219,12 +219,12 @@ Public MustInherit Class Shape
     End Property
 
     ''' <summary>
-    ''' The tools a user can be given (those with a class of their own).
+    ''' The tools a user can be given (those with a class of their own). TransformLinearScale is left out:
+    ''' it is made only by grab-moves (CreateForGrabMove) and has no tool image.
     ''' </summary>
     Public Shared ReadOnly UserShapes() As Shapes = {Shapes.Selector, Shapes.Line, Shapes.InfiniteLine, Shapes.Pie, Shapes.Protractor, Shapes.NumberLine,
         Shapes.NumberArcLine, Shapes.NumberGrid, Shapes.HundredGrid, Shapes.Equation, Shapes.Splatter, Shapes.Stamp, Shapes.Crayon, Shapes.Acrylic,
-        Shapes.Chalk, Shapes.Scissors, Shapes.TransformMove, Shapes.TransformCopy, Shapes.TransformMoveVH, Shapes.TransformRotate, Shapes.TransformScale,
-        Shapes.TransformLinearScale}
+        Shapes.Chalk, Shapes.Scissors, Shapes.TransformMove, Shapes.TransformCopy, Shapes.TransformMoveVH, Shapes.TransformRotate, Shapes.TransformScale}
 
     ''' <summary>
     ''' An empty shape of the kind, for loading or for a tool; Nothing for a kind which has no
