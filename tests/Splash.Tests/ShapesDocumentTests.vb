@@ -62,4 +62,35 @@ Public Class ShapesDocumentTests
         Assert.ThrowsAny(Of Exception)(Sub() Document.FromFile(strFile, False))
     End Sub
 
+    ''' <summary>
+    ''' A worksheet handed over by another instance while the editor is open (the menu hidden)
+    ''' is opened in the editor.
+    ''' </summary>
+    <Fact>
+    Public Sub Document_LoadedFromExternal_IntoTheEditor()
+        TestApplication.Create("Ann")
+        Dim objDocument As New Document(False)
+        Make(New Line, objDocument(0), New PointF(10, -20), New PointF(90, -40))
+        Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "external" & Document.EXTENSION)
+        objDocument.SaveToFile(strFile)
+
+        Using frm As New frmMain With {.Size = New Size(800, 600)}
+            Dim objEmpty As New Document(False)
+            Misc.AM.CurrentDocument = objEmpty
+            frm.DisplayDocument(objEmpty)
+            GetType(AMApplication).GetField("Editor", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Misc.AM, frm)
+            ' A menu window which has never been shown (made without its constructor, which builds the start pages).
+            Misc.AM.Menu = DirectCast(Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(frmMenu)), frmMenu)
+            Try
+                Misc.AM.LoadDocumentFromExternal(strFile)
+            Finally
+                Misc.AM.Menu = Nothing
+            End Try
+            Assert.Equal(strFile, Misc.AM.CurrentDocument.Filename)
+            Assert.Equal({Shape.Shapes.Line}, Misc.AM.CurrentDocument(0).Shapes.Select(Function(X) X.Shape).ToArray)
+            Dim objView As EditableView = frm.Controls.OfType(Of EditableView).Single
+            Assert.Same(Misc.AM.CurrentDocument(0), objView.CurrentPage)
+        End Using
+    End Sub
+
 End Class
