@@ -9,6 +9,7 @@ Imports System.Drawing.Drawing2D
 ''' </summary>
 Public Class EditableView
     Inherits StaticView
+    Implements IKeyControl
 
 #Region " ClickPosition "
     ''' <summary>
@@ -442,16 +443,73 @@ Public Class EditableView
         Return True
     End Function
 
+    ''' <summary>
+    ''' The key held down whose character (KeyPress) is still to come; the shapes are given the key
+    ''' and its character together (CombinedKey), as NumberLine's digits and NumberArc's typing expect.
+    ''' </summary>
+    Private m_eKeyPending As Keys = Keys.None
+
+    ''' <summary>
+    ''' Whether the key gives a character (KeyPress follows): letters, digits, space and the
+    ''' punctuation keys, without Control or Alt.
+    ''' </summary>
+    Private Shared Function KeyGivesCharacter(ByVal eKey As Keys) As Boolean
+        If (eKey And (Keys.Control Or Keys.Alt)) <> 0 Then Return False
+        Select Case eKey And Keys.KeyCode
+            Case Keys.A To Keys.Z, Keys.D0 To Keys.D9, Keys.NumPad0 To Keys.NumPad9, Keys.Space, Keys.Multiply, Keys.Add, Keys.Subtract, Keys.Decimal, Keys.Divide, Keys.OemSemicolon To Keys.Oem102
+                Return True
+        End Select
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' The control character of a key which gives one (Backspace, Tab, Enter, Escape), else 0.
+    ''' </summary>
+    Private Shared Function ControlCharacter(ByVal eKey As Keys) As Char
+        If (eKey And (Keys.Control Or Keys.Alt)) <> 0 Then Return ChrW(0)
+        Select Case eKey And Keys.KeyCode
+            Case Keys.Back : Return ChrW(8)
+            Case Keys.Tab : Return ChrW(9)
+            Case Keys.Enter : Return ChrW(13)
+            Case Keys.Escape : Return ChrW(27)
+        End Select
+        Return ChrW(0)
+    End Function
+
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
         MyBase.OnKeyDown(e)
         If CurrentPage Is Nothing Then Return
-        e.Handled = KeyPressed(e.KeyData, ChrW(0), False)
+        Dim objEvent As New CombinedKeyEvent(e)
+        If KeyGivesCharacter(objEvent.KeyData) Then
+            ' Given to the shapes with its character, in OnKeyPress.
+            m_eKeyPending = objEvent.KeyData
+            Return
+        End If
+        m_eKeyPending = Keys.None
+        objEvent.Character = ControlCharacter(objEvent.KeyData)
+        CombinedKeyDown(objEvent)
+        e.Handled = objEvent.Handled
+        ' The control character has been given with the key; its KeyPress is not wanted.
+        If objEvent.Character <> ChrW(0) Then e.SuppressKeyPress = True
     End Sub
 
     Protected Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
         MyBase.OnKeyPress(e)
         If CurrentPage Is Nothing OrElse Char.IsControl(e.KeyChar) Then Return
-        e.Handled = KeyPressed(Keys.None, e.KeyChar, False)
+        Dim objEvent As New CombinedKeyEvent(m_eKeyPending) With {.Character = e.KeyChar}
+        m_eKeyPending = Keys.None
+        CombinedKeyDown(objEvent)
+        e.Handled = objEvent.Handled
+    End Sub
+
+    ''' <summary>
+    ''' A key with its character (if any), from the keyboard or simulated (a recording, the pad).
+    ''' </summary>
+    Public Sub CombinedKeyDown(ByVal e As CombinedKeyEvent) Implements IKeyControl.CombinedKeyDown
+        e.Handled = KeyPressed(e.KeyData, e.Character, e.Simulated)
+    End Sub
+
+    Public Sub CombinedKeyUp(ByVal e As CombinedKeyEvent) Implements IKeyControl.CombinedKeyUp
     End Sub
 
     ''' <summary>

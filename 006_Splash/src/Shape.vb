@@ -441,8 +441,32 @@ Public MustInherit Class Shape
     ''' A key pressed while this shape has the caret or is selected. chCharacter is the typed
     ''' character, if any.
     ''' </summary>
+    ''' <remarks>The base moves the caret (arrows, Home, End; Shift extends the selection) and
+    ''' deletes forwards (Delete). It types no character and takes no Backspace: a shape with text
+    ''' does those itself, after calling this (NumberArc) or instead of it (Equation).</remarks>
     Public Overridable Function CombinedKey(ByVal eKey As Keys, ByVal chCharacter As Char, ByVal objPage As Page, ByVal bolSimulated As Boolean, ByVal pnlView As EditableView) As VerbResult
-        If chCharacter <> ChrW(0) AndAlso Not Char.IsControl(chCharacter) AndAlso HasCaret Then Return TextType(chCharacter.ToString)
+        If Not HasCaret OrElse (eKey And (Keys.Control Or Keys.Alt)) <> 0 Then Return VerbResult.Unexpected
+        Dim bolShift As Boolean = (eKey And Keys.Shift) <> 0
+        Select Case eKey And Keys.KeyCode
+            Case Keys.Left
+                CaretMove(-1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.Right
+                CaretMove(1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.Up
+                Return If(CaretMoveLine(-1, bolShift), VerbResult.Continuing, VerbResult.Unchanged)
+            Case Keys.Down
+                Return If(CaretMoveLine(1, bolShift), VerbResult.Continuing, VerbResult.Unchanged)
+            Case Keys.Home
+                CaretHomeEnd(-1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.End
+                CaretHomeEnd(1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.Delete
+                Return TextTypeDelete(True)
+        End Select
         Return VerbResult.Unexpected
     End Function
 

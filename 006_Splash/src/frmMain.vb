@@ -132,6 +132,8 @@ Public Class frmMain
 
     Public Sub DisplayDocument(ByVal objDocument As Document, Optional ByVal intPage As Integer = 0)
         pnlView.ConcludeOngoing(True)
+        ' The caret (one for the program) stays with no shape of a page no longer shown.
+        Shape.CaretDestroy()
         m_objDocument = objDocument
         If objDocument Is Nothing Then
             pnlView.CurrentPage = Nothing

@@ -62,6 +62,52 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Keys reach the shapes with their characters (CombinedKey): digits typed on a number line
+    ''' make its value, Backspace takes the last digit off; in an equation, letters are typed once
+    ''' each and the arrows move the caret.
+    ''' </summary>
+    <Fact>
+    Public Sub Keys_GivenWithTheirCharacters()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            frm.PerformAction(New Config.Action(Shape.Shapes.NumberLine))
+            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objLine As NumberLine = objPage.Shapes.OfType(Of NumberLine).Single
+            objPage.SelectOnly(objLine)
+            Dim fldValue As Reflection.FieldInfo = GetType(NumberLine).GetField("m_intValue", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Press(objView, Keys.D1, "1"c)
+            Press(objView, Keys.D2, "2"c)
+            Assert.Equal(12, CInt(fldValue.GetValue(objLine)))
+            Press(objView, Keys.Back, ChrW(0))
+            Assert.Equal(1, CInt(fldValue.GetValue(objLine)))
+            objView.ConcludeOngoing(True)
+
+            frm.PerformAction(New Config.Action(Shape.Shapes.Equation))
+            objView.ClickAt(New PointF(20, -120), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objEquation As Shape = objPage.Shapes.OfType(Of Equation).Single
+            Press(objView, Keys.A, "a"c)
+            Press(objView, Keys.C, "c"c)
+            Press(objView, Keys.Left, ChrW(0))
+            Press(objView, Keys.B, "b"c)
+            Assert.Equal("abc", objEquation.Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A key as the keyboard gives it to the view: KeyDown, then KeyPress when it has a character.
+    ''' </summary>
+    Private Shared Sub Press(ByVal objView As EditableView, ByVal eKey As Keys, ByVal ch As Char)
+        Dim e As New KeyEventArgs(eKey)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {e})
+        If ch <> ChrW(0) AndAlso Not e.SuppressKeyPress Then
+            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {New KeyPressEventArgs(ch)})
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Every tool of the toolbar places its shape with clicks in the view, and the page with all
     ''' of them draws.
     ''' </summary>
@@ -77,7 +123,7 @@ Public Class ShapesEditorTests
                 frm.PerformAction(New Config.Action(eTool))
                 objView.ClickAt(New PointF(20, intY), EditableView.ClickPosition.Sources.Pointer, False, False)
                 ' Typed content, which cells and equations need (other shapes ignore it).
-                objView.KeyPressed(Keys.None, "7"c, False)
+                objView.KeyPressed(Keys.D7, "7"c, False)
                 objView.FloatAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer)
                 objView.ClickAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer, False, False)
                 objView.FloatAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer)
