@@ -314,8 +314,9 @@ Public Class NumberLine
 	Public Overrides Sub Draw(ByVal gr As Canvas, ByVal sngScale As Single, ByVal sngCoordScale As Single, ByVal pnlView As StaticView, ByVal eBuffer As StaticView.InvalidationBuffer, Optional ByVal intFillAlpha As Integer = 255, Optional ByVal intEdgeAlpha As Integer = 255)
 		gr.StartGroup()
 		TextStyle.EnsureFont(m_objFont, sngCoordScale)
-		' Measured once and cached, with a 1 point margin.
-		If m_sngTextHeight >= 1000 Then m_sngTextHeight = gr.MeasureString("9,9", m_objFont, 10000, GUIUtilities.StringFormatTopCentre).Height + 1
+		' Measured once and cached, with a 1 point margin; the bounds, made with the unmeasured
+		' height, are then made again.
+		If m_sngTextHeight >= 1000 Then m_sngTextHeight = gr.MeasureString("9,9", m_objFont, 10000, GUIUtilities.StringFormatTopCentre).Height + 1 : m_rctBounds = Nothing
 		MyBase.Draw(gr, sngScale, sngCoordScale, pnlView, eBuffer, intFillAlpha, intEdgeAlpha)
 		gr.EndGroup()
 	End Sub

@@ -484,4 +484,31 @@ Imports Splash.EditableView
 
   End Sub
 
+  ''' <summary>
+  ''' The protractor's own state after Measure's origin, end and fixed baseline: the third point,
+  ''' the angle and its direction, the radius, the baseline's angle and far end, and completion.
+  ''' </summary>
+  Public Overrides Sub Load(reader As DataReader)
+    MyBase.Load(reader)
+    m_ptThird = reader.ReadPointF
+    m_sngAngle = reader.ReadSingle
+    m_intDirection = reader.ReadInt32
+    m_sngRadius = reader.ReadSingle
+    m_sngBaseAngle = reader.ReadSingle
+    m_ptOtherEnd = reader.ReadPointF
+    m_bolCompleted = reader.ReadBoolean
+    m_rctBounds = RectangleF.Empty
+  End Sub
+
+  Public Overrides Sub Save(writer As DataWriter)
+    MyBase.Save(writer)
+    writer.Write(m_ptThird)
+    writer.Write(m_sngAngle)
+    writer.Write(m_intDirection)
+    writer.Write(m_sngRadius)
+    writer.Write(m_sngBaseAngle)
+    writer.Write(m_ptOtherEnd)
+    writer.Write(m_bolCompleted)
+  End Sub
+
 End Class

@@ -108,6 +108,42 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' A shape of every tool, placed in the editor, saved and read back the same.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryTool_SavedAndReopened_Equal()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            Dim intY As Single = -20
+            Dim aTools() As Shape.Shapes = {Shape.Shapes.Line, Shape.Shapes.InfiniteLine, Shape.Shapes.Pie, Shape.Shapes.Protractor, Shape.Shapes.NumberLine,
+                                            Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid, Shape.Shapes.Equation}
+            For Each eTool As Shape.Shapes In aTools
+                frm.PerformAction(New Config.Action(eTool))
+                objView.ClickAt(New PointF(20, intY), EditableView.ClickPosition.Sources.Pointer, False, False)
+                objView.KeyPressed(Keys.D7, "7"c, False)
+                objView.FloatAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer)
+                objView.ClickAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer, False, False)
+                objView.FloatAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer)
+                objView.ClickAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer, False, False)
+                objView.ConcludeOngoing(True)
+                intY -= 30
+            Next
+            Shape.CaretDestroy()
+            Dim objDocument As Document = Misc.AM.CurrentDocument
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "tools" & Document.EXTENSION)
+            objDocument.SaveToFile(strFile)
+            Dim objRead As Document = Document.FromFile(strFile, False)
+            Assert.Equal(objPage.Shapes.Select(Function(X) X.Shape).ToArray, objRead(0).Shapes.Select(Function(X) X.Shape).ToArray)
+            For intIndex As Integer = 0 To objPage.Count - 1
+                Assert.True(objRead(0)(intIndex).IdenticalTo(objPage(intIndex)), objPage(intIndex).Shape.ToString)
+                Assert.True(objPage(intIndex).Bounds.ContainsApprox(objRead(0)(intIndex).Bounds) AndAlso objRead(0)(intIndex).Bounds.ContainsApprox(objPage(intIndex).Bounds), objPage(intIndex).Shape.ToString & " " & objPage(intIndex).Bounds.ToString & " read " & objRead(0)(intIndex).Bounds.ToString)
+            Next
+            Assert.True(objRead.IdenticalTo(objDocument))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Every tool of the toolbar places its shape with clicks in the view, and the page with all
     ''' of them draws.
     ''' </summary>
