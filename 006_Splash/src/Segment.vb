@@ -74,10 +74,12 @@ Public Class Segment
     End Function
 
     ''' <summary>
-    ''' Whether this segment ends where the other starts.
+    ''' Whether this segment ends where the other ends, along the same part of the same shape in
+    ''' the same direction: a walk round an area has come back over its first segment (which began
+    ''' part way along, where the ant's base line met it), and this one takes its place.
     ''' </summary>
     Public Function EndMatches(ByVal objOther As Segment) As Boolean
-        Return Geometry.ApproxEqual(EndPoint, objOther.P(0))
+        Return objOther IsNot Nothing AndAlso objOther.Shape Is Shape AndAlso objOther.Index = Index AndAlso objOther.Forward = Forward AndAlso Geometry.ApproxEqual(EndPoint, objOther.EndPoint)
     End Function
 
     ''' <summary>

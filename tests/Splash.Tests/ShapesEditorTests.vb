@@ -117,7 +117,7 @@ Public Class ShapesEditorTests
             Dim objPage As Page = objView.CurrentPage
             Dim intY As Single = -20
             Dim aTools() As Shape.Shapes = {Shape.Shapes.Line, Shape.Shapes.InfiniteLine, Shape.Shapes.Pie, Shape.Shapes.Protractor, Shape.Shapes.NumberLine,
-                                            Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid, Shape.Shapes.Equation}
+                                            Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid, Shape.Shapes.Equation, Shape.Shapes.Crayon, Shape.Shapes.Acrylic, Shape.Shapes.Chalk}
             For Each eTool As Shape.Shapes In aTools
                 frm.PerformAction(New Config.Action(eTool))
                 objView.ClickAt(New PointF(20, intY), EditableView.ClickPosition.Sources.Pointer, False, False)
@@ -127,6 +127,12 @@ Public Class ShapesEditorTests
                 objView.FloatAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer)
                 objView.ClickAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer, False, False)
                 objView.ConcludeOngoing(True)
+                If eTool = Shape.Shapes.Crayon OrElse eTool = Shape.Shapes.Acrylic OrElse eTool = Shape.Shapes.Chalk Then
+                    ' The paints leave no shape: they paint the page's pixels.
+                    Assert.True(objPage.HasPixels, eTool.ToString)
+                Else
+                    Assert.True(objPage.Shapes.Any(Function(X) X.Shape = eTool), eTool.ToString)
+                End If
                 intY -= 30
             Next
             Shape.CaretDestroy()
@@ -140,6 +146,47 @@ Public Class ShapesEditorTests
                 Assert.True(objPage(intIndex).Bounds.ContainsApprox(objRead(0)(intIndex).Bounds) AndAlso objRead(0)(intIndex).Bounds.ContainsApprox(objPage(intIndex).Bounds), objPage(intIndex).Shape.ToString & " " & objPage(intIndex).Bounds.ToString & " read " & objRead(0)(intIndex).Bounds.ToString)
             Next
             Assert.True(objRead.IdenticalTo(objDocument))
+            Assert.True(objRead(0).HasPixels)
+            Assert.Equal(objPage.Pixels.Size, objRead(0).Pixels.Size)
+            ' Where the crayon's stroke ended
+            Dim ptPainted As Point = Point.Round(objPage.PixelCoordinate(New PointF(120, -295)))
+            Assert.NotEqual(0, objPage.Pixels.GetPixel(ptPainted.X, ptPainted.Y).A)
+            Assert.Equal(objPage.Pixels.GetPixel(ptPainted.X, ptPainted.Y).ToArgb, objRead(0).Pixels.GetPixel(ptPainted.X, ptPainted.Y).ToArgb)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The splatter fills the area a click is in: here the part of the page below a line drawn
+    ''' across it, bounded by the line and the page's edges.
+    ''' </summary>
+    <Fact>
+    Public Sub Splatter_FillsTheAreaClicked()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            Dim sngWidth As Single = objPage.Size.Width
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(-5, -150), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(sngWidth + 5, -150), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(sngWidth + 5, -150), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Splatter))
+            objView.ClickAt(New PointF(100, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objSplatter As Shape = objPage.Shapes.Single(Function(X) X.Shape = Shape.Shapes.Splatter)
+            ' Behind the line, and covering the area below it only.
+            Assert.Equal(0, objPage.Shapes.ToList.IndexOf(objSplatter))
+            Assert.True(objSplatter.HitTest(New PointF(100, -50), 1, True))
+            Assert.True(objSplatter.HitTest(New PointF(10, -140), 1, True))
+            Assert.False(objSplatter.HitTest(New PointF(100, -160), 1, True))
+            Assert.True(Math.Abs(objSplatter.Bounds.Top - -150) < 1, objSplatter.Bounds.ToString)
+            ' Saved and read back the same
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "splatter" & Document.EXTENSION)
+            Misc.AM.CurrentDocument.SaveToFile(strFile)
+            Dim objRead As Shape = Document.FromFile(strFile, False)(0)(0)
+            Assert.Equal(Shape.Shapes.Splatter, objRead.Shape)
+            Assert.True(objRead.IdenticalTo(objSplatter))
+            Assert.True(objRead.HitTest(New PointF(100, -50), 1, True))
         End Using
     End Sub
 
