@@ -191,6 +191,70 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' The transformation tools on a selected line: moved by the pointer's movement, copied (the
+    ''' copy moved, the line left), rotated a quarter turn about a centre; each undone.
+    ''' </summary>
+    <Fact>
+    Public Sub Transformations_MoveCopyRotate_AndUndo()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objLine As Shape = objPage.Shapes.Single
+            Dim aOriginal() As PointF = objLine.Vertices.ToArray
+
+            ' Move: from a point to another; the line follows.
+            objPage.SelectOnly(objLine)
+            frm.PerformAction(New Config.Action(Shape.Shapes.TransformMove))
+            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(70, -80), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(70, -80), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            AssertPoints({New PointF(60, -80), New PointF(100, -80)}, objLine.Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            AssertPoints(aOriginal, objLine.Vertices)
+
+            ' Copy: a second line where the first would have gone.
+            objPage.SelectOnly(objLine)
+            frm.PerformAction(New Config.Action(Shape.Shapes.TransformCopy))
+            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(60, -100), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(60, -100), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Assert.Equal(2, objPage.Count)
+            AssertPoints(aOriginal, objLine.Vertices)
+            AssertPoints({New PointF(50, -100), New PointF(90, -100)}, objPage.Shapes.Single(Function(X) X IsNot objLine).Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Same(objLine, objPage.Shapes.Single)
+
+            ' Rotate: the centre, a start on the ray to (90, -50), then a quarter turn clockwise.
+            objPage.SelectOnly(objLine)
+            frm.PerformAction(New Config.Action(Shape.Shapes.TransformRotate))
+            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(70, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(70, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(50, -30), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(50, -30), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            AssertPoints({New PointF(50, -50), New PointF(50, -10)}, objLine.Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            AssertPoints(aOriginal, objLine.Vertices)
+        End Using
+    End Sub
+
+    Private Shared Sub AssertPoints(ByVal aExpected As IEnumerable(Of PointF), ByVal aActual As IEnumerable(Of PointF))
+        Assert.Equal(aExpected.Count, aActual.Count)
+        For intIndex As Integer = 0 To aExpected.Count - 1
+            Assert.True(Shape.DirtyDistance(aExpected(intIndex), aActual(intIndex)) < 0.01, String.Join(" ", aActual) & " expected " & String.Join(" ", aExpected))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Every tool of the toolbar places its shape with clicks in the view, and the page with all
     ''' of them draws.
     ''' </summary>
