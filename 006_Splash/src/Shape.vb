@@ -976,8 +976,26 @@ Public MustInherit Class Shape
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Whether the scissors would cut this shape: it can be cut (its class has a Cut of its own)
+    ''' and the scissors' line crosses it. The crossings found are taken away again.
+    ''' </summary>
     Public Overridable Function IsCut(ByVal objScissors As Scissors) As Boolean
-        Return False
+        If Not CanBeCut(Me.GetType) Then Return False
+        CheckIntersectionsWithLine(objScissors, 0, 0, objScissors.CutStart, objScissors.CutEnd, False)
+        Dim bolCrossed As Boolean = m_colIntersections.Any(Function(X) X.ContainsShape(objScissors))
+        m_colIntersections.RemoveAll(Function(X) X.ContainsShape(objScissors))
+        objScissors.Intersections.RemoveAll(Function(X) X.ContainsShape(Me))
+        Return bolCrossed
+    End Function
+
+    Private Shared ReadOnly g_colCanBeCut As New Dictionary(Of Type, Boolean)
+
+    Private Shared Function CanBeCut(ByVal typ As Type) As Boolean
+        SyncLock g_colCanBeCut
+            If Not g_colCanBeCut.ContainsKey(typ) Then g_colCanBeCut(typ) = typ.GetMethod("Cut", {GetType(Scissors), GetType(Transaction)}).DeclaringType IsNot GetType(Shape)
+            Return g_colCanBeCut(typ)
+        End SyncLock
     End Function
 #End Region
 

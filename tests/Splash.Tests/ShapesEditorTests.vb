@@ -7,6 +7,8 @@ Public Class ShapesEditorTests
     Private Shared Function OpenEditor(ByRef objView As EditableView) As frmMain
         TestApplication.Create("Ann")
         Dim frm As New frmMain With {.Size = New Size(800, 600)}
+        ' The application's editor, as ShowMainScreen makes it (tools store their changes through it).
+        GetType(AMApplication).GetField("Editor", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Misc.AM, frm)
         Dim objDocument As New Document(False)
         Misc.AM.CurrentDocument = objDocument
         frm.DisplayDocument(objDocument)
@@ -252,6 +254,36 @@ Public Class ShapesEditorTests
         For intIndex As Integer = 0 To aExpected.Count - 1
             Assert.True(Shape.DirtyDistance(aExpected(intIndex), aActual(intIndex)) < 0.01, String.Join(" ", aActual) & " expected " & String.Join(" ", aExpected))
         Next
+    End Sub
+
+    ''' <summary>
+    ''' The scissors cut a line they cross into two, and undo joins it again.
+    ''' </summary>
+    <Fact>
+    Public Sub Scissors_CutALine_AndUndo()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objLine As Shape = objPage.Shapes.Single
+
+            frm.PerformAction(New Config.Action(Shape.Shapes.Scissors))
+            objView.ClickAt(New PointF(70, -70), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(70, -30), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(70, -30), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim aPieces() As Shape = objPage.Shapes.OrderBy(Function(X) X.Bounds.Left).ToArray
+            Assert.Equal(2, aPieces.Length)
+            AssertPoints({New PointF(50, -50), New PointF(70, -50)}, aPieces(0).Vertices)
+            AssertPoints({New PointF(70, -50), New PointF(90, -50)}, aPieces(1).Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Same(objLine, objPage.Shapes.Single)
+        End Using
     End Sub
 
     ''' <summary>
