@@ -294,7 +294,7 @@ Public Class EditableView
             Dim objExisting As Shape = CurrentPage.HitTest(pt, Zoom, Page.HitTestMode.StartSelectionFilled)
             If objExisting IsNot Nothing AndAlso objExisting.Shape = Tool AndAlso CurrentPage.IsShapeSelected(objExisting) Then
                 Dim objTransaction As New Transaction
-                objTransaction.Edit(objExisting)
+                objTransaction.Edit(objExisting.OuterShape)
                 Dim objPosition As ClickPosition = CreatePosition(pt, eSource)
                 objPosition.Transaction = objTransaction
                 Dim eResult As Shape.VerbResult = objExisting.ClickExisting(objPosition)
@@ -363,7 +363,7 @@ Public Class EditableView
         m_objTransaction = New Transaction
         Dim objPosition As ClickPosition = CreatePosition(pt, ClickPosition.Sources.Pointer)
         objPosition.Transaction = m_objTransaction
-        m_objTransaction.Edit(objSpot.Shape)
+        m_objTransaction.Edit(objSpot.Shape.OuterShape)
         m_objGrab = New Shape.GrabMovement(objSpot, objPosition)
         If Not objSpot.Shape.StartGrabMove(m_objGrab) Then
             m_objGrab = Nothing
@@ -392,7 +392,7 @@ Public Class EditableView
                 m_bolMoved = True
                 m_objTransaction = New Transaction
                 For Each objShape As Shape In m_colMoving
-                    m_objTransaction.Edit(objShape)
+                    m_objTransaction.Edit(objShape.OuterShape)
                 Next
             End If
             Dim objMove As Transformation = Transformation.CreateTranslation(Geometry.VectorTo(m_ptMoveLast, pt))
@@ -522,7 +522,7 @@ Public Class EditableView
         If objTarget IsNot Nothing AndAlso (chCharacter <> ChrW(0) OrElse objTarget.IsKeyApplicable(eKey) OrElse objTarget.HasCaret) Then
             If objTarget.HasCaret AndAlso m_objTransaction Is Nothing AndAlso objTarget IsNot m_shpCurrent Then
                 m_objTransaction = New Transaction
-                m_objTransaction.Edit(objTarget)
+                m_objTransaction.Edit(objTarget.OuterShape)
             End If
             Dim eResult As Shape.VerbResult = objTarget.CombinedKey(eKey, chCharacter, CurrentPage, bolSimulated, Me)
             If eResult <> Shape.VerbResult.Unexpected Then

@@ -7,7 +7,7 @@ Imports System.Xml.Serialization
 Public Class NumberArcLine
     Inherits BaseLine
     Implements IShapeParent, IShapeContainer
-    Private Class NumberArc
+    Friend Class NumberArc
         Inherits Shape
         ''' <summary>
         ''' Index 0 is the start on the line and index 1 the end. MoveVertex keeps both at the

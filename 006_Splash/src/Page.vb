@@ -268,13 +268,23 @@ Public Class Page
         Dim colOld As New List(Of Shape)(m_colSelected)
         m_colSelected.Clear()
         For Each objShape As Shape In colShapes
-            If objShape IsNot Nothing AndAlso m_colShapes.Contains(objShape) AndAlso Not m_colSelected.Contains(objShape) Then m_colSelected.Add(objShape)
+            If objShape IsNot Nothing AndAlso HoldsShape(objShape) AndAlso Not m_colSelected.Contains(objShape) Then m_colSelected.Add(objShape)
         Next
         NotifySelection(colOld)
     End Sub
 
+    ''' <summary>
+    ''' Whether the shape can be selected here: it is on the page, or within a shape on it (as an
+    ''' arc is within its number arc line, which selects it).
+    ''' </summary>
+    Private Function HoldsShape(ByVal objShape As Shape) As Boolean
+        If m_colShapes.Contains(objShape) Then Return True
+        Dim objParent As Shape = TryCast(objShape.Parent, Shape)
+        Return objParent IsNot Nothing AndAlso TypeOf objParent Is IShapeContainer AndAlso HoldsShape(objParent)
+    End Function
+
     Public Sub AddToSelection(ByVal objShape As Shape)
-        If objShape Is Nothing OrElse m_colSelected.Contains(objShape) OrElse Not m_colShapes.Contains(objShape) Then Return
+        If objShape Is Nothing OrElse m_colSelected.Contains(objShape) OrElse Not HoldsShape(objShape) Then Return
         Dim colOld As New List(Of Shape)(m_colSelected)
         m_colSelected.Add(objShape)
         NotifySelection(colOld)

@@ -241,6 +241,7 @@ Public MustInherit Class Shape
             Case Shapes.Protractor : Return New Protractor
             Case Shapes.NumberLine : Return New NumberLine
             Case Shapes.NumberArcLine : Return New NumberArcLine
+            Case Shapes.NumberArc : Return New NumberArcLine.NumberArc
             Case Shapes.NumberGrid : Return New NumberGrid
             Case Shapes.HundredGrid : Return New HundredGrid
             Case Shapes.Equation : Return New Equation
@@ -631,6 +632,18 @@ Public MustInherit Class Shape
     ''' <summary>
     ''' The page this shape is on, looking up through containers.
     ''' </summary>
+    ''' <summary>
+    ''' The shape on the page which holds this one (itself when it is on the page itself): a change
+    ''' to a shape within another (an arc of a number arc line) is recorded for undo on the outer one.
+    ''' </summary>
+    Public Function OuterShape() As Shape
+        Dim objShape As Shape = Me
+        While TypeOf objShape.Parent Is Shape
+            objShape = DirectCast(objShape.Parent, Shape)
+        End While
+        Return objShape
+    End Function
+
     Public Function FindPage() As Page
         Dim objParent As IShapeParent = Parent
         Do

@@ -277,7 +277,7 @@ Public Class frmMain
         For Each objShape As Shape In pnlView.CurrentPage.SelectedShapes
             Dim objStyle As StyleBase = objShape.StyleObjectForParameter(eParameter, True)
             If objStyle Is Nothing Then Continue For
-            objTransaction.Edit(objShape)
+            objTransaction.Edit(objShape.OuterShape)
             objStyle = objShape.StyleObjectForParameter(eParameter, True)
             Dim intOld As Integer = objStyle(eParameter)
             objStyle.SetParameterValue(intValue, eParameter, StyleBase.Reason.UserChanged)
@@ -358,7 +358,7 @@ Public Class frmMain
         Dim objShape As Shape = pnlView.CurrentPage.SelectedShapes(0)
         If Not objShape.AllowVerbWhenComplete(eVerb) Then Return False
         Dim objTransaction As New Transaction
-        objTransaction.Edit(objShape)
+        objTransaction.Edit(objShape.OuterShape)
         Dim objPosition As EditableView.ClickPosition = pnlView.CreatePosition(objShape.Middle, EditableView.ClickPosition.Sources.VerbButton)
         objPosition.Transaction = objTransaction
         Dim eResult As Shape.VerbResult = objShape.OtherVerb(objPosition, eVerb)

@@ -287,6 +287,52 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' A number arc line: Space starts an arc at the line's start, a click ends it; Enter gives
+    ''' the arc's text the caret, and what is typed there appears once.
+    ''' </summary>
+    <Fact>
+    Public Sub NumberArc_MadeAndLabelled()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            frm.PerformAction(New Config.Action(Shape.Shapes.NumberArcLine))
+            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objLine As NumberArcLine = objPage.Shapes.OfType(Of NumberArcLine).Single
+            objPage.SelectOnly(objLine)
+            Press(objView, Keys.Space, " "c)
+            objView.FloatAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objArc As Shape = DirectCast(objLine, IShapeContainer).Contents.Single
+            ' From the line's start to the click (its ends are its own, not the base Vertices).
+            Assert.True(Math.Abs(objArc.Bounds.Left - 20) < 3 AndAlso Math.Abs(objArc.Bounds.Right - 60) < 3, objArc.Bounds.ToString)
+            objPage.SelectOnly(objArc)
+            Press(objView, Keys.Enter, ChrW(0))
+            Assert.True(objArc.HasCaret)
+            Press(objView, Keys.D4, "4"c)
+            Press(objView, Keys.D2, "2"c)
+            Press(objView, Keys.Back, ChrW(0))
+            Press(objView, Keys.D0, "0"c)
+            Assert.Equal("40", objArc.Text.Replace(vbCr, "").Replace(vbLf, ""))
+            ' Escape ends the typing; the line is saved with its arc and label.
+            Press(objView, Keys.Escape, ChrW(0))
+            Assert.False(objArc.HasCaret)
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "arcs" & Document.EXTENSION)
+            Misc.AM.CurrentDocument.SaveToFile(strFile)
+            Dim objRead As NumberArcLine = Document.FromFile(strFile, False)(0).Shapes.OfType(Of NumberArcLine).Single
+            Dim objReadArc As Shape = DirectCast(objRead, IShapeContainer).Contents.Single
+            Assert.Equal("40", objReadArc.Text.Replace(vbCr, "").Replace(vbLf, ""))
+            Assert.Same(objRead, objReadArc.Parent)
+            ' The typing is undone as one change of the line.
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Equal("", DirectCast(objLine, IShapeContainer).Contents.Single.Text.Replace(vbCr, "").Replace(vbLf, ""))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Every tool of the toolbar places its shape with clicks in the view, and the page with all
     ''' of them draws.
     ''' </summary>
