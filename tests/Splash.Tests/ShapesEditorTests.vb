@@ -110,10 +110,11 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' A shape of every tool, placed in the editor, saved and read back the same.
+    ''' Every tool of the toolbar places its shape with clicks in the view (the paints paint the
+    ''' page's pixels); the page draws, and is saved and read back the same.
     ''' </summary>
     <Fact>
-    Public Sub EveryTool_SavedAndReopened_Equal()
+    Public Sub EveryTool_PlacesItsShape_PageDrawsAndIsSaved()
         Dim objView As EditableView = Nothing
         Using frm As frmMain = OpenEditor(objView)
             Dim objPage As Page = objView.CurrentPage
@@ -138,6 +139,9 @@ Public Class ShapesEditorTests
                 intY -= 30
             Next
             Shape.CaretDestroy()
+            Using bmp As Image = objPage.GenerateThumbnail(400, 96)
+                Assert.Equal(400, Math.Max(bmp.Width, bmp.Height))
+            End Using
             Dim objDocument As Document = Misc.AM.CurrentDocument
             Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "tools" & Document.EXTENSION)
             objDocument.SaveToFile(strFile)
@@ -329,38 +333,6 @@ Public Class ShapesEditorTests
             ' The typing is undone as one change of the line.
             Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
             Assert.Equal("", DirectCast(objLine, IShapeContainer).Contents.Single.Text.Replace(vbCr, "").Replace(vbLf, ""))
-        End Using
-    End Sub
-
-    ''' <summary>
-    ''' Every tool of the toolbar places its shape with clicks in the view, and the page with all
-    ''' of them draws.
-    ''' </summary>
-    <Fact>
-    Public Sub EveryTool_PlacesAShape_AndThePageDraws()
-        Dim objView As EditableView = Nothing
-        Using frm As frmMain = OpenEditor(objView)
-            Dim objPage As Page = objView.CurrentPage
-            Dim intY As Single = -20
-            For Each eTool As Shape.Shapes In {Shape.Shapes.Line, Shape.Shapes.InfiniteLine, Shape.Shapes.Pie, Shape.Shapes.Protractor, Shape.Shapes.NumberLine,
-                                                Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid, Shape.Shapes.Equation}
-                Dim intBefore As Integer = objPage.Count
-                frm.PerformAction(New Config.Action(eTool))
-                objView.ClickAt(New PointF(20, intY), EditableView.ClickPosition.Sources.Pointer, False, False)
-                ' Typed content, which cells and equations need (other shapes ignore it).
-                objView.KeyPressed(Keys.D7, "7"c, False)
-                objView.FloatAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer)
-                objView.ClickAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer, False, False)
-                objView.FloatAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer)
-                objView.ClickAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer, False, False)
-                objView.ConcludeOngoing(True)
-                Assert.True(objPage.Count > intBefore, eTool.ToString)
-                Assert.Contains(objPage.Shapes, Function(X) X.Shape = eTool)
-                intY -= 30
-            Next
-            Using bmp As Image = objPage.GenerateThumbnail(400, 96)
-                Assert.Equal(400, Math.Max(bmp.Width, bmp.Height))
-            End Using
         End Using
     End Sub
 
