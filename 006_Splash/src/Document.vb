@@ -111,6 +111,10 @@ Public Class Document
 
 #Region " Fields "
     Public Const EXTENSION As String = ".splash"
+    ''' <summary>
+    ''' Files of the older format (read by LegacyReader), whose header names this extension.
+    ''' </summary>
+    Public Const LEGACYEXTENSION As String = ".mth"
 
     Private ReadOnly m_colPages As New List(Of Page)
     Private ReadOnly m_colSharedImages As New List(Of SharedImage)
@@ -198,6 +202,16 @@ Public Class Document
     ''' </summary>
     Public Shared Function FromFile(ByVal strFile As String, ByVal bolRemember As Boolean) As Document
         Dim objDocument As Document
+        If String.Equals(Path.GetExtension(strFile), LEGACYEXTENSION, StringComparison.OrdinalIgnoreCase) Then
+            ' An old file is read into a new worksheet, which is saved (when asked) in the current format.
+            Using objLegacy As New LegacyReader(strFile)
+                objDocument = objLegacy.ReadFile
+                If objLegacy.Errors.Count > 0 Then Misc.LogSubError(strFile & ": " & objLegacy.ErrorReport, False, False)
+            End Using
+            objDocument.Name = Path.GetFileNameWithoutExtension(strFile)
+            objDocument.Changed = False
+            Return objDocument
+        End If
         Using reader As New DataReader(strFile, FileMarkers.Document)
             objDocument = FromReader(reader)
         End Using

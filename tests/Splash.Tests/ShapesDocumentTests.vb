@@ -63,6 +63,48 @@ Public Class ShapesDocumentTests
     End Sub
 
     ''' <summary>
+    ''' A worksheet of the older format (.mth): its squared paper and its line are read into a new
+    ''' worksheet, which has no file of its own until it is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub Document_OlderFormat_Read()
+        TestApplication.Create("Ann")
+        Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "old" & Document.LEGACYEXTENSION)
+        Using writer As New BinaryWriter(File.Create(strFile))
+            Dim fnText = Sub(strText As String, intLength As Integer) writer.Write(Text.Encoding.ASCII.GetBytes(strText.PadRight(intLength, ChrW(0))))
+            ' The header record: type 1, length 144, the program's name, the extension, and version 5.2
+            writer.Write(1S) : writer.Write(144S)
+            fnText("ACCMATH", 20) : fnText(".MTH", 5) : fnText("", 20) : fnText("", 10) : writer.Write(0S) : fnText("", 81)
+            writer.Write(5S) : writer.Write(2S)
+            ' Squared paper, 10 by 10 (in tenths)
+            writer.Write(42S) : writer.Write(14S)
+            writer.Write(CShort(5430)) : writer.Write(100S) : writer.Write(100S) : writer.Write(0S) : writer.Write(0S)
+            ' A line from (15, -30) to (45, -30): bounds, selected, locks, markers, 2 points, pen
+            ' (style, width 5, width, red), background, brush, parity and arc style, then the points.
+            writer.Write(4S) : writer.Write(61S)
+            writer.Write(150S) : writer.Write(300S) : writer.Write(450S) : writer.Write(300S) : writer.Write(CByte(0)) : writer.Write(0) : writer.Write(0)
+            writer.Write(CByte(0)) : writer.Write(2S)
+            writer.Write(0US) : writer.Write(5US) : writer.Write(5US) : writer.Write({CByte(255), CByte(0), CByte(0), CByte(0)})
+            writer.Write(0) : writer.Write(0S)
+            writer.Write(0US) : writer.Write(0) : writer.Write(0US) : writer.Write(CByte(0))
+            writer.Write(0S) : writer.Write(0US)
+            writer.Write(150S) : writer.Write(300S) : writer.Write(450S) : writer.Write(300S)
+            writer.Write(41S) : writer.Write(4S)
+        End Using
+
+        Dim objDocument As Document = Document.FromFile(strFile, False)
+        Dim objPage As Page = objDocument(0)
+        Assert.Equal(1, objDocument.Count)
+        Assert.Equal(Paper.Papers.Square, objPage.Paper.PaperType)
+        Dim objLine As Line = Assert.IsType(Of Line)(objPage.Shapes.Single)
+        Assert.Equal({New PointF(15, -30), New PointF(45, -30)}, objLine.Vertices.ToArray)
+        Assert.Equal(Color.FromArgb(255, 0, 0).ToArgb, objLine.LineStyle.Colour.ToArgb)
+        Assert.Equal(0.5!, objLine.LineStyle.Width)
+        Assert.Equal("", objDocument.Filename)
+        Assert.Equal("old", objDocument.Name)
+    End Sub
+
+    ''' <summary>
     ''' A worksheet handed over by another instance while the editor is open (the menu hidden)
     ''' is opened in the editor.
     ''' </summary>
