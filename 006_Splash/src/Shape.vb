@@ -219,12 +219,12 @@ Public MustInherit Class Shape
     End Property
 
     ''' <summary>
-    ''' The tools a user can be given (those with a class of their own).
+    ''' The tools a user can be given (those with a class of their own). TransformLinearScale is left out:
+    ''' it is made only by grab-moves (CreateForGrabMove) and has no tool image.
     ''' </summary>
     Public Shared ReadOnly UserShapes() As Shapes = {Shapes.Selector, Shapes.Line, Shapes.InfiniteLine, Shapes.Pie, Shapes.Protractor, Shapes.NumberLine,
         Shapes.NumberArcLine, Shapes.NumberGrid, Shapes.HundredGrid, Shapes.Equation, Shapes.Splatter, Shapes.Stamp, Shapes.Crayon, Shapes.Acrylic,
-        Shapes.Chalk, Shapes.Scissors, Shapes.TransformMove, Shapes.TransformCopy, Shapes.TransformMoveVH, Shapes.TransformRotate, Shapes.TransformScale,
-        Shapes.TransformLinearScale}
+        Shapes.Chalk, Shapes.Scissors, Shapes.TransformMove, Shapes.TransformCopy, Shapes.TransformMoveVH, Shapes.TransformRotate, Shapes.TransformScale}
 
     ''' <summary>
     ''' An empty shape of the kind, for loading or for a tool; Nothing for a kind which has no
@@ -241,6 +241,7 @@ Public MustInherit Class Shape
             Case Shapes.Protractor : Return New Protractor
             Case Shapes.NumberLine : Return New NumberLine
             Case Shapes.NumberArcLine : Return New NumberArcLine
+            Case Shapes.NumberArc : Return New NumberArcLine.NumberArc
             Case Shapes.NumberGrid : Return New NumberGrid
             Case Shapes.HundredGrid : Return New HundredGrid
             Case Shapes.Equation : Return New Equation
@@ -441,8 +442,32 @@ Public MustInherit Class Shape
     ''' A key pressed while this shape has the caret or is selected. chCharacter is the typed
     ''' character, if any.
     ''' </summary>
+    ''' <remarks>The base moves the caret (arrows, Home, End; Shift extends the selection) and
+    ''' deletes forwards (Delete). It types no character and takes no Backspace: a shape with text
+    ''' does those itself, after calling this (NumberArc) or instead of it (Equation).</remarks>
     Public Overridable Function CombinedKey(ByVal eKey As Keys, ByVal chCharacter As Char, ByVal objPage As Page, ByVal bolSimulated As Boolean, ByVal pnlView As EditableView) As VerbResult
-        If chCharacter <> ChrW(0) AndAlso Not Char.IsControl(chCharacter) AndAlso HasCaret Then Return TextType(chCharacter.ToString)
+        If Not HasCaret OrElse (eKey And (Keys.Control Or Keys.Alt)) <> 0 Then Return VerbResult.Unexpected
+        Dim bolShift As Boolean = (eKey And Keys.Shift) <> 0
+        Select Case eKey And Keys.KeyCode
+            Case Keys.Left
+                CaretMove(-1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.Right
+                CaretMove(1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.Up
+                Return If(CaretMoveLine(-1, bolShift), VerbResult.Continuing, VerbResult.Unchanged)
+            Case Keys.Down
+                Return If(CaretMoveLine(1, bolShift), VerbResult.Continuing, VerbResult.Unchanged)
+            Case Keys.Home
+                CaretHomeEnd(-1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.End
+                CaretHomeEnd(1, bolShift)
+                Return VerbResult.Continuing
+            Case Keys.Delete
+                Return TextTypeDelete(True)
+        End Select
         Return VerbResult.Unexpected
     End Function
 
@@ -607,6 +632,18 @@ Public MustInherit Class Shape
     ''' <summary>
     ''' The page this shape is on, looking up through containers.
     ''' </summary>
+    ''' <summary>
+    ''' The shape on the page which holds this one (itself when it is on the page itself): a change
+    ''' to a shape within another (an arc of a number arc line) is recorded for undo on the outer one.
+    ''' </summary>
+    Public Function OuterShape() As Shape
+        Dim objShape As Shape = Me
+        While TypeOf objShape.Parent Is Shape
+            objShape = DirectCast(objShape.Parent, Shape)
+        End While
+        Return objShape
+    End Function
+
     Public Function FindPage() As Page
         Dim objParent As IShapeParent = Parent
         Do
@@ -952,8 +989,26 @@ Public MustInherit Class Shape
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Whether the scissors would cut this shape: it can be cut (its class has a Cut of its own)
+    ''' and the scissors' line crosses it. The crossings found are taken away again.
+    ''' </summary>
     Public Overridable Function IsCut(ByVal objScissors As Scissors) As Boolean
-        Return False
+        If Not CanBeCut(Me.GetType) Then Return False
+        CheckIntersectionsWithLine(objScissors, 0, 0, objScissors.CutStart, objScissors.CutEnd, False)
+        Dim bolCrossed As Boolean = m_colIntersections.Any(Function(X) X.ContainsShape(objScissors))
+        m_colIntersections.RemoveAll(Function(X) X.ContainsShape(objScissors))
+        objScissors.Intersections.RemoveAll(Function(X) X.ContainsShape(Me))
+        Return bolCrossed
+    End Function
+
+    Private Shared ReadOnly g_colCanBeCut As New Dictionary(Of Type, Boolean)
+
+    Private Shared Function CanBeCut(ByVal typ As Type) As Boolean
+        SyncLock g_colCanBeCut
+            If Not g_colCanBeCut.ContainsKey(typ) Then g_colCanBeCut(typ) = typ.GetMethod("Cut", {GetType(Scissors), GetType(Transaction)}).DeclaringType IsNot GetType(Shape)
+            Return g_colCanBeCut(typ)
+        End SyncLock
     End Function
 #End Region
 
