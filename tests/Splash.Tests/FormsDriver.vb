@@ -24,10 +24,22 @@ Friend Module FormsDriver
                      End Try
                  End Sub
         AddHandler Application.Idle, fnIdle
+        ' A dialog left waiting (by a message box, say) is closed after two minutes, so the test fails
+        ' rather than hangs
+        Dim tmrWatch As New Timer With {.Interval = 120000}
+        AddHandler tmrWatch.Tick, Sub()
+                                      tmrWatch.Stop()
+                                      If exFailure Is Nothing Then exFailure = New TimeoutException("The dialog was still open after two minutes")
+                                      For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToList
+                                          frmOpen.Close()
+                                      Next
+                                  End Sub
+        tmrWatch.Start()
         Try
             WhileShown = fnShow()
         Finally
             RemoveHandler Application.Idle, fnIdle
+            tmrWatch.Dispose()
         End Try
         If exFailure IsNot Nothing Then Throw New Exception("Dialog step failed: " & exFailure.Message, exFailure)
     End Function
