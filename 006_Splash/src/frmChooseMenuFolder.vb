@@ -16,6 +16,10 @@ Public Class frmChooseMenuFolder
     End Enum
 
     Private ReadOnly m_eMode As Modes
+    ''' <summary>
+    ''' What the selected item gives, or Nothing
+    ''' </summary>
+    Private m_strResult As String
     Private WithEvents tvMenu As TreeView
     Private ReadOnly btnOK As Button
 
@@ -27,7 +31,7 @@ Public Class frmChooseMenuFolder
     Public Shared Function Display(ByVal eMode As Modes, ByVal intUserIndex As Integer) As String
         Using frm As New frmChooseMenuFolder(eMode, GetRoot(intUserIndex))
             If frm.ShowDialog <> DialogResult.OK Then Return If(eMode = Modes.SelectFolder, Nothing, "")
-            Return Result(eMode, CType(frm.tvMenu.SelectedNode.Tag, StartItem))
+            Return frm.m_strResult
         End Using
     End Function
 
@@ -41,7 +45,7 @@ Public Class frmChooseMenuFolder
     ''' <summary>
     ''' What choosing the item gives, or Nothing if it cannot be chosen in this mode
     ''' </summary>
-    Friend Shared Function Result(ByVal eMode As Modes, ByVal objItem As StartItem) As String
+    Private Shared Function Result(ByVal eMode As Modes, ByVal objItem As StartItem) As String
         If eMode = Modes.SelectFolder Then Return If(TypeOf objItem Is StartPage, objItem.Path, Nothing)
         If TypeOf objItem Is StartActivity Then Return CType(objItem, StartActivity).ActivityID.ToString
         If TypeOf objItem Is StartResource Then Return CType(objItem, StartResource).ID.ToString
@@ -83,7 +87,8 @@ Public Class frmChooseMenuFolder
     End Sub
 
     Private Sub tvMenu_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles tvMenu.AfterSelect
-        btnOK.Enabled = e.Node IsNot Nothing AndAlso Result(m_eMode, CType(e.Node.Tag, StartItem)) IsNot Nothing
+        m_strResult = If(e.Node Is Nothing, Nothing, Result(m_eMode, CType(e.Node.Tag, StartItem)))
+        btnOK.Enabled = m_strResult IsNot Nothing
     End Sub
 
 End Class
