@@ -24,33 +24,11 @@ Public Class FolderTree
     ''' <summary>
     ''' Full path of the selected folder, or "" if none
     ''' </summary>
-    Public Property SelectedPath As String
+    Public ReadOnly Property SelectedPath As String
         Get
             If SelectedNode Is Nothing Then Return ""
             Return CStr(SelectedNode.Tag)
         End Get
-        Set(value As String)
-            EnsureRoots()
-            ' Expands down from the root that holds the path
-            Dim nodes As TreeNodeCollection = Nodes
-            Dim ndeFound As TreeNode = Nothing
-            Do
-                Dim ndeNext As TreeNode = Nothing
-                For Each nde As TreeNode In nodes
-                    Dim strFolder As String = CStr(nde.Tag)
-                    If String.Equals(strFolder, value, StringComparison.OrdinalIgnoreCase) OrElse value.StartsWith(strFolder.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) Then
-                        ndeNext = nde
-                        Exit For
-                    End If
-                Next
-                If ndeNext Is Nothing Then Exit Do
-                ndeFound = ndeNext
-                If String.Equals(CStr(ndeFound.Tag), value, StringComparison.OrdinalIgnoreCase) Then Exit Do
-                FillNode(ndeFound)
-                nodes = ndeFound.Nodes
-            Loop
-            SelectedNode = ndeFound
-        End Set
     End Property
 
     Protected Overrides Sub OnCreateControl()

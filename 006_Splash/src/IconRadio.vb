@@ -13,7 +13,6 @@ Public Class IconRadio
     ''' Raised only when the user checks this radio (not when Checked is set by code)
     ''' </summary>
     Public Event UserChecked(sender As Object, e As EventArgs)
-    Public Event CheckedChanged(sender As Object, e As EventArgs)
 
     Public Sub New()
         MyBase.New()
@@ -60,7 +59,6 @@ Public Class IconRadio
                 Next
             End If
             Invalidate()
-            RaiseEvent CheckedChanged(Me, EventArgs.Empty)
         End Set
     End Property
 #End Region
