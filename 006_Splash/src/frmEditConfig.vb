@@ -596,8 +596,15 @@ Public Class frmEditConfig
         End Sub
         Public Sub Display()
             ' SW_SHOWNOACTIVATE shows the highlight without taking focus from the search box.
+            ' Without user32 (other systems) Show does so, as ShowWithoutActivation asks.
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Show() : Return
             ShowWindow(Me.Handle, SW_SHOWNOACTIVATE)
         End Sub
+        Protected Overrides ReadOnly Property ShowWithoutActivation As Boolean
+            Get
+                Return True
+            End Get
+        End Property
         Private Const SW_SHOWNOACTIVATE As Integer = 4
         <System.Runtime.InteropServices.DllImport("user32.dll")> _
         Private Shared Function ShowWindow(ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
