@@ -48,5 +48,20 @@ namespace Obmevel.Tests
             Assert.Contains("algorithm:RC4", info);
             File.Delete(file);
         }
+
+        [Fact]
+        public void AStringHoldingACarriageReturnReadsBackAsWritten()
+        {
+            // Inside a literal string a reader turns a CR into LF; encrypted strings hold such
+            // bytes by chance, so the writer must keep them.
+            var report = new Report.Report();
+            report.Info.Title = "Before\rafter";
+            report.AddSection().AddText().AddContent("x");
+            string file = Path.GetTempFileName();
+            report.Publish(file, FileFormat.PDF);
+            int exitCode;
+            Assert.Contains("Before\rafter", Poppler("pdfinfo", "\"" + file + "\"", out exitCode));
+            File.Delete(file);
+        }
     }
 }

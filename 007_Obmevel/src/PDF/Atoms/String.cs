@@ -35,12 +35,15 @@ namespace Obmevel.PDF.Atoms
                 bytes = encryptor.Cipher.Encrypt(bytes, encryptor.Key).ToArray();
             }
 
-            writer.Write("(");
+            // A reader takes a CR inside a literal string for a line end and keeps it as LF, so
+            // bytes that hold one are written as a hex string.
+            bool hex = System.Array.IndexOf(bytes, (byte)13) >= 0;
+            writer.Write(hex ? "<" : "(");
             StreamFormat format = writer.Format;
-            writer.Format = StreamFormat.Escape;
+            writer.Format = hex ? StreamFormat.Hex : StreamFormat.Escape;
             writer.Write(bytes);
             writer.Format = format;
-            writer.Write(")");
+            writer.Write(hex ? ">" : ")");
         }
     }
 }
