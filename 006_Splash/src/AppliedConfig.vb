@@ -226,7 +226,8 @@ Public Class AppliedConfig
         Next
         Dim colShapes As New List(Of Shape.Shapes)
         For Each eShape As Shape.Shapes In [Enum].GetValues(GetType(Shape.Shapes))
-            If eShape > 0 AndAlso eShape < 1024 AndAlso Not colShapes.Contains(eShape) Then colShapes.Add(eShape)
+            ' Only tools have a tool image; other kinds (number arcs, jigsaw pieces) are made by the tools.
+            If eShape > 0 AndAlso eShape < 1024 AndAlso GUIUtilities.ShapeImageResourceID(eShape, 48) IsNot Nothing AndAlso Not colShapes.Contains(eShape) Then colShapes.Add(eShape)
         Next
         For intC As Integer = 0 To PaletteShapes.Count - 1
             colShapes.Add(CType(1024 + intC, Shape.Shapes))
