@@ -7,6 +7,8 @@ Public Class ShapesEditorTests
     Private Shared Function OpenEditor(ByRef objView As EditableView) As frmMain
         TestApplication.Create("Ann")
         Dim frm As New frmMain With {.Size = New Size(800, 600)}
+        ' The application's editor, as ShowMainScreen makes it (tools store their changes through it).
+        GetType(AMApplication).GetField("Editor", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(Misc.AM, frm)
         Dim objDocument As New Document(False)
         Misc.AM.CurrentDocument = objDocument
         frm.DisplayDocument(objDocument)
@@ -62,34 +64,275 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Every tool of the toolbar places its shape with clicks in the view, and the page with all
-    ''' of them draws.
+    ''' Keys reach the shapes with their characters (CombinedKey): digits typed on a number line
+    ''' make its value, Backspace takes the last digit off; in an equation, letters are typed once
+    ''' each and the arrows move the caret.
     ''' </summary>
     <Fact>
-    Public Sub EveryTool_PlacesAShape_AndThePageDraws()
+    Public Sub Keys_GivenWithTheirCharacters()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            frm.PerformAction(New Config.Action(Shape.Shapes.NumberLine))
+            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objLine As NumberLine = objPage.Shapes.OfType(Of NumberLine).Single
+            objPage.SelectOnly(objLine)
+            Dim fldValue As Reflection.FieldInfo = GetType(NumberLine).GetField("m_intValue", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Press(objView, Keys.D1, "1"c)
+            Press(objView, Keys.D2, "2"c)
+            Assert.Equal(12, CInt(fldValue.GetValue(objLine)))
+            Press(objView, Keys.Back, ChrW(0))
+            Assert.Equal(1, CInt(fldValue.GetValue(objLine)))
+            objView.ConcludeOngoing(True)
+
+            frm.PerformAction(New Config.Action(Shape.Shapes.Equation))
+            objView.ClickAt(New PointF(20, -120), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objEquation As Shape = objPage.Shapes.OfType(Of Equation).Single
+            Press(objView, Keys.A, "a"c)
+            Press(objView, Keys.C, "c"c)
+            Press(objView, Keys.Left, ChrW(0))
+            Press(objView, Keys.B, "b"c)
+            Assert.Equal("abc", objEquation.Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A key as the keyboard gives it to the view: KeyDown, then KeyPress when it has a character.
+    ''' </summary>
+    Private Shared Sub Press(ByVal objView As EditableView, ByVal eKey As Keys, ByVal ch As Char)
+        Dim e As New KeyEventArgs(eKey)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {e})
+        If ch <> ChrW(0) AndAlso Not e.SuppressKeyPress Then
+            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {New KeyPressEventArgs(ch)})
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Every tool of the toolbar places its shape with clicks in the view (the paints paint the
+    ''' page's pixels); the page draws, and is saved and read back the same.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryTool_PlacesItsShape_PageDrawsAndIsSaved()
         Dim objView As EditableView = Nothing
         Using frm As frmMain = OpenEditor(objView)
             Dim objPage As Page = objView.CurrentPage
             Dim intY As Single = -20
-            For Each eTool As Shape.Shapes In {Shape.Shapes.Line, Shape.Shapes.InfiniteLine, Shape.Shapes.Pie, Shape.Shapes.Protractor, Shape.Shapes.NumberLine,
-                                                Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid, Shape.Shapes.Equation}
-                Dim intBefore As Integer = objPage.Count
+            Dim aTools() As Shape.Shapes = {Shape.Shapes.Line, Shape.Shapes.InfiniteLine, Shape.Shapes.Pie, Shape.Shapes.Protractor, Shape.Shapes.NumberLine,
+                                            Shape.Shapes.NumberArcLine, Shape.Shapes.NumberGrid, Shape.Shapes.HundredGrid, Shape.Shapes.Equation, Shape.Shapes.Crayon, Shape.Shapes.Acrylic, Shape.Shapes.Chalk}
+            For Each eTool As Shape.Shapes In aTools
                 frm.PerformAction(New Config.Action(eTool))
                 objView.ClickAt(New PointF(20, intY), EditableView.ClickPosition.Sources.Pointer, False, False)
-                ' Typed content, which cells and equations need (other shapes ignore it).
-                objView.KeyPressed(Keys.None, "7"c, False)
+                objView.KeyPressed(Keys.D7, "7"c, False)
                 objView.FloatAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer)
                 objView.ClickAt(New PointF(120, intY - 5), EditableView.ClickPosition.Sources.Pointer, False, False)
                 objView.FloatAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer)
                 objView.ClickAt(New PointF(100, intY - 20), EditableView.ClickPosition.Sources.Pointer, False, False)
                 objView.ConcludeOngoing(True)
-                Assert.True(objPage.Count > intBefore, eTool.ToString)
-                Assert.Contains(objPage.Shapes, Function(X) X.Shape = eTool)
+                If eTool = Shape.Shapes.Crayon OrElse eTool = Shape.Shapes.Acrylic OrElse eTool = Shape.Shapes.Chalk Then
+                    ' The paints leave no shape: they paint the page's pixels.
+                    Assert.True(objPage.HasPixels, eTool.ToString)
+                Else
+                    Assert.True(objPage.Shapes.Any(Function(X) X.Shape = eTool), eTool.ToString)
+                End If
                 intY -= 30
             Next
+            Shape.CaretDestroy()
             Using bmp As Image = objPage.GenerateThumbnail(400, 96)
                 Assert.Equal(400, Math.Max(bmp.Width, bmp.Height))
             End Using
+            Dim objDocument As Document = Misc.AM.CurrentDocument
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "tools" & Document.EXTENSION)
+            objDocument.SaveToFile(strFile)
+            Dim objRead As Document = Document.FromFile(strFile, False)
+            Assert.Equal(objPage.Shapes.Select(Function(X) X.Shape).ToArray, objRead(0).Shapes.Select(Function(X) X.Shape).ToArray)
+            For intIndex As Integer = 0 To objPage.Count - 1
+                Assert.True(objRead(0)(intIndex).IdenticalTo(objPage(intIndex)), objPage(intIndex).Shape.ToString)
+                Assert.True(objPage(intIndex).Bounds.ContainsApprox(objRead(0)(intIndex).Bounds) AndAlso objRead(0)(intIndex).Bounds.ContainsApprox(objPage(intIndex).Bounds), objPage(intIndex).Shape.ToString & " " & objPage(intIndex).Bounds.ToString & " read " & objRead(0)(intIndex).Bounds.ToString)
+            Next
+            Assert.True(objRead.IdenticalTo(objDocument))
+            Assert.True(objRead(0).HasPixels)
+            Assert.Equal(objPage.Pixels.Size, objRead(0).Pixels.Size)
+            ' Where the crayon's stroke ended
+            Dim ptPainted As Point = Point.Round(objPage.PixelCoordinate(New PointF(120, -295)))
+            Assert.NotEqual(0, objPage.Pixels.GetPixel(ptPainted.X, ptPainted.Y).A)
+            Assert.Equal(objPage.Pixels.GetPixel(ptPainted.X, ptPainted.Y).ToArgb, objRead(0).Pixels.GetPixel(ptPainted.X, ptPainted.Y).ToArgb)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The splatter fills the area a click is in: here the part of the page below a line drawn
+    ''' across it, bounded by the line and the page's edges.
+    ''' </summary>
+    <Fact>
+    Public Sub Splatter_FillsTheAreaClicked()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            Dim sngWidth As Single = objPage.Size.Width
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(-5, -150), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(sngWidth + 5, -150), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(sngWidth + 5, -150), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Splatter))
+            objView.ClickAt(New PointF(100, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objSplatter As Shape = objPage.Shapes.Single(Function(X) X.Shape = Shape.Shapes.Splatter)
+            ' Behind the line, and covering the area below it only.
+            Assert.Equal(0, objPage.Shapes.ToList.IndexOf(objSplatter))
+            Assert.True(objSplatter.HitTest(New PointF(100, -50), 1, True))
+            Assert.True(objSplatter.HitTest(New PointF(10, -140), 1, True))
+            Assert.False(objSplatter.HitTest(New PointF(100, -160), 1, True))
+            Assert.True(Math.Abs(objSplatter.Bounds.Top - -150) < 1, objSplatter.Bounds.ToString)
+            ' Saved and read back the same
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "splatter" & Document.EXTENSION)
+            Misc.AM.CurrentDocument.SaveToFile(strFile)
+            Dim objRead As Shape = Document.FromFile(strFile, False)(0)(0)
+            Assert.Equal(Shape.Shapes.Splatter, objRead.Shape)
+            Assert.True(objRead.IdenticalTo(objSplatter))
+            Assert.True(objRead.HitTest(New PointF(100, -50), 1, True))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The transformation tools on a selected line: moved by the pointer's movement, copied (the
+    ''' copy moved, the line left), rotated a quarter turn about a centre; each undone.
+    ''' </summary>
+    <Fact>
+    Public Sub Transformations_MoveCopyRotate_AndUndo()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objLine As Shape = objPage.Shapes.Single
+            Dim aOriginal() As PointF = objLine.Vertices.ToArray
+
+            ' Move: from a point to another; the line follows.
+            objPage.SelectOnly(objLine)
+            frm.PerformAction(New Config.Action(Shape.Shapes.TransformMove))
+            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(70, -80), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(70, -80), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            AssertPoints({New PointF(60, -80), New PointF(100, -80)}, objLine.Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            AssertPoints(aOriginal, objLine.Vertices)
+
+            ' Copy: a second line where the first would have gone.
+            objPage.SelectOnly(objLine)
+            frm.PerformAction(New Config.Action(Shape.Shapes.TransformCopy))
+            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(60, -100), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(60, -100), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Assert.Equal(2, objPage.Count)
+            AssertPoints(aOriginal, objLine.Vertices)
+            AssertPoints({New PointF(50, -100), New PointF(90, -100)}, objPage.Shapes.Single(Function(X) X IsNot objLine).Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Same(objLine, objPage.Shapes.Single)
+
+            ' Rotate: the centre, a start on the ray to (90, -50), then a quarter turn clockwise.
+            objPage.SelectOnly(objLine)
+            frm.PerformAction(New Config.Action(Shape.Shapes.TransformRotate))
+            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(70, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(70, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(50, -30), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(50, -30), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            AssertPoints({New PointF(50, -50), New PointF(50, -10)}, objLine.Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            AssertPoints(aOriginal, objLine.Vertices)
+        End Using
+    End Sub
+
+    Private Shared Sub AssertPoints(ByVal aExpected As IEnumerable(Of PointF), ByVal aActual As IEnumerable(Of PointF))
+        Assert.Equal(aExpected.Count, aActual.Count)
+        For intIndex As Integer = 0 To aExpected.Count - 1
+            Assert.True(Shape.DirtyDistance(aExpected(intIndex), aActual(intIndex)) < 0.01, String.Join(" ", aActual) & " expected " & String.Join(" ", aExpected))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The scissors cut a line they cross into two, and undo joins it again.
+    ''' </summary>
+    <Fact>
+    Public Sub Scissors_CutALine_AndUndo()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objLine As Shape = objPage.Shapes.Single
+
+            frm.PerformAction(New Config.Action(Shape.Shapes.Scissors))
+            objView.ClickAt(New PointF(70, -70), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(70, -30), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(70, -30), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim aPieces() As Shape = objPage.Shapes.OrderBy(Function(X) X.Bounds.Left).ToArray
+            Assert.Equal(2, aPieces.Length)
+            AssertPoints({New PointF(50, -50), New PointF(70, -50)}, aPieces(0).Vertices)
+            AssertPoints({New PointF(70, -50), New PointF(90, -50)}, aPieces(1).Vertices)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Same(objLine, objPage.Shapes.Single)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A number arc line: Space starts an arc at the line's start, a click ends it; Enter gives
+    ''' the arc's text the caret, and what is typed there appears once.
+    ''' </summary>
+    <Fact>
+    Public Sub NumberArc_MadeAndLabelled()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            frm.PerformAction(New Config.Action(Shape.Shapes.NumberArcLine))
+            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ConcludeOngoing(True)
+            Dim objLine As NumberArcLine = objPage.Shapes.OfType(Of NumberArcLine).Single
+            objPage.SelectOnly(objLine)
+            Press(objView, Keys.Space, " "c)
+            objView.FloatAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Dim objArc As Shape = DirectCast(objLine, IShapeContainer).Contents.Single
+            ' From the line's start to the click (its ends are its own, not the base Vertices).
+            Assert.True(Math.Abs(objArc.Bounds.Left - 20) < 3 AndAlso Math.Abs(objArc.Bounds.Right - 60) < 3, objArc.Bounds.ToString)
+            objPage.SelectOnly(objArc)
+            Press(objView, Keys.Enter, ChrW(0))
+            Assert.True(objArc.HasCaret)
+            Press(objView, Keys.D4, "4"c)
+            Press(objView, Keys.D2, "2"c)
+            Press(objView, Keys.Back, ChrW(0))
+            Press(objView, Keys.D0, "0"c)
+            Assert.Equal("40", objArc.Text.Replace(vbCr, "").Replace(vbLf, ""))
+            ' Escape ends the typing; the line is saved with its arc and label.
+            Press(objView, Keys.Escape, ChrW(0))
+            Assert.False(objArc.HasCaret)
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "arcs" & Document.EXTENSION)
+            Misc.AM.CurrentDocument.SaveToFile(strFile)
+            Dim objRead As NumberArcLine = Document.FromFile(strFile, False)(0).Shapes.OfType(Of NumberArcLine).Single
+            Dim objReadArc As Shape = DirectCast(objRead, IShapeContainer).Contents.Single
+            Assert.Equal("40", objReadArc.Text.Replace(vbCr, "").Replace(vbLf, ""))
+            Assert.Same(objRead, objReadArc.Parent)
+            ' The typing is undone as one change of the line.
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Equal("", DirectCast(objLine, IShapeContainer).Contents.Single.Text.Replace(vbCr, "").Replace(vbLf, ""))
         End Using
     End Sub
 
