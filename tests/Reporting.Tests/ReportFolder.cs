@@ -76,11 +76,12 @@ namespace Reporting.Tests
             return File.Exists(opened) ? File.ReadAllText(opened).Trim() : null;
         }
 
-        /// <summary>The text of a PDF, or of one page of it (from 1), by pdftotext, laid out as on the page.</summary>
-        public static string PdfText(string pdf, int page = 0)
+        /// <summary>The text of a PDF, or of one page of it (from 1), by pdftotext, laid out as on the page
+        /// or, raw, in the order it was drawn (which keeps rotated words whole).</summary>
+        public static string PdfText(string pdf, int page = 0, bool raw = false)
         {
             var pages = page > 0 ? "-f " + page + " -l " + page + " " : "";
-            return Run("pdftotext", "-layout " + pages + "\"" + pdf + "\" -", null);
+            return Run("pdftotext", (raw ? "-raw " : "-layout ") + pages + "\"" + pdf + "\" -", null);
         }
 
         public static int PdfPages(string pdf)

@@ -31,7 +31,7 @@ namespace Reporting.Tests
                     // Each page has the approval status line and the two watermark lines.
                     var text = ReportFolder.PdfText(pdf, page);
                     Assert.Matches("Approval Status: +Unapproved", text);
-                    Assert.Equal(3, Regex.Matches(text, "Unapproved").Count);
+                    Assert.Equal(3, Regex.Matches(ReportFolder.PdfText(pdf, page, raw: true), "Unapproved").Count);
                 }
             }
         }
