@@ -18,6 +18,20 @@ Public Class StringsTests
     End Sub
 
     <Fact>
+    Public Sub EditorNames_HaveTheirText()
+        ' The editor names its tools, verbs and palettes by key; a missing key shows the key itself
+        For Each eShape As Shape.Shapes In Shape.UserShapes
+            Assert.True(Strings.Exists("Shape_" & eShape.ToString), eShape.ToString)
+        Next
+        For Each eVerb As frmMain.Verbs In [Enum].GetValues(GetType(frmMain.Verbs))
+            If eVerb <> frmMain.Verbs.None AndAlso eVerb <> frmMain.Verbs.UserMin AndAlso eVerb <> frmMain.Verbs.UserMax Then Assert.True(Strings.Exists("Verb_" & eVerb.ToString), eVerb.ToString)
+        Next
+        For Each objPurpose As Palette.Purpose In Palette.Purpose.PossiblePurposes
+            Assert.False(objPurpose.Name.StartsWith("Palette_"), objPurpose.Name)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Controls_AreTranslated()
         Using frm As New Form With {.Text = "[Cancel]"}
             Dim btn As New Button With {.Text = "[Quit]"}
