@@ -522,9 +522,9 @@ Friend Class StartTeacher
     Dim objImage As Image
     ' The male avatar is used only when Senior is licensed without Junior.
     If Licence.HasLicence(LicenceBlock.Products.SplashSenior) AndAlso Not Licence.HasLicence(LicenceBlock.Products.SplashJunior) Then
-      objImage = Image.FromFile(AM.ResFolder & "\Avatars_Teacher\Male1.png")
+      objImage = Image.FromFile(IO.Path.Combine(AM.ResFolder, "Avatars_Teacher", "Male1.png"))
     Else
-      objImage = Image.FromFile(AM.ResFolder & "\Avatars_Teacher\Female1.png")
+      objImage = Image.FromFile(IO.Path.Combine(AM.ResFolder, "Avatars_Teacher", "Female1.png"))
     End If
     ' At 128 or more the file image is returned unscaled. Below that it is drawn into a square
     ' bitmap, e.g. 64 gives 64x64.

@@ -10,7 +10,6 @@ Public Class FormsConfigTests
     <Fact>
     Public Sub Setting_ChangedOnPage_SavedInUserFile()
         Dim objApp As AMApplication = TestApplication.Create("Ann")
-        Config.User(1).Picture = New MemoryImage(New Bitmap(8, 8))
         Dim eResult As DialogResult = FormsDriver.WhileShown(Of frmEditConfig)(
             Function() frmEditConfig.EditConfig(Config.Levels.User, Nothing, Config.User(0), False, frmEditConfig.Sections.Speech),
             Sub(frm)
@@ -31,7 +30,6 @@ Public Class FormsConfigTests
     <Fact>
     Public Sub Levels_OwnValueOverrideAndFallback()
         TestApplication.Create("Ann")
-        Config.User(1).Picture = New MemoryImage(New Bitmap(8, 8))
         Config.SystemConfig.Write(Config.Tooltips, True)
         Dim objDocument As New Document(False)
         objDocument.GetCreateUserSettings(New Transaction).Write(Config.Tooltips, False)
