@@ -92,7 +92,12 @@ Public Class LegacyReader
                  RecordTypes.ISOT, RecordTypes.EQUIT, RecordTypes.REGPOL, RecordTypes.IRRPOL, RecordTypes.COMPASS, RecordTypes.CIRCLE, _
                  RecordTypes.ELLIPSE, RecordTypes.SEMIC, RecordTypes.TEXT, RecordTypes.BITMAP, RecordTypes.PIE, RecordTypes.POINT, RecordTypes.JOINLINE
                 Dim objShape As w = w.CreateShape(CType(eType, w.Shapes))
-                objShape.LegacyLoad(Me)
+                ' Kinds which have no shape class now are skipped like unknown records.
+                If objShape Is Nothing Then
+                    AddError("Could not load record type: " & eType.ToString)
+                Else
+                    objShape.LegacyLoad(Me)
+                End If
                 ReadRecord = objShape
 
             Case RecordTypes.GROUPING_OBJECT
@@ -139,6 +144,11 @@ Public Class LegacyReader
 
             ElseIf TypeOf objRecord Is Paper Then
                 ReadPage.Paper = CType(objRecord, Paper)
+
+            ElseIf TypeOf objRecord Is Group Then
+                For Each objShape As w In CType(objRecord, Group).Shapes
+                    If objShape IsNot Nothing Then ReadPage.AddNew(objShape, Nothing)
+                Next
 
             ElseIf objRecord IsNot Nothing Then
                 ReadPage.AddNew(CType(objRecord, w), Nothing)

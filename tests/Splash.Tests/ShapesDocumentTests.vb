@@ -63,8 +63,9 @@ Public Class ShapesDocumentTests
     End Sub
 
     ''' <summary>
-    ''' A worksheet of the older format (.mth): its squared paper and its line are read into a new
-    ''' worksheet, which has no file of its own until it is saved.
+    ''' A worksheet of the older format (.mth): its squared paper and the line of a group are read
+    ''' into a new worksheet, which has no file of its own until it is saved; a circle, an old kind
+    ''' with no class now, is skipped.
     ''' </summary>
     <Fact>
     Public Sub Document_OlderFormat_Read()
@@ -79,6 +80,10 @@ Public Class ShapesDocumentTests
             ' Squared paper, 10 by 10 (in tenths)
             writer.Write(42S) : writer.Write(14S)
             writer.Write(CShort(5430)) : writer.Write(100S) : writer.Write(100S) : writer.Write(0S) : writer.Write(0S)
+            ' A group (bounds, selected, locks) of two records: a circle, a kind which no longer has a class, and the line
+            writer.Write(51S) : writer.Write(94S)
+            writer.Write(New Byte(16) {}) : writer.Write(2)
+            writer.Write(16S) : writer.Write(8S) : writer.Write(0)
             ' A line from (15, -30) to (45, -30): bounds, selected, locks, markers, 2 points, pen
             ' (style, width 5, width, red), background, brush, parity and arc style, then the points.
             writer.Write(4S) : writer.Write(61S)
