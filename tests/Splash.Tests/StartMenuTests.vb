@@ -50,4 +50,88 @@ Public Class StartMenuTests
         Assert.Single(objApp.Usernames)
     End Sub
 
+    ''' <summary>
+    ''' The menu window: choosing a user shows the user's menu, a folder's button opens its page,
+    ''' up and home go back, and up from the user's menu returns to the choice of users.
+    ''' </summary>
+    <Fact>
+    Public Sub Menu_BrowsesUserFolderAndBack()
+        Dim objFolder As StartCustomFolder = UserMenu()
+        Using frm As frmMenu = TestApplication.CreateMenu()
+            Assert.Equal({"Ann", Strings.Item("User_Teacher")}, Buttons(frm).Select(Function(X) X.Item.Text).ToArray)
+            Choose(frm, frm(0))
+            Assert.Same(objFolder, frm(0).Item)
+            Choose(frm, frm(0))
+            Assert.Equal("Shapes", frm(0).Item.Text)
+            FormsDriver.Click(FormsDriver.Field(Of Control)(frm, "btnUp"))
+            Assert.Same(objFolder, frm(0).Item)
+            Choose(frm, frm(0))
+            FormsDriver.Click(FormsDriver.Field(Of Control)(frm, "btnHome"))
+            Assert.Same(objFolder, frm(0).Item)
+            FormsDriver.Click(FormsDriver.Field(Of Control)(frm, "btnUp"))
+            Assert.Equal("Ann", frm(0).Item.Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' In edit mode a page added through the appearance dialog joins the user's menu; a button
+    ''' selected and deleted leaves it, and undelete puts it back.
+    ''' </summary>
+    <Fact>
+    Public Sub Menu_EditMode_AddDeleteUndelete()
+        Dim objFolder As StartCustomFolder = UserMenu()
+        Using frm As frmMenu = TestApplication.CreateMenu()
+            Choose(frm, frm(0))
+            FormsDriver.Field(Of ToolStripMenuItem)(frm, "mnuEditMode").PerformClick()
+            FormsDriver.WhileShown(Of frmStartPageAppearance)(
+                Function()
+                    FormsDriver.Click(FormsDriver.Field(Of Control)(frm, "btnAddPage"))
+                    Return DialogResult.OK
+                End Function,
+                Sub(dlg)
+                    FormsDriver.Field(Of TextBox)(dlg, "txtText").Text = "Sums"
+                    FormsDriver.Click(FormsDriver.Field(Of Button)(dlg, "btnOK"))
+                End Sub)
+            Dim objRoot As StartPage = objFolder.Parent
+            Assert.Equal({"Maths", "Sums"}, objRoot.Items.Select(Function(X) X.Text).ToArray)
+            Assert.Equal(2, Buttons(frm).Count)
+
+            ' An empty page goes without a question
+            frm(1).TriggerClick()
+            FormsDriver.Click(FormsDriver.Field(Of Control)(frm, "btnDelete"))
+            Assert.Equal({"Maths"}, objRoot.Items.Select(Function(X) X.Text).ToArray)
+            Assert.Single(Buttons(frm))
+            FormsDriver.Click(FormsDriver.Field(Of Control)(frm, "btnUndelete"))
+            Assert.Equal({"Maths", "Sums"}, objRoot.Items.Select(Function(X) X.Text).ToArray)
+            Assert.Equal("Sums", frm(1).Item.Text)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Ann's menu: a folder "Maths" holding one file
+    ''' </summary>
+    Private Shared Function UserMenu() As StartCustomFolder
+        TestApplication.Create("Ann")
+        Dim objRoot As New StartRoot
+        Dim objFolder As New StartCustomFolder(objRoot) With {.Text = "Maths"}
+        objRoot.Items.Add(objFolder)
+        objFolder.Items.Add(New StartUserFile("/tmp/shapes.splash", objFolder) With {.Text = "Shapes"})
+        Config.User(0).Start = objRoot
+        Return objFolder
+    End Function
+
+    Private Shared Function Buttons(ByVal frm As frmMenu) As IEnumerable(Of StartButton)
+        Return FormsDriver.Field(Of Control)(frm, "pnlStartButtons").Controls.OfType(Of StartButton)
+    End Function
+
+    ''' <summary>
+    ''' A click on the button, its animation run to the end, and the start that the menu then
+    ''' defers to its timer
+    ''' </summary>
+    Private Shared Sub Choose(ByVal frm As frmMenu, ByVal btn As StartButton)
+        btn.TriggerClick()
+        AnimationController.EnsureNoAnimation(btn, True)
+        GetType(frmMenu).GetMethod("tmrTick_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {Nothing, EventArgs.Empty})
+    End Sub
+
 End Class

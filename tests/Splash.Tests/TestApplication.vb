@@ -44,4 +44,37 @@ Friend Module TestApplication
         Return objApp
     End Function
 
+    ''' <summary>
+    ''' The start menu window as its constructor leaves it once the check has been passed. That
+    ''' constructor makes the application, which runs the check, so the window is made without it:
+    ''' the form's base construction and field values, then the constructor's steps after the check.
+    ''' </summary>
+    Friend Function CreateMenu() As frmMenu
+        Const FLAGS As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim frm As frmMenu = DirectCast(FormatterServices.GetUninitializedObject(GetType(frmMenu)), frmMenu)
+        GetType(FloatingHint.ContainerForm).GetConstructor(Type.EmptyTypes).Invoke(frm, Nothing)
+        Dim fnSet = Sub(strField As String, objValue As Object) GetType(frmMenu).GetField(strField, FLAGS).SetValue(frm, objValue)
+        fnSet("m_strInitialFile", "")
+        fnSet("m_colDelayedCalls", New List(Of Action))
+        fnSet("m_colHistory", New List(Of StartPage))
+        fnSet("m_colBackgroundColours", New Color() {Color.FromArgb(225, 240, 255), Color.FromArgb(225, 255, 225), Color.FromArgb(245, 255, 225), Color.FromArgb(255, 245, 225), Color.FromArgb(255, 225, 225), Color.FromArgb(255, 225, 255), Color.White})
+        fnSet("m_intSelected", -1)
+        fnSet("m_colDeleted", New List(Of StartItem))
+        Misc.AM.Menu = frm
+        fnSet("m_bolFilling", True)
+        For Each strStep As String In {"InitializeComponent", "CreateNavigate"}
+            GetType(frmMenu).GetMethod(strStep, FLAGS).Invoke(frm, Nothing)
+        Next
+        fnSet("m_objRootPage", StartUserSelection.GetUserSelection(True))
+        frm.DisplayPage(FormsDriver.Field(Of StartPage)(frm, "m_objRootPage"))
+        For Each strStep As String In {"InitialiseTopEdit", "InitialiseEditInserts"}
+            GetType(frmMenu).GetMethod(strStep, FLAGS).Invoke(frm, Nothing)
+        Next
+        FormsDriver.Field(Of Control)(frm, "pnlStart").Dock = DockStyle.Fill
+        FormsDriver.Field(Of Control)(frm, "pnlUsers").Dock = DockStyle.Fill
+        FormsDriver.Field(Of Control)(frm, "pnlChooseStart").Dock = DockStyle.Fill
+        fnSet("m_bolFilling", False)
+        Return frm
+    End Function
+
 End Module
