@@ -1,12 +1,13 @@
 ''' <summary>
-''' Issue 13: the tools of the support menu — licence creation, package creation and resource review.
+''' Issue 13: the tools of the support menu — licence creation, package creation, resource review
+''' and (issue 11) the error screenshot viewer.
 ''' </summary>
 Public Class PackageTests
 
     ''' <summary>
     ''' A worksheet file of a new document, as the program saves one.
     ''' </summary>
-    Private Shared Function SaveWorksheet(ByVal strFile As String) As Document
+    Friend Shared Function SaveWorksheet(ByVal strFile As String) As Document
         Dim objDocument As New Document(True)
         Directory.CreateDirectory(Path.GetDirectoryName(strFile))
         Using writer As New DataWriter(strFile, FileMarkers.Document, -1, Nothing)
@@ -81,6 +82,25 @@ Public Class PackageTests
             Dim lst As ListView = frm.Controls.Find("lstMain", True).OfType(Of ListView).Single
             Assert.Equal("Counting", lst.Items.Cast(Of ListViewItem).Single.Text)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' The error screenshot viewer draws the picture centred at no more than its own size, and
+    ''' Escape closes it.
+    ''' </summary>
+    <Fact>
+    Public Sub ErrorScreenshot_ShownCentred()
+        Dim bmpShot As New Bitmap(40, 20)
+        Using gr As Graphics = Graphics.FromImage(bmpShot) : gr.Clear(Color.Red) : End Using
+        Dim frm As New frmShowErrorScreenshot(bmpShot) With {.Size = New Size(400, 200)}
+        Using bmp As New Bitmap(400, 200), gr As Graphics = Graphics.FromImage(bmp)
+            GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New PaintEventArgs(gr, New Rectangle(0, 0, 400, 200))})
+            Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(181, 91).ToArgb)
+            Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(218, 108).ToArgb)
+            Assert.NotEqual(Color.Red.ToArgb, bmp.GetPixel(178, 100).ToArgb)
+        End Using
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New KeyEventArgs(Keys.Escape)})
+        Assert.True(frm.IsDisposed)
     End Sub
 
 End Class

@@ -108,6 +108,33 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
+    ''' A worksheet of a resource package chosen by the teacher: the dialog offers it to a
+    ''' learner, and the menu then shows that learner's menu for placing it.
+    ''' </summary>
+    <Fact>
+    Public Sub TeacherWorksheet_OfferedToLearner()
+        Dim objFolder As StartCustomFolder = UserMenu()
+        Dim strSource As String = Path.Combine(Misc.AM.SharedFolder, "source")
+        PackageTests.SaveWorksheet(Path.Combine(strSource, "Shapes", "Triangles.splash"))
+        Dim objList As New WorksheetList With {.Name = "Maths", .ResourceType = WorksheetList.ResourceTypes.Worksheet}
+        objList.ScanFolder(strSource, Path.Combine(Misc.AM.SharedFolder, "maths.splix"), False, False)
+        Dim objItem As New StartResource(WorksheetList.FromIndexFile(Path.Combine(Misc.AM.SharedFolder, "maths.splix")).Worksheets.Values.Single, Nothing)
+        Using frm As frmMenu = TestApplication.CreateMenu()
+            Misc.AM.User = Users.Teacher
+            FormsDriver.WhileShown(Of frmTeacherWorksheet)(
+                Function() If(objItem.Start(Nothing, frm), DialogResult.OK, DialogResult.Cancel),
+                Sub(dlg)
+                    FormsDriver.Click(FormsDriver.Field(Of RadioButton)(dlg, "rdoAddUser"))
+                    FormsDriver.Field(Of ListBox)(dlg, "lstUsers").SelectedIndex = 0
+                    FormsDriver.Click(FormsDriver.Field(Of Button)(dlg, "btnGo"))
+                End Sub)
+            Assert.Same(objItem, FormsDriver.Field(Of StartItem)(frm, "m_objPlacing"))
+            Assert.Equal(Users.User, Misc.AM.User)
+            Assert.Same(objFolder, frm(0).Item)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Ann's menu: a folder "Maths" holding one file
     ''' </summary>
     Private Shared Function UserMenu() As StartCustomFolder
