@@ -766,7 +766,7 @@ Class AMApplication
                 End If
             Next
             'Also remove any free_*.* files which are still knocking around
-            For Each strFile As String In IO.Directory.GetFiles(SharedFolder & "\Packages", "free_*.*")
+            For Each strFile As String In IO.Directory.GetFiles(SharedFolder & IO.Path.DirectorySeparatorChar & "packages", "free_*.*")
                 ' Files matching free_* are deleted unless their path contains "_senior".
                 If Not strFile.Contains("_senior") Then SafeKill(strFile)
             Next
