@@ -20,6 +20,9 @@ namespace CfrPart11.Tests
 
         protected StoreTest()
         {
+            // The program registers the audit source at its start, before any entry is written;
+            // an entry written first would register it in the Application log instead.
+            SecurityAuditTrail.CreateSource();
             File.WriteAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowsSecurity.users"), new[]
             {
                 "daemon:" + Sha256("secret") + ":Administrator:Dana Admin",
