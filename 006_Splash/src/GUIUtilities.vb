@@ -197,6 +197,28 @@ Public Module GUIUtilities
         Dim ctrActive As Control = ctrContainer.Controls.Cast(Of Control).FirstOrDefault(Function(X) X.ContainsFocus)
         ctrContainer.SelectNextControl(ctrActive, bolForward, True, True, True)
     End Sub
+
+    ''' <summary>
+    ''' Finishes a dialog built in code: its content above Cancel and OK at the bottom right, a fixed
+    ''' border, centred on its owner, then its texts translated.
+    ''' </summary>
+    Public Sub LayOutDialog(ByVal frm As Form, ByVal ctrContent As Control, ByVal btnOK As Button, ByVal szClient As Size, ByVal strTitle As String)
+        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
+        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
+        pnlButtons.Controls.AddRange({btnCancel, btnOK})
+        frm.Controls.Add(ctrContent)
+        frm.Controls.Add(pnlButtons)
+        frm.AcceptButton = btnOK
+        frm.CancelButton = btnCancel
+        frm.FormBorderStyle = FormBorderStyle.FixedDialog
+        frm.MaximizeBox = False
+        frm.MinimizeBox = False
+        frm.ShowInTaskbar = False
+        frm.StartPosition = FormStartPosition.CenterParent
+        frm.ClientSize = szClient
+        frm.Text = strTitle
+        Strings.Translate(frm, Nothing)
+    End Sub
 #End Region
 
 End Module

@@ -17,22 +17,8 @@ Public Class frmActivityRename
         tbl.Controls.Add(New Label With {.Text = "[Config_Activity_Name]", .AutoSize = True, .Anchor = AnchorStyles.Left}, 0, 0)
         txtName = New TextBox With {.Text = objDocument.Name, .Dock = DockStyle.Fill}
         tbl.Controls.Add(txtName, 1, 0)
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
         btnOK = New Button With {.Text = "[OK]"}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(tbl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(400, 100)
-        Text = "[Rename]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, tbl, btnOK, New Size(400, 100), "[Rename]")
     End Sub
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click

@@ -51,22 +51,7 @@ Public Class frmHundredGrid
         m_tbl.Controls.Add(pnlCells, 0, m_tbl.RowCount)
         m_tbl.SetColumnSpan(pnlCells, 2)
         m_tbl.RowCount += 1
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
-        Dim btnOK As New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(m_tbl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(400, 430)
-        Text = "[HundredGrid_Properties]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, m_tbl, New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}, New Size(400, 430), "[HundredGrid_Properties]")
     End Sub
 
     Private Function AddCheck(ByVal strText As String, ByVal bolValue As Boolean) As CheckBox

@@ -23,22 +23,8 @@ Public Class frmImportUser
         tbl.Controls.Add(rdoReplace, 0, 1)
         tbl.SetColumnSpan(rdoReplace, 2)
         AddHandler rdoNew.CheckedChanged, Sub() txtName.Enabled = rdoNew.Checked
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
         btnOK = New Button With {.Text = "[OK]"}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(tbl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(420, 150)
-        Text = "[User_Import]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, tbl, btnOK, New Size(420, 150), "[User_Import]")
     End Sub
 
     ''' <summary>

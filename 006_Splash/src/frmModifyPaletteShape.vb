@@ -44,22 +44,7 @@ Public Class frmModifyPaletteShape
         tbl.Controls.Add(chkApplyStyles, 1, 1)
         tbl.Controls.Add(chkOnlyStyles, 1, 2)
         tbl.Controls.Add(chkResetTool, 1, 3)
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
-        Dim btnOK As New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(tbl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(420, 170)
-        Text = "[Config_PaletteShape_Modify]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, tbl, New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}, New Size(420, 170), "[Config_PaletteShape_Modify]")
     End Sub
 
 End Class

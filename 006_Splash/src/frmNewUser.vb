@@ -51,22 +51,8 @@ Public Class frmNewUser
         tbl.Controls.Add(btnPicture, 1, 2)
         btnImport = New Button With {.Text = "[User_Import]", .AutoSize = True, .Anchor = AnchorStyles.Left}
         tbl.Controls.Add(btnImport, 1, 3)
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
         btnOK = New Button With {.Text = "[OK]"}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(tbl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(420, 260)
-        Text = "[User_New]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, tbl, btnOK, New Size(420, 260), "[User_New]")
     End Sub
 
     Private Sub btnPicture_Click(sender As Object, e As EventArgs) Handles btnPicture.Click

@@ -51,22 +51,7 @@ Public Class frmNumberLine
         chkLabelAlternate = AddCheck("[NumberLine_LabelAlternate]", objLine.LabelAlternate)
         chkShowStart = AddCheck("[NumberLine_ShowStart]", objLine.ShowStart)
         chkSpeakDelta = AddCheck("[NumberLine_SpeakDelta]", objLine.SpeakDelta)
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
-        Dim btnOK As New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(m_tbl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(420, 440)
-        Text = "[NumberLine_Properties]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, m_tbl, New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}, New Size(420, 440), "[NumberLine_Properties]")
     End Sub
 
     Private Function AddCheck(ByVal strText As String, ByVal bolValue As Boolean) As CheckBox

@@ -19,22 +19,7 @@ Public Class frmStartFolderMethod
         ' Subfolders only matter when the contents are added
         AddHandler rdoContents.CheckedChanged, Sub() chkSubFolders.Enabled = rdoContents.Checked
         pnl.Controls.AddRange({rdoFolder, rdoContents, chkSubFolders, chkAllFiles})
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
-        Dim btnOK As New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(pnl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(420, 180)
-        Text = "[Intro_FolderMethod]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, pnl, New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}, New Size(420, 180), "[Intro_FolderMethod]")
     End Sub
 
     ''' <summary>

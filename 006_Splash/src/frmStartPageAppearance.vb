@@ -62,22 +62,8 @@ Public Class frmStartPageAppearance
         btnNoImage = New Button With {.Text = "[Intro_Appearance_NoImage]", .AutoSize = True}
         pnlImage.Controls.AddRange({btnImage, btnNoImage})
         tbl.Controls.Add(pnlImage, 1, 2)
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
         btnOK = New Button With {.Text = "[OK]"}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(tbl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(460, 190)
-        Text = "[Intro_Appearance]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, tbl, btnOK, New Size(460, 190), "[Intro_Appearance]")
     End Sub
 
     Private Sub btnImage_Click(sender As Object, e As EventArgs) Handles btnImage.Click

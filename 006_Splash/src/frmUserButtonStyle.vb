@@ -37,22 +37,7 @@ Public Class frmUserButtonStyle
             m_colRadios.Add(rdo)
             pnl.Controls.Add(rdo)
         Next
-        Dim pnlButtons As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .AutoSize = True, .FlowDirection = FlowDirection.RightToLeft}
-        Dim btnCancel As New Button With {.Text = "[Cancel]", .DialogResult = DialogResult.Cancel}
-        Dim btnOK As New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}
-        pnlButtons.Controls.AddRange({btnCancel, btnOK})
-        Controls.Add(pnl)
-        Controls.Add(pnlButtons)
-        AcceptButton = btnOK
-        CancelButton = btnCancel
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        MaximizeBox = False
-        MinimizeBox = False
-        ShowInTaskbar = False
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(320, 160)
-        Text = "[Config_ButtonStyle_" & eWhich.ToString & "]"
-        Strings.Translate(Me, Nothing)
+        LayOutDialog(Me, pnl, New Button With {.Text = "[OK]", .DialogResult = DialogResult.OK}, New Size(320, 160), "[Config_ButtonStyle_" & eWhich.ToString & "]")
     End Sub
 
 End Class
