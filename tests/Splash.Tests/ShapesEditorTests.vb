@@ -18,6 +18,20 @@ Public Class ShapesEditorTests
         Return frm
     End Function
 
+    ''' <summary>
+    ''' A tool used as the pointer uses it: chosen, a click at the first point, then moved to and
+    ''' clicked at each of the others, and the shape concluded.
+    ''' </summary>
+    Private Shared Sub UseTool(ByVal frm As frmMain, ByVal objView As EditableView, ByVal eTool As Shape.Shapes, ByVal ParamArray aPoints() As PointF)
+        frm.PerformAction(New Config.Action(eTool))
+        objView.ClickAt(aPoints(0), EditableView.ClickPosition.Sources.Pointer, False, False)
+        For Each pt As PointF In aPoints.Skip(1)
+            objView.FloatAt(pt, EditableView.ClickPosition.Sources.Pointer)
+            objView.ClickAt(pt, EditableView.ClickPosition.Sources.Pointer, False, False)
+        Next
+        objView.ConcludeOngoing(True)
+    End Sub
+
     <Fact>
     Public Sub Line_MadeSelectedMovedAndUndone()
         Dim objView As EditableView = Nothing
@@ -171,11 +185,7 @@ Public Class ShapesEditorTests
         Using frm As frmMain = OpenEditor(objView)
             Dim objPage As Page = objView.CurrentPage
             Dim sngWidth As Single = objPage.Size.Width
-            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
-            objView.ClickAt(New PointF(-5, -150), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(sngWidth + 5, -150), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(sngWidth + 5, -150), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(-5, -150), New PointF(sngWidth + 5, -150))
             frm.PerformAction(New Config.Action(Shape.Shapes.Splatter))
             objView.ClickAt(New PointF(100, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
             objView.ConcludeOngoing(True)
@@ -206,32 +216,20 @@ Public Class ShapesEditorTests
         Using frm As frmMain = OpenEditor(objView)
             Dim objPage As Page = objView.CurrentPage
             objView.SnapMode = Shape.SnapModes.Off
-            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
-            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
             Dim objLine As Shape = objPage.Shapes.Single
             Dim aOriginal() As PointF = objLine.Vertices.ToArray
 
             ' Move: from a point to another; the line follows.
             objPage.SelectOnly(objLine)
-            frm.PerformAction(New Config.Action(Shape.Shapes.TransformMove))
-            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(70, -80), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(70, -80), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.TransformMove, New PointF(60, -50), New PointF(70, -80))
             AssertPoints({New PointF(60, -80), New PointF(100, -80)}, objLine.Vertices)
             Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
             AssertPoints(aOriginal, objLine.Vertices)
 
             ' Copy: a second line where the first would have gone.
             objPage.SelectOnly(objLine)
-            frm.PerformAction(New Config.Action(Shape.Shapes.TransformCopy))
-            objView.ClickAt(New PointF(60, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(60, -100), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(60, -100), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.TransformCopy, New PointF(60, -50), New PointF(60, -100))
             Assert.Equal(2, objPage.Count)
             AssertPoints(aOriginal, objLine.Vertices)
             AssertPoints({New PointF(50, -100), New PointF(90, -100)}, objPage.Shapes.Single(Function(X) X IsNot objLine).Vertices)
@@ -240,13 +238,7 @@ Public Class ShapesEditorTests
 
             ' Rotate: the centre, a start on the ray to (90, -50), then a quarter turn clockwise.
             objPage.SelectOnly(objLine)
-            frm.PerformAction(New Config.Action(Shape.Shapes.TransformRotate))
-            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(70, -50), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(70, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(50, -30), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(50, -30), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.TransformRotate, New PointF(50, -50), New PointF(70, -50), New PointF(50, -30))
             AssertPoints({New PointF(50, -50), New PointF(50, -10)}, objLine.Vertices)
             Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
             AssertPoints(aOriginal, objLine.Vertices)
@@ -269,18 +261,10 @@ Public Class ShapesEditorTests
         Using frm As frmMain = OpenEditor(objView)
             Dim objPage As Page = objView.CurrentPage
             objView.SnapMode = Shape.SnapModes.Off
-            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
-            objView.ClickAt(New PointF(50, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
             Dim objLine As Shape = objPage.Shapes.Single
 
-            frm.PerformAction(New Config.Action(Shape.Shapes.Scissors))
-            objView.ClickAt(New PointF(70, -70), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(70, -30), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(70, -30), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.Scissors, New PointF(70, -70), New PointF(70, -30))
             Dim aPieces() As Shape = objPage.Shapes.OrderBy(Function(X) X.Bounds.Left).ToArray
             Assert.Equal(2, aPieces.Length)
             AssertPoints({New PointF(50, -50), New PointF(70, -50)}, aPieces(0).Vertices)
@@ -300,11 +284,7 @@ Public Class ShapesEditorTests
         Using frm As frmMain = OpenEditor(objView)
             Dim objPage As Page = objView.CurrentPage
             objView.SnapMode = Shape.SnapModes.Off
-            frm.PerformAction(New Config.Action(Shape.Shapes.NumberArcLine))
-            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.FloatAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer)
-            objView.ClickAt(New PointF(180, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
-            objView.ConcludeOngoing(True)
+            UseTool(frm, objView, Shape.Shapes.NumberArcLine, New PointF(20, -50), New PointF(180, -50))
             Dim objLine As NumberArcLine = objPage.Shapes.OfType(Of NumberArcLine).Single
             objPage.SelectOnly(objLine)
             Press(objView, Keys.Space, " "c)
