@@ -112,14 +112,25 @@ namespace CfrPart11
 		private void StoreVersion(string folder, int version)
 		{
 			Directory.CreateDirectory(VersionFolder);
-			foreach (string file in ExperimentFiles(folder))
+			int first = files.Count;
+			try
 			{
-				StoredFile stored = new StoredFile();
-				stored.version = version;
-				stored.name = Path.GetFileName(file);
-				File.Copy(file, StoredPath(stored));
-				stored.checksum = Checksum.Calculate(StoredPath(stored));
-				files.Add(stored);
+				foreach (string file in ExperimentFiles(folder))
+				{
+					StoredFile stored = new StoredFile();
+					stored.version = version;
+					stored.name = Path.GetFileName(file);
+					File.Copy(file, StoredPath(stored));
+					stored.checksum = Checksum.Calculate(StoredPath(stored));
+					files.Add(stored);
+				}
+			}
+			catch
+			{
+				// A version that fails to store leaves none of its files behind.
+				files.GetRange(first, files.Count - first).ForEach(stored => File.Delete(StoredPath(stored)));
+				files.RemoveRange(first, files.Count - first);
+				throw;
 			}
 		}
 

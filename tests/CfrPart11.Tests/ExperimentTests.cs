@@ -110,6 +110,29 @@ namespace CfrPart11.Tests
         }
 
         [Fact]
+        public void ACheckInWithAMissingFileLeavesNothingBehindAndTheNextCheckInIsTheNextVersion()
+        {
+            File.WriteAllLines(Path.Combine(Work, "scan.DS"), new[] { "DS_SEP_CHANNEL_COUNT=2", "SEP_CHANNEL1=scan_ch1.gel", "SEP_CHANNEL2=scan_ch2.gel" });
+            File.WriteAllText(Path.Combine(Work, "scan_ch1.gel"), "1");
+            File.WriteAllText(Path.Combine(Work, "scan_ch2.gel"), "2");
+            var experiment = new Experiment();
+            experiment.AddImage("daemon", "Dana Admin", Path.Combine(Work, "scan.DS"));
+            string folder = Directory.CreateDirectory(Path.Combine(Work, "analysis")).FullName;
+            experiment.CheckOut("daemon", "Dana Admin", folder);
+            File.Delete(Path.Combine(folder, "scan_ch2.gel"));
+
+            Assert.ThrowsAny<IOException>(() => experiment.CheckIn("daemon", "Dana Admin", "lanes found"));
+            File.WriteAllText(Path.Combine(folder, "scan_ch2.gel"), "2");
+            experiment.CheckIn("daemon", "Dana Admin", "lanes found");
+
+            var stored = Reread(experiment);
+            stored.CheckAuditFile();
+            Assert.Equal(1, stored.GetNumberCheckIns());
+            Assert.Equal(new[] { "1_scan.DS", "1_scan_ch1.gel", "1_scan_ch2.gel" },
+                stored.files.Where(f => f.version == 1).Select(f => f.version + "_" + f.name).OrderBy(n => n));
+        }
+
+        [Fact]
         public void AnArchivedExperimentLeavesTheStoreAndComesBackWhole()
         {
             var experiment = AddImage();
