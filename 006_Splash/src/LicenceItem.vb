@@ -2,7 +2,7 @@
 ''' A product as an entry of a list box: Value is the product and Text its name, which is the
 ''' product's own name when none is given.
 ''' </summary>
-Public Class LicenceItem
+Friend Class LicenceItem
 
     Private ReadOnly m_eValue As LicenceBlock.Products
     Private ReadOnly m_strText As String
@@ -12,7 +12,7 @@ Public Class LicenceItem
         m_strText = If(strText = "", LicenceBlock.ProductName(eProduct), strText)
     End Sub
 
-    Friend ReadOnly Property Value As LicenceBlock.Products
+    Public ReadOnly Property Value As LicenceBlock.Products
         Get
             Return m_eValue
         End Get

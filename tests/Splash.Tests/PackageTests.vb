@@ -57,6 +57,31 @@ Public Class PackageTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Issue 18: the package dialog, filled in and Create clicked, writes the package for the
+    ''' licence chosen (the message telling of it is closed as the user would).
+    ''' </summary>
+    <Fact>
+    Public Sub PackageDialog_CreatesPackageForTheLicenceChosen()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Dim strSource As String = Path.Combine(objApp.SharedFolder, "source")
+        SaveWorksheet(Path.Combine(strSource, "Shapes", "Triangles.splash"))
+        Dim strIndex As String = Path.Combine(objApp.SharedFolder, "maths.splix")
+        Using frm As New frmCreatePackage, tmrMessage As New Timer With {.Interval = 100, .Enabled = True}
+            AddHandler tmrMessage.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(X) X.GetType.Name = "MessageBoxForm").ToList.ForEach(Sub(X) X.Close())
+            FormsDriver.WhileShown(Of frmCreatePackage)(AddressOf frm.ShowDialog,
+                Sub(dlg)
+                    FormsDriver.Field(Of TextBox)(dlg, "txtName").Text = "Maths"
+                    FormsDriver.Field(Of TextBox)(dlg, "txtSource").Text = strSource
+                    FormsDriver.Field(Of TextBox)(dlg, "txtOutput").Text = strIndex
+                    FormsDriver.Field(Of ComboBox)(dlg, "cmbLicence").SelectedIndex = 1
+                    FormsDriver.Click(FormsDriver.Field(Of Button)(dlg, "btnCreate"))
+                    Assert.Equal(DialogResult.OK, dlg.DialogResult)
+                End Sub)
+        End Using
+        Assert.Equal(LicenceBlock.Products.SplashCombined, WorksheetList.LoadHeader(strIndex).LicenceProduct)
+    End Sub
+
     <Fact>
     Public Sub Package_RefusesWorksheetsAtTopAndImagesAmongWorksheets()
         Dim objApp As AMApplication = TestApplication.Create("Ann")
