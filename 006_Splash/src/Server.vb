@@ -96,7 +96,7 @@ Public Class Server
 	Private Shared Function DoFetchPackage(objPackage As WorksheetList, frmProgress As frmDownloadProgress) As Boolean
 		Using svc = ResourceService()
 
-			Dim strPath As String = Misc.AM.SharedFolder & FixDirSlash("\Packages\")
+			Dim strPath As String = Misc.AM.SharedFolder & FixDirSlash("\packages\")
 			Try
 				FetchFileInChunks(strPath & IO.Path.ChangeExtension(objPackage.Filename, "splpack"), objPackage.PackageSize, frmProgress, Function(s, l) svc.GetPackageChunk(IO.Path.GetFileNameWithoutExtension(objPackage.Filename), "splpack", objPackage.ID, objPackage.Version, s, l))
 				FetchFileInChunks(strPath & IO.Path.ChangeExtension(objPackage.Filename, "splix"), objPackage.IndexSize, frmProgress, Function(s, l) svc.GetPackageChunk(IO.Path.GetFileNameWithoutExtension(objPackage.Filename), "splix", objPackage.ID, objPackage.Version, s, l))

@@ -11,14 +11,14 @@ Public Class FormsServerTests
 
     ''' <summary>
     ''' The service lists a package; fetching it brings its package and index files, larger than one
-    ''' chunk, into the shared Packages folder unchanged.
+    ''' chunk, into the shared packages folder unchanged.
     ''' </summary>
     <Fact>
     Public Sub Package_ListedAndDownloadedInChunks()
         Dim objApp As AMApplication = TestApplication.Create("Ann")
         Dim strServed As String = Path.Combine(objApp.SharedFolder, "served")
         Directory.CreateDirectory(strServed)
-        Directory.CreateDirectory(Path.Combine(objApp.SharedFolder, "Packages"))
+        Directory.CreateDirectory(Path.Combine(objApp.SharedFolder, "packages"))
         Dim aPackage() As Byte = Bytes(120000, 1), aIndex() As Byte = Bytes(30000, 2)
         File.WriteAllBytes(Path.Combine(strServed, "maths.splpack"), aPackage)
         File.WriteAllBytes(Path.Combine(strServed, "maths.splix"), aIndex)
@@ -43,8 +43,8 @@ Public Class FormsServerTests
                 AppCustomization.Values.Remove("TechURL")
             End Try
         End Using
-        Assert.Equal(aPackage, File.ReadAllBytes(Path.Combine(objApp.SharedFolder, "Packages", "maths.splpack")))
-        Assert.Equal(aIndex, File.ReadAllBytes(Path.Combine(objApp.SharedFolder, "Packages", "maths.splix")))
+        Assert.Equal(aPackage, File.ReadAllBytes(Path.Combine(objApp.SharedFolder, "packages", "maths.splpack")))
+        Assert.Equal(aIndex, File.ReadAllBytes(Path.Combine(objApp.SharedFolder, "packages", "maths.splix")))
     End Sub
 
     ''' <summary>
