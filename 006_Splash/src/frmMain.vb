@@ -334,7 +334,7 @@ Public Class frmMain
                 If String.IsNullOrEmpty(strFile) Then Return False
                 RequestLoadDocument(strFile)
             Case Verbs.ExportPDF
-                Dim strFile As String = FileDialog.ShowSave(FileDialog.Context.Document, "PDF (*.pdf)|*.pdf", IO.Path.ChangeExtension(If(m_objDocument.Filename, "document"), ".pdf"))
+                Dim strFile As String = FileDialog.ShowSave(FileDialog.Context.Document, "PDF (*.pdf)|*.pdf", IO.Path.ChangeExtension(If(String.IsNullOrEmpty(m_objDocument.Filename), "document", m_objDocument.Filename), ".pdf"))
                 If String.IsNullOrEmpty(strFile) Then Return False
                 PDFSupport.ExportPage(pnlView.CurrentPage, strFile)
             Case Verbs.NextDocument, Verbs.PreviousDocument

@@ -26,4 +26,26 @@ Public Class ShapesPdfTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Issue 18: Export PDF on a worksheet never saved offers "document.pdf", and the name the
+    ''' user gives gets the page.
+    ''' </summary>
+    <Fact>
+    Public Sub NewWorksheet_ExportPdf_OffersDocumentPdf()
+        TestApplication.Create("Ann")
+        Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, "sums.pdf")
+        Using frm As New frmMain With {.Size = New Size(800, 600)}
+            Dim objDocument As New Document(False)
+            Misc.AM.CurrentDocument = objDocument
+            frm.DisplayDocument(objDocument)
+            FormsDriver.WhileShown(Of Form)(
+                Function() If(frm.PerformVerb(frmMain.Verbs.ExportPDF, EditableView.ClickPosition.Sources.VerbButton), DialogResult.OK, DialogResult.Cancel),
+                Sub(dlg)
+                    FormsDriver.Find(Of ComboBox)(dlg, Function(X) X.Text = "document.pdf").Text = strFile
+                    FormsDriver.Click(FormsDriver.Find(Of Button)(dlg, Function(X) X.Text = "Save"))
+                End Sub)
+        End Using
+        Assert.True(File.ReadAllText(strFile).StartsWith("%PDF"))
+    End Sub
+
 End Class
