@@ -135,6 +135,24 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
+    ''' Issue 18: a button clicked while its hover animation still runs completes its selection
+    ''' once.
+    ''' </summary>
+    <Fact>
+    Public Sub Button_ClickedWhileHoverAnimates_SelectionCompletesOnce()
+        UserMenu()
+        Using frm As frmMenu = TestApplication.CreateMenu()
+            Dim btn As StartButton = frm(0), intCompleted As Integer = 0
+            AddHandler btn.SelectionComplete, Sub() intCompleted += 1
+            GetType(Control).GetMethod("OnMouseEnter", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(btn, {EventArgs.Empty})
+            Assert.True(AnimationController.HasAnimation(btn))
+            FormsDriver.Click(btn)
+            FormsDriver.WaitFor(Function() Not AnimationController.HasAnimation(btn))
+            Assert.Equal(1, intCompleted)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Ann's menu: a folder "Maths" holding one file
     ''' </summary>
     Private Shared Function UserMenu() As StartCustomFolder
