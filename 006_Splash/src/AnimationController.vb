@@ -26,13 +26,14 @@ Public Class AnimationController
     End Function
 
     ''' <summary>
-    ''' Stops any animation of the object; bolComplete first moves it to its end value.
+    ''' Stops any animation of the object; bolComplete first moves it to its end value. An animation
+    ''' cut short is not told complete.
     ''' </summary>
     Public Shared Sub EnsureNoAnimation(ByVal objTarget As ILinearAnimated, Optional ByVal bolComplete As Boolean = False)
         Dim objAnimation As AnimationLinear = Item(objTarget)
         If objAnimation Is Nothing Then Return
         g_colAnimations.Remove(objTarget)
-        If bolComplete Then objAnimation.Finish()
+        If bolComplete Then objAnimation.Finish(False)
     End Sub
 
     Friend Shared Sub Add(ByVal objAnimation As AnimationLinear)

@@ -52,9 +52,9 @@ Public Class AnimationLinear
         Return False
     End Function
 
-    Friend Sub Finish()
+    Friend Sub Finish(Optional ByVal bolNotify As Boolean = True)
         If Target.VariableValue <> m_intEnd Then Target.VariableValue = m_intEnd
-        If TypeOf Target Is IAnimationNotifyComplete Then DirectCast(Target, IAnimationNotifyComplete).Complete()
+        If bolNotify AndAlso TypeOf Target Is IAnimationNotifyComplete Then DirectCast(Target, IAnimationNotifyComplete).Complete()
     End Sub
 
 End Class

@@ -108,9 +108,7 @@ Public Class StartButton
 
                 RaiseEvent UserSelected(Me, EventArgs.Empty)
 
-                ' A hover animation still running is dropped, not completed: completing it would
-                ' raise SelectionComplete before the selection's own animation does.
-                AnimationController.EnsureNoAnimation(Me, False)
+                AnimationController.EnsureNoAnimation(Me, True)
                 m_intAnimationValue = 0
                 m_bolHover = False
                 AnimationLinear.CreateStart(Me, 255, ANIMATIONSTEP, 0)

@@ -149,6 +149,8 @@ Public Class StartMenuTests
             FormsDriver.Click(btn)
             FormsDriver.WaitFor(Function() Not AnimationController.HasAnimation(btn))
             Assert.Equal(1, intCompleted)
+            ' The start it queued is dropped: the menu's timer outlives the test's menu.
+            FormsDriver.Field(Of List(Of Action))(frm, "m_colDelayedCalls").Clear()
         End Using
     End Sub
 
@@ -176,6 +178,7 @@ Public Class StartMenuTests
     Private Shared Sub Choose(ByVal frm As frmMenu, ByVal btn As StartButton)
         btn.TriggerClick()
         AnimationController.EnsureNoAnimation(btn, True)
+        btn.Complete()
         GetType(frmMenu).GetMethod("tmrTick_Tick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {Nothing, EventArgs.Empty})
     End Sub
 
