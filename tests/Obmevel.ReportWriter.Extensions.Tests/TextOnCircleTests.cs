@@ -77,5 +77,36 @@ namespace Obmevel.ReportWriter.Extensions.Tests
             loaded.Save(again);
             Assert.Equal(saved, again.ToString());
         }
+
+        [Fact]
+        public void FramesAfterATextLoadBackWithTheTextThatFollows()
+        {
+            var report = new Report.Report();
+            report.Info.Created = report.Info.Modified = new DateTime(2020, 1, 2, 3, 4, 5);
+            report.RegisterExtensionFactory("circle", new TextOnCircleFactory("circle"));
+            var section = report.AddSection();
+            section.Spacings = new Spacings(72);
+            section.AddText().AddContent("before");
+            foreach (string id in new[] { "first", "second" })
+            {
+                var circle = (TextOnCircle)section.AddFrame("circle", id).Extension;
+                circle.Text = id;
+                circle.Font = new Graphics.Fonts.Arial(14);
+                circle.Color = new Color(255, 0, 0, 0);
+            }
+            section.AddText().AddContent("after");
+            var writer = new StringWriter();
+            report.Save(writer);
+
+            var loaded = new Report.Report();
+            loaded.RegisterExtensionFactory("circle", new TextOnCircleFactory("circle"));
+            loaded.Load(new StringReader(writer.ToString()));
+
+            // Each frame, the text after them and the section's Spacings save the same XML again
+            // only if they loaded.
+            var again = new StringWriter();
+            loaded.Save(again);
+            Assert.Equal(writer.ToString(), again.ToString());
+        }
     }
 }

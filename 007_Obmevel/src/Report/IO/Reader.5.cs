@@ -938,6 +938,12 @@ namespace Obmevel.Report.IO
                                         // this child element.
                                         this.LoadExtensionData(frame.Extension);
 
+                                        // The read leaves the reader on the node after </Data>.
+                                        // Where no whitespace is kept (after a text) that is
+                                        // </Frame> itself, which Next() would step past.
+                                        if (_reader.NodeType == XmlNodeType.EndElement && _reader.Name == "Frame")
+                                            cycle = false;
+
                                     break;
 
                                     case 4:
