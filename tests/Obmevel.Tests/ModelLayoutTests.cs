@@ -59,6 +59,25 @@ namespace Obmevel.Tests
         }
 
         [Fact]
+        public void WordWhoseStyleChangesInsideWrapsWhole()
+        {
+            Report.Section.ISection section;
+            var report = NewReport(out section);
+            var text = section.AddText();
+            var bold = new Report.Text.Style(new Graphics.Fonts.ArialBold(12), Graphics.Brushes.Black);
+            for (int i = 1; i <= 300; i++)
+            {
+                text.AddContent("w" + i + " pre");
+                text.AddContent("POST ", bold);
+            }
+
+            var words = PublishPages(report).SelectMany(p => Words(p))
+                .Where(w => w.StartsWith("w") || w.StartsWith("pre") || w == "POST").ToList();
+
+            Assert.Equal(Enumerable.Range(1, 300).SelectMany(i => new[] { "w" + i, "prePOST" }), words);
+        }
+
+        [Fact]
         public void TextKeptWithNextMovesWithTheGroupThatDoesNotFit()
         {
             Report.Section.ISection section;

@@ -782,22 +782,38 @@ namespace Obmevel.Report.Text
 				{
 					Open();
 					float w = _graphics.StringWidth(word);
-					if (_x + w > _room && HasActive())
+					// Words just before, with no space between, are earlier runs of this word
+					// (a style change inside it) and wrap with it.
+					var units = _line.Units;
+					int start = units.Count;
+					float before = 0.0f;
+					while (start > 0 && units[start - 1].Type == P.UnitType.Word)
+						before += units[--start].Width;
+					if (_x + w > _room && HasActive(start))
 					{
+						var carried = units.GetRange(start, units.Count - start);
+						units.RemoveRange(start, carried.Count);
 						Close(false);
+						foreach (var run in carried)
+							Add(run, false);
 						continue;
 					}
 					string piece = word;
-					if (w > _room)
+					if (before + w > _room)
 					{
 						// Alone on its line and still too long: keep as many characters as fit,
-						// at least one.
-						int k = 1;
-						float pw = _graphics.CharWidth(word[0]);
+						// at least one where no earlier run of the word is on the line.
+						int k = start < units.Count ? 0 : 1;
+						float pw = k == 1 ? _graphics.CharWidth(word[0]) : 0.0f;
 						while (k < word.Length && pw + _graphics.CharWidth(word[k]) <= _room - _x)
 						{
 							pw += _graphics.CharWidth(word[k]);
 							k++;
+						}
+						if (k == 0)
+						{
+							Close(false);
+							continue;
 						}
 						piece = word.Substring(0, k);
 						w = _graphics.StringWidth(piece);
@@ -818,7 +834,7 @@ namespace Obmevel.Report.Text
 			private void Add(P.Unit unit, bool wrap)
 			{
 				Open();
-				if (wrap && _x + unit.Width > _room && HasActive())
+				if (wrap && _x + unit.Width > _room && HasActive(_line.Units.Count))
 				{
 					Close(false);
 					Open();
@@ -862,11 +878,11 @@ namespace Obmevel.Report.Text
 				_graphics.CharSpacing = style.CharSpacing;
 			}
 
-			private bool HasActive()
+			private bool HasActive(int count)
 			{
-				foreach (var unit in _line.Units)
+				for (int k = 0; k < count; k++)
 				{
-					if (unit.Type != P.UnitType.Space)
+					if (_line.Units[k].Type != P.UnitType.Space)
 						return true;
 				}
 				return false;
