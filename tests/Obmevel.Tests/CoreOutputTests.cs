@@ -121,6 +121,10 @@ namespace Obmevel.Tests
             Assert.Contains("First printed page", text);
             Assert.Contains("Second printed page", text);
             Assert.Contains("\f", text.TrimEnd('\f'));
+            // The report's Letter pages are printed on Letter paper (612 x 792 points).
+            var info = new ProcessStartInfo("pdfinfo", "\"" + printed + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
+            using (var process = Process.Start(info))
+                Assert.Contains("Page size:       612 x 792 pts", process.StandardOutput.ReadToEnd());
         }
     }
 }

@@ -34,6 +34,9 @@ namespace Obmevel.Report
             _index = 0;
             if (_pages.Count > 0)
             {
+                // Mono prints on the default page settings and does not apply QueryPageSettings,
+                // so they take the first page's paper.
+                QueryPageSettings(_pd, new QueryPageSettingsEventArgs(_pd.DefaultPageSettings));
                 _pd.Print();
             }
         }
