@@ -99,6 +99,24 @@ namespace Obmevel.Tests
         }
 
         [Fact]
+        public void SectionAddedAfterAPublishAppearsInTheNext()
+        {
+            Report.Section.ISection section;
+            var report = NewReport(out section);
+            section.AddText().AddContent("First");
+            PublishPages(report);
+            var second = report.AddSection();
+            second.Spacings = new Spacings(36);
+            second.AddText().AddContent("Second");
+
+            string[] pages = PublishPages(report);
+
+            Assert.Equal(2, pages.Length);
+            Assert.Contains("First", pages[0]);
+            Assert.Contains("Second", pages[1]);
+        }
+
+        [Fact]
         public void BoundGridAndTreeAreLaidOutToTheEnd()
         {
             Report.Section.ISection section;

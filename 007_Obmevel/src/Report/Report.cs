@@ -328,6 +328,7 @@ namespace Obmevel.Report {
         public ISection AddSection() {
             Section.Section section = new Section.Section(this);
             this.Sections.Add(section);
+            this._projection = null;
             return section;
         }
 
@@ -336,6 +337,7 @@ namespace Obmevel.Report {
         /// </summary>
         public void Clear() {
             this.Sections.Clear();
+            this._projection = null;
         }
 
         /// <summary>
@@ -345,6 +347,7 @@ namespace Obmevel.Report {
         public void Remove(ISection section) {
             // The cast throws InvalidCastException for any ISection that is not a Section.Section.
             this.Sections.Remove((Section.Section)section);
+            this._projection = null;
         }
 
         /// <summary>
@@ -384,8 +387,8 @@ namespace Obmevel.Report {
         /// </summary>
         internal Projection.Projection Measure() {
             // The projection is built once and then reused by every later Publish, Print and
-            // Generate call. Sections added, removed or cleared after the first call are not
-            // measured again, because nothing here resets the cached projection.
+            // Generate call until a section is added (also by Load), removed or cleared, which
+            // drops it.
             if (this._projection == null) {
                 this._projection = new Projection.Projection();
                 foreach (var current in this.Sections) {

@@ -679,7 +679,9 @@ namespace Obmevel.Report.Section
             var composition = AddPage(section, graphics, headers, footers, watermarks, decorations, index);
 			index++;
 
-			//Measure content.
+			//Measure content, from the start: an earlier projection left the elements placed.
+			foreach(var element in _content)
+				element.Reset();
             bool breakApart = true;
 			int count=_content.Count,start=0;
 
