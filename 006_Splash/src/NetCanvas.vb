@@ -366,6 +366,12 @@ Public Class NetCanvas
     Private Sub DrawImageInto(ByVal img As Image, ByVal rctDestination As RectangleF, ByVal rctSource As RectangleF, ByVal objAttributes As ImageAttributes)
         If img Is Nothing Then Return
         If rctSource.IsEmpty Then rctSource = New RectangleF(0, 0, img.Width, img.Height)
+        ' Mono draws the destination-points form unscaled by the transform; the rectangle form
+        ' follows it, and serves where there are no attributes.
+        If objAttributes Is Nothing Then
+            m_gr.DrawImage(img, rctDestination, rctSource, GraphicsUnit.Pixel)
+            Return
+        End If
         Dim aPoints() As PointF = {rctDestination.Location, New PointF(rctDestination.Right, rctDestination.Top), New PointF(rctDestination.Left, rctDestination.Bottom)}
         m_gr.DrawImage(img, aPoints, rctSource, GraphicsUnit.Pixel, objAttributes)
     End Sub

@@ -331,6 +331,32 @@ Public Class ShapesEditorTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
+    ''' drawing of a thumbnail, over the top of the page where it fits.
+    ''' </summary>
+    <Fact>
+    Public Sub BackgroundImage_DrawnScaled()
+        TestApplication.Create("Ann")
+        Dim objDocument As New Document(False)
+        Using bmp As New Bitmap(40, 20)
+            Using gr As Graphics = Graphics.FromImage(bmp)
+                gr.Clear(Color.Red)
+            End Using
+            objDocument(0).BackgroundImage = objDocument.AddSharedBitmapFromMemoryImage(New MemoryImage(bmp), Nothing)
+        End Using
+        Using bmpThumbnail As Bitmap = objDocument(0).GenerateThumbnail(300, 96)
+            ' The picture is half as high as the page is wide
+            Dim intRed As Integer = 0
+            For intX As Integer = 0 To bmpThumbnail.Width - 1
+                For intY As Integer = 0 To bmpThumbnail.Width \ 2 - 2
+                    If bmpThumbnail.GetPixel(intX, intY).ToArgb = Color.Red.ToArgb Then intRed += 1
+                Next
+            Next
+            Assert.True(intRed > bmpThumbnail.Width * (bmpThumbnail.Width \ 2 - 1) * 0.9, intRed.ToString)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub HitTest_TopShapeFirst_AndOutlineTolerance()
         TestApplication.Create("Ann")
