@@ -574,8 +574,8 @@ Public Class EditableView
     Protected Overrides Sub DrawOverlay(ByVal gr As Canvas)
         Dim objPage As Page = CurrentPage
         For Each objShape As Shape In objPage.SelectedShapes
-            If objPage.MovingSelection Then objShape.Draw(gr, Zoom, 1, Me, InvalidationBuffer.Selection)
-            objShape.DrawHighlight(gr, Zoom, 1)
+            If objPage.MovingSelection Then objShape.Draw(gr, Zoom, gr.DpiX / 25.4!, Me, InvalidationBuffer.Selection)
+            objShape.DrawHighlight(gr, Zoom, gr.DpiX / 25.4!)
             Using objFill As Fill = gr.CreateFill(Color.White), objStroke As Stroke = gr.CreateStroke(Color.Black, 1 / Zoom)
                 For Each objSpot As Shape.GrabSpot In objShape.GetGrabSpots(Zoom)
                     If objSpot.GrabType = Shape.GrabTypes.Invisible Then Continue For
@@ -584,7 +584,7 @@ Public Class EditableView
                 Next
             End Using
         Next
-        If m_shpCurrent IsNot Nothing AndAlso Not objPage.Shapes.Contains(m_shpCurrent) Then m_shpCurrent.Draw(gr, Zoom, 1, Me, InvalidationBuffer.Current)
+        If m_shpCurrent IsNot Nothing AndAlso Not objPage.Shapes.Contains(m_shpCurrent) Then m_shpCurrent.Draw(gr, Zoom, gr.DpiX / 25.4!, Me, InvalidationBuffer.Current)
     End Sub
 #End Region
 

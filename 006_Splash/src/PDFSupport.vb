@@ -122,7 +122,7 @@ Module PDFSupport
         ' The page runs from Y -height to 0; the canvas from 0 down to its height.
         gr.MultiplyTransform(New Drawing2D.Matrix(POINTSPERMM, 0, 0, POINTSPERMM, 0, sngHeight), Drawing2D.MatrixOrder.Prepend)
         objPage.DrawBackground(gr, POINTSPERMM, True, True)
-        objPage.DrawShapes(gr, 1, POINTSPERMM, Nothing)
+        objPage.DrawShapes(gr, POINTSPERMM, POINTSPERMM, Nothing)
         gr.EndTransform()
         objReport.Publish(strFile, Obmevel.Report.FileFormat.PDF)
     End Sub

@@ -374,7 +374,7 @@ Public Class Page
             gr.TranslateTransform(0, m_szSize.Height)
             Using objCanvas As New NetCanvas(gr, False)
                 For Each objShape As Shape In colShapes
-                    objShape.Draw(objCanvas, sngScale, 1, Nothing, StaticView.InvalidationBuffer.Base)
+                    objShape.Draw(objCanvas, sngScale, gr.DpiX / 25.4!, Nothing, StaticView.InvalidationBuffer.Base)
                 Next
             End Using
         End Using
@@ -410,7 +410,8 @@ Public Class Page
     End Sub
 
     ''' <summary>
-    ''' Draws every shape (sngScale: pixels per page unit).
+    ''' Draws every shape (sngScale: pixels per page unit; sngCoordScale: the canvas' own units,
+    ''' pixels at its DPI or PDF points, per millimetre, which text sizes in points are divided by).
     ''' </summary>
     Public Sub DrawShapes(ByVal gr As Canvas, ByVal sngCoordScale As Single, ByVal sngScale As Single, ByVal pnlView As StaticView)
         For Each objShape As Shape In m_colShapes.ToList
@@ -456,7 +457,7 @@ Public Class Page
             gr.TranslateTransform(0, m_szSize.Height)
             Using objCanvas As New NetCanvas(gr, False)
                 DrawBackground(objCanvas, sngScale, True, True)
-                DrawShapes(objCanvas, 1, sngScale, Nothing)
+                DrawShapes(objCanvas, gr.DpiX / 25.4!, sngScale, Nothing)
             End Using
         End Using
         Return bmp

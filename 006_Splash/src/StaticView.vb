@@ -131,7 +131,7 @@ Public Class StaticView
         gr.TranslateTransform(-m_ptOrigin.X, -m_ptOrigin.Y)
         Using objCanvas As New NetCanvas(gr, False)
             m_objPage.DrawBackground(objCanvas, m_sngZoom, True, True)
-            m_objPage.DrawShapes(objCanvas, 1, m_sngZoom, Me)
+            m_objPage.DrawShapes(objCanvas, gr.DpiX / 25.4!, m_sngZoom, Me)
             DrawOverlay(objCanvas)
         End Using
         gr.Restore(objState)

@@ -53,6 +53,31 @@ Public Class ShapesEquationTests
         Assert.True(objCopy.IdenticalTo(objEquation))
     End Sub
 
+    ''' <summary>
+    ''' The text is drawn within the bounds it is measured to, "3+4=7" at the size of its text.
+    ''' </summary>
+    <Fact>
+    Public Sub Text_DrawnWithinItsBounds()
+        TestApplication.Create("Ann")
+        Dim objPage As New Page
+        Dim objEquation As Equation = NewEquation(objPage)
+        objEquation.TextType("3+4=7")
+        Shape.CaretDestroy()
+        Dim rctBounds As RectangleF = objEquation.Bounds
+        rctBounds.Inflate(1, 1)
+        Dim sngScale As Single = 1000 / Math.Max(objPage.Size.Width, objPage.Size.Height)
+        Dim intInside As Integer = 0, intOutside As Integer = 0
+        Using bmp As Bitmap = objPage.GenerateThumbnail(1000, 96)
+            For intX As Integer = 0 To bmp.Width - 1
+                For intY As Integer = 0 To bmp.Height - 1
+                    If bmp.GetPixel(intX, intY).GetBrightness >= 0.5 Then Continue For
+                    If rctBounds.Contains(intX / sngScale, intY / sngScale - objPage.Size.Height) Then intInside += 1 Else intOutside += 1
+                Next
+            Next
+        End Using
+        Assert.True(intInside > 100 AndAlso intOutside < intInside / 20, intInside & " inside " & intOutside & " outside " & rctBounds.ToString)
+    End Sub
+
     Private Shared Function GetFragments(ByVal objShape As Shape) As List(Of Shape.Fragment)
         Return DirectCast(GetType(Shape).GetField("m_colFragments", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(objShape), List(Of Shape.Fragment))
     End Function
