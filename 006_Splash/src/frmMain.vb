@@ -100,6 +100,23 @@ Public Class frmMain
         Next
         Controls.Add(pnlView)
         Controls.Add(tbTools)
+        AddHandler Engine.SettingsChanged, AddressOf ShowEnabledTools
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        RemoveHandler Engine.SettingsChanged, AddressOf ShowEnabledTools
+        MyBase.Dispose(disposing)
+    End Sub
+
+    ''' <summary>
+    ''' Offers the tools which the settings applied to the user and the shown worksheet switch on.
+    ''' </summary>
+    Private Sub ShowEnabledTools()
+        Dim objApplied As AppliedConfig = Misc.AM.GenerateAppliedConfig(Misc.AM.User, Misc.AM.CurrentDocument)
+        objApplied.AddConfigAtEnd(Config.SystemConfig)
+        For Each btn As ToolStripItem In tbTools.Items
+            If TypeOf btn.Tag Is Shape.Shapes Then btn.Available = objApplied.ShapeEnabled(CType(btn.Tag, Shape.Shapes))
+        Next
     End Sub
 
 #Region " Showing documents "

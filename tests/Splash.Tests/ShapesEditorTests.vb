@@ -332,6 +332,27 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' The toolbar offers the tools the worksheet and the user's settings leave switched on, and
+    ''' follows a change of the settings.
+    ''' </summary>
+    <Fact>
+    Public Sub Toolbar_OffersTheEnabledTools()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objDocument As New Document(False)
+            objDocument.GetCreateUserSettings(Nothing).Write(Config.ShapeEnableKey(Shape.Shapes.Protractor), False)
+            Misc.AM.CurrentDocument = objDocument
+            frm.DisplayDocument(objDocument)
+            Dim fnOffered = Function(eTool As Shape.Shapes) FormsDriver.Field(Of ToolStrip)(frm, "tbTools").Items.Cast(Of ToolStripItem).Single(Function(X) Equals(X.Tag, eTool)).Available
+            Assert.False(fnOffered(Shape.Shapes.Protractor))
+            Assert.True(fnOffered(Shape.Shapes.Line))
+            Config.User(0).Write(Config.ShapeEnableKey(Shape.Shapes.Line), False)
+            Engine.OnSettingsChanged()
+            Assert.False(fnOffered(Shape.Shapes.Line))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
     ''' drawing of a thumbnail, over the top of the page where it fits.
     ''' </summary>
