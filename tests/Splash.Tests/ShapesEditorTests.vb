@@ -331,6 +331,53 @@ Public Class ShapesEditorTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The toolbar offers the tools the worksheet and the user's settings leave switched on, and
+    ''' follows a change of the settings.
+    ''' </summary>
+    <Fact>
+    Public Sub Toolbar_OffersTheEnabledTools()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objDocument As New Document(False)
+            objDocument.GetCreateUserSettings(Nothing).Write(Config.ShapeEnableKey(Shape.Shapes.Protractor), False)
+            Misc.AM.CurrentDocument = objDocument
+            frm.DisplayDocument(objDocument)
+            Dim fnOffered = Function(eTool As Shape.Shapes) FormsDriver.Field(Of ToolStrip)(frm, "tbTools").Items.Cast(Of ToolStripItem).Single(Function(X) Equals(X.Tag, eTool)).Available
+            Assert.False(fnOffered(Shape.Shapes.Protractor))
+            Assert.True(fnOffered(Shape.Shapes.Line))
+            Config.User(0).Write(Config.ShapeEnableKey(Shape.Shapes.Line), False)
+            Engine.OnSettingsChanged()
+            Assert.False(fnOffered(Shape.Shapes.Line))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
+    ''' drawing of a thumbnail, over the top of the page where it fits.
+    ''' </summary>
+    <Fact>
+    Public Sub BackgroundImage_DrawnScaled()
+        TestApplication.Create("Ann")
+        Dim objDocument As New Document(False)
+        Using bmp As New Bitmap(40, 20)
+            Using gr As Graphics = Graphics.FromImage(bmp)
+                gr.Clear(Color.Red)
+            End Using
+            objDocument(0).BackgroundImage = objDocument.AddSharedBitmapFromMemoryImage(New MemoryImage(bmp), Nothing)
+        End Using
+        Using bmpThumbnail As Bitmap = objDocument(0).GenerateThumbnail(300, 96)
+            ' The picture is half as high as the page is wide
+            Dim intRed As Integer = 0
+            For intX As Integer = 0 To bmpThumbnail.Width - 1
+                For intY As Integer = 0 To bmpThumbnail.Width \ 2 - 2
+                    If bmpThumbnail.GetPixel(intX, intY).ToArgb = Color.Red.ToArgb Then intRed += 1
+                Next
+            Next
+            Assert.True(intRed > bmpThumbnail.Width * (bmpThumbnail.Width \ 2 - 1) * 0.9, intRed.ToString)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub HitTest_TopShapeFirst_AndOutlineTolerance()
         TestApplication.Create("Ann")
