@@ -308,7 +308,7 @@ namespace Reporting
                                 // Only the first ReportNotes element counts, since later ones
                                 // belong to individual lanes.
                                 if (firstNotes && notesText != null)
-                                    AddGridRow(summaryGrid, "General Notes:", notesText);
+                                    AddGridRow(summaryGelGrid, "General Notes:", notesText);
                                 firstNotes = false;
                                 break;
                         }

@@ -54,6 +54,7 @@ namespace Reporting.Tests
                 // The lane table lists the lanes, not the reference lane.
                 Assert.Contains("Lane One", overview);
                 Assert.DoesNotContain("Ref ", overview);
+                Assert.Contains("General notes for the gel.", overview);
                 var lane1 = ReportFolder.PdfText(pdf, 2);
                 Assert.Contains("Lane Data Report: run1.tif - Lane 1", lane1);
                 Assert.Contains("Rolling Ball", lane1);
