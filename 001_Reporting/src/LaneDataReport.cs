@@ -344,8 +344,8 @@ namespace Reporting
         /// </summary>
         private void AddBandTable()
         {
-            // bands is set in ReadLaneOnly when a Band element is seen. Once true, it is never
-            // cleared for later lanes.
+            // bands is cleared in AddLaneSummary for each lane and set in ReadLaneOnly when a
+            // Band element is seen.
             if (!bands)
                 return;
 
@@ -425,6 +425,7 @@ namespace Reporting
             // summaryGrid, backgroundGrid and bandDetectGrid are replaced for each lane, so
             // ReadLaneOnly writes into the current lane's grids.
             AddResultsGrid(out summaryGrid, "Summary");
+            bands = false;
 
             // Background and band detection grids exist only when AnalysisParameters is set.
             if (reportParams.AnalysisParameters)

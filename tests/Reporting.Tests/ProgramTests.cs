@@ -1,4 +1,5 @@
 using System.IO;
+using System.Xml;
 using Xunit;
 
 namespace Reporting.Tests
@@ -38,6 +39,12 @@ namespace Reporting.Tests
         {
             using (var folder = new ReportFolder())
             {
+                // Lane 2 is made a lane without bands.
+                var experiment = new XmlDocument();
+                experiment.Load(folder.Experiment);
+                var band = experiment.SelectSingleNode("/Experiment/Lane[Number=2]/ChannelLane/Band");
+                band.ParentNode.RemoveChild(band);
+                experiment.Save(folder.Experiment);
                 var parameters = folder.Parameters("<ReportType>Lane Report</ReportType><NumberOfLanes>2</NumberOfLanes>" +
                     "<ImageBitmapFileName>" + folder.Bitmap("gel.bmp") + "</ImageBitmapFileName>" +
                     "<BitmapFileName>" + folder.Bitmap("lane1.bmp") + "</BitmapFileName><BitmapFileName>" + folder.Bitmap("lane2.bmp") + "</BitmapFileName>" +
@@ -59,7 +66,9 @@ namespace Reporting.Tests
                 Assert.Contains("Lane Data Report: run1.tif - Lane 1", lane1);
                 Assert.Contains("Rolling Ball", lane1);
                 Assert.Contains("b1", lane1);
-                Assert.Contains("Lane Data Report: run1.tif - Lane 2", ReportFolder.PdfText(pdf, 3));
+                var lane2 = ReportFolder.PdfText(pdf, 3);
+                Assert.Contains("Lane Data Report: run1.tif - Lane 2", lane2);
+                Assert.DoesNotContain("Band Table", lane2);
             }
         }
 
