@@ -121,17 +121,22 @@ namespace CfrPart11
 					stored.version = version;
 					stored.name = Path.GetFileName(file);
 					File.Copy(file, StoredPath(stored));
-					stored.checksum = Checksum.Calculate(StoredPath(stored));
 					files.Add(stored);
+					stored.checksum = Checksum.Calculate(StoredPath(stored));
 				}
 			}
 			catch
 			{
 				// A version that fails to store leaves none of its files behind.
-				files.GetRange(first, files.Count - first).ForEach(stored => File.Delete(StoredPath(stored)));
-				files.RemoveRange(first, files.Count - first);
+				RemoveFiles(first);
 				throw;
 			}
+		}
+
+		private void RemoveFiles(int first)
+		{
+			files.GetRange(first, files.Count - first).ForEach(stored => File.Delete(StoredPath(stored)));
+			files.RemoveRange(first, files.Count - first);
 		}
 
 		internal void AddImage(string user, string displayName, string imageFile)
@@ -206,12 +211,27 @@ namespace CfrPart11
 		/// </summary>
 		internal void CheckIn(string user, string displayName, string comment)
 		{
+			int first = files.Count;
 			StoreVersion(checkoutPath, GetNumberCheckIns() + 1);
+			string[] checkout = { checkoutUser, displayUser, checkoutPath };
 			checkoutUser = null;
 			displayUser = null;
 			checkoutPath = null;
 			actions.Add(new AuditAction(ActionType.CheckIn, user, displayName, comment));
-			Save();
+			try
+			{
+				Save();
+			}
+			catch
+			{
+				// An audit file that can't take the check-in keeps the check-out, and none of the version.
+				actions.RemoveAt(actions.Count - 1);
+				checkoutUser = checkout[0];
+				displayUser = checkout[1];
+				checkoutPath = checkout[2];
+				RemoveFiles(first);
+				throw;
+			}
 		}
 
 		internal void Approve(string user, string displayName, string comment)

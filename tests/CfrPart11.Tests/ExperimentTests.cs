@@ -110,7 +110,7 @@ namespace CfrPart11.Tests
         }
 
         [Fact]
-        public void ACheckInWithAMissingFileLeavesNothingBehindAndTheNextCheckInIsTheNextVersion()
+        public void ACheckInThatFailsLeavesNothingBehindAndTheNextCheckInIsTheNextVersion()
         {
             File.WriteAllLines(Path.Combine(Work, "scan.DS"), new[] { "DS_SEP_CHANNEL_COUNT=2", "SEP_CHANNEL1=scan_ch1.gel", "SEP_CHANNEL2=scan_ch2.gel" });
             File.WriteAllText(Path.Combine(Work, "scan_ch1.gel"), "1");
@@ -123,6 +123,13 @@ namespace CfrPart11.Tests
 
             Assert.ThrowsAny<IOException>(() => experiment.CheckIn("daemon", "Dana Admin", "lanes found"));
             File.WriteAllText(Path.Combine(folder, "scan_ch2.gel"), "2");
+            // An audit file that can't be written (a folder in its place) fails the check-in too.
+            string audit = Path.Combine(Store, "scan.DS.xml");
+            File.Delete(audit);
+            Directory.CreateDirectory(audit);
+            Assert.Throws<UnauthorizedAccessException>(() => experiment.CheckIn("daemon", "Dana Admin", "lanes found"));
+            Directory.Delete(audit);
+            Assert.True(experiment.CanUserCheckIn("daemon"));
             experiment.CheckIn("daemon", "Dana Admin", "lanes found");
 
             var stored = Reread(experiment);
