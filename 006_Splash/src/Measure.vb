@@ -38,6 +38,15 @@ Public MustInherit Class Measure
         End Get
     End Property
 
+    ''' <summary>
+    ''' The first click is the origin; the end starts there too, until the pointer moves away.
+    ''' </summary>
+    Public Overrides Function Start(ByVal objPosition As EditableView.ClickPosition) As VerbResult
+        m_ptOrigin = objPosition.Snapped
+        m_ptEnd = m_ptOrigin
+        Return MyBase.Start(objPosition)
+    End Function
+
     Public Overrides Sub CopyFrom(ByVal objOther As Datum, ByVal eDepth As CopyDepth, ByVal mapID As Mapping)
         MyBase.CopyFrom(objOther, eDepth, mapID)
         With DirectCast(objOther, Measure)

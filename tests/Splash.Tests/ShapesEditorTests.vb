@@ -275,6 +275,21 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' The protractor is centred where it is first clicked, its radius reaching the third click.
+    ''' </summary>
+    <Fact>
+    Public Sub Protractor_CentredOnItsFirstClick()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            objView.SnapMode = Shape.SnapModes.Off
+            UseTool(frm, objView, Shape.Shapes.Protractor, New PointF(100, -100), New PointF(160, -100), New PointF(100, -160))
+            Dim objProtractor As Shape = objView.CurrentPage.Shapes.Single
+            Assert.Equal(New PointF(100, -100), objProtractor.Middle)
+            Assert.True(objProtractor.HitTest(New PointF(100, -150), 1, True) AndAlso Not objProtractor.HitTest(New PointF(100, -170), 1, True))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A number arc line: Space starts an arc at the line's start, a click ends it; Enter gives
     ''' the arc's text the caret, and what is typed there appears once.
     ''' </summary>
