@@ -308,6 +308,7 @@ Public Class EditableView
             Dim objShape As Shape = Shape.CreateShape(Tool)
             If objShape IsNot Nothing Then
                 objShape.DefaultStylesApplied()
+                objShape.Parent = CurrentPage
                 m_shpCurrent = objShape
                 m_objTransaction = New Transaction
                 Dim objPosition As ClickPosition = CreatePosition(pt, eSource)

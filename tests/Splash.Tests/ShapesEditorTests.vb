@@ -253,7 +253,8 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' The scissors cut a line they cross into two, and undo joins it again.
+    ''' The scissors cut a line they cross into two, beside a number grid in their box, and undo
+    ''' joins it again.
     ''' </summary>
     <Fact>
     Public Sub Scissors_CutALine_AndUndo()
@@ -263,14 +264,19 @@ Public Class ShapesEditorTests
             objView.SnapMode = Shape.SnapModes.Off
             UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
             Dim objLine As Shape = objPage.Shapes.Single
+            ' A number grid (which is not cut) within the cut's box.
+            frm.PerformAction(New Config.Action(Shape.Shapes.NumberGrid))
+            objView.ClickAt(New PointF(70, -40), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Press(objView, Keys.D7, "7"c)
+            objView.ConcludeOngoing(True)
 
             UseTool(frm, objView, Shape.Shapes.Scissors, New PointF(70, -70), New PointF(70, -30))
-            Dim aPieces() As Shape = objPage.Shapes.OrderBy(Function(X) X.Bounds.Left).ToArray
+            Dim aPieces() As Shape = objPage.Shapes.Where(Function(X) X.Shape = Shape.Shapes.Line).OrderBy(Function(X) X.Bounds.Left).ToArray
             Assert.Equal(2, aPieces.Length)
             AssertPoints({New PointF(50, -50), New PointF(70, -50)}, aPieces(0).Vertices)
             AssertPoints({New PointF(70, -50), New PointF(90, -50)}, aPieces(1).Vertices)
             Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
-            Assert.Same(objLine, objPage.Shapes.Single)
+            Assert.Same(objLine, objPage.Shapes.Single(Function(X) X.Shape = Shape.Shapes.Line))
         End Using
     End Sub
 
