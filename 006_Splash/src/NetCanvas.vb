@@ -366,20 +366,26 @@ Public Class NetCanvas
     Private Sub DrawImageInto(ByVal img As Image, ByVal rctDestination As RectangleF, ByVal rctSource As RectangleF, ByVal objAttributes As ImageAttributes)
         If img Is Nothing Then Return
         If rctSource.IsEmpty Then rctSource = New RectangleF(0, 0, img.Width, img.Height)
-        ' Mono draws the destination-points form unscaled by the transform; the rectangle form
-        ' follows it, and serves where there are no attributes.
+        ' The rectangle form serves where there are no attributes.
         If objAttributes Is Nothing Then
             m_gr.DrawImage(img, rctDestination, rctSource, GraphicsUnit.Pixel)
             Return
         End If
         Dim aPoints() As PointF = {rctDestination.Location, New PointF(rctDestination.Right, rctDestination.Top), New PointF(rctDestination.Left, rctDestination.Bottom)}
-        m_gr.DrawImage(img, aPoints, rctSource, GraphicsUnit.Pixel, objAttributes)
+        DrawImageInto(img, aPoints, rctSource, objAttributes)
     End Sub
 
     Private Sub DrawImageInto(ByVal img As Image, ByVal aDestinationPoints() As PointF, ByVal rctSource As RectangleF, ByVal objAttributes As ImageAttributes)
         If img Is Nothing Then Return
         If rctSource.IsEmpty Then rctSource = New RectangleF(0, 0, img.Width, img.Height)
-        m_gr.DrawImage(img, aDestinationPoints.Take(3).ToArray, rctSource, GraphicsUnit.Pixel, objAttributes)
+        ' Mono draws the destination-points form unscaled by the transform, so the points are
+        ' transformed here and drawn with none.
+        Dim aPoints() As PointF = aDestinationPoints.Take(3).ToArray
+        Dim mtxWorld As Matrix = m_gr.Transform
+        mtxWorld.TransformPoints(aPoints)
+        m_gr.ResetTransform()
+        m_gr.DrawImage(img, aPoints, rctSource, GraphicsUnit.Pixel, objAttributes)
+        m_gr.Transform = mtxWorld
     End Sub
 
     Public Overrides Sub DrawImage(ByVal objImage As MemoryImage, ByVal rctDestination As RectangleF, Optional ByVal objAttributes As ImageAttributes = Nothing)
