@@ -311,7 +311,10 @@ Public Class EditableView
                 m_shpCurrent = objShape
                 m_objTransaction = New Transaction
                 Dim objPosition As ClickPosition = CreatePosition(pt, eSource)
-                HandleResult(objShape.Start(objPosition), objPosition)
+                Dim eResult As Shape.VerbResult = objShape.Start(objPosition)
+                ' A start refused (a stamp with no image) leaves nothing being made
+                If eResult = Shape.VerbResult.Rejected Then m_shpCurrent = Nothing : m_objTransaction = Nothing
+                HandleResult(eResult, objPosition)
                 Return
             End If
         End If

@@ -271,6 +271,7 @@ Public Class frmMain
             Case Parameters.Tool
                 pnlView.ConcludeOngoing(True)
                 pnlView.Tool = CType(CInt(Val(objAction.TextValue)), Shape.Shapes)
+                If pnlView.Tool = Shape.Shapes.Stamp Then frmStamp.Display(Me)
             Case Parameters.Action_Verb
                 Dim eVerb As Verbs
                 If [Enum].TryParse(objAction.TextValue, eVerb) Then PerformVerb(eVerb, eSource)

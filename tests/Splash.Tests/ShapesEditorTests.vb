@@ -207,6 +207,49 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' The stamp tool offers the images of the Stamps folders: cancelled, its clicks leave
+    ''' nothing; with an image chosen, a click places it, drawn within the stamp's bounds.
+    ''' </summary>
+    <Fact>
+    Public Sub Stamp_ChosenFromAFolder_PlacedAndDrawn()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim strFolder As String = Path.Combine(Misc.AM.SharedFolder, "Stamps", "Shapes")
+            Directory.CreateDirectory(strFolder)
+            Using bmp As New Bitmap(60, 60)
+                Using gr As Graphics = Graphics.FromImage(bmp)
+                    gr.Clear(Color.Red)
+                End Using
+                bmp.Save(Path.Combine(strFolder, "red.png"), Imaging.ImageFormat.Png)
+            End Using
+            For Each bolChoose As Boolean In {False, True}
+                FormsDriver.WhileShown(Of Form)(Function()
+                                                    UseTool(frm, objView, Shape.Shapes.Stamp, New PointF(60, -60), New PointF(60, -60))
+                                                    Return DialogResult.None
+                                                End Function,
+                                                Sub(dlg)
+                                                    If bolChoose Then FormsDriver.Find(Of ListView)(dlg).Items(0).Selected = True
+                                                    FormsDriver.Click(DirectCast(If(bolChoose, dlg.AcceptButton, dlg.CancelButton), Control))
+                                                End Sub)
+            Next
+            Dim objPage As Page = objView.CurrentPage
+            Dim rctStamp As RectangleF = objPage.Shapes.Single(Function(X) X.Shape = Shape.Shapes.Stamp).Bounds
+            ' The thumbnail's pixel of a page point is (X, Y + page height) × scale
+            Dim sngScale As Single = 800 / Math.Max(objPage.Size.Width, objPage.Size.Height)
+            Dim rctPixels As Rectangle = Rectangle.Round(New RectangleF(rctStamp.X * sngScale, (rctStamp.Y + objPage.Size.Height) * sngScale, rctStamp.Width * sngScale, rctStamp.Height * sngScale))
+            Using bmpThumbnail As Bitmap = objPage.GenerateThumbnail(800, 96)
+                Dim intRed As Integer = 0
+                For intX As Integer = rctPixels.Left To rctPixels.Right - 1
+                    For intY As Integer = rctPixels.Top To rctPixels.Bottom - 1
+                        If bmpThumbnail.GetPixel(intX, intY).ToArgb = Color.Red.ToArgb Then intRed += 1
+                    Next
+                Next
+                Assert.True(intRed > rctPixels.Width * rctPixels.Height * 0.9, intRed & " of " & rctPixels.ToString)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The transformation tools on a selected line: moved by the pointer's movement, copied (the
     ''' copy moved, the line left), rotated a quarter turn about a centre; each undone.
     ''' </summary>
