@@ -228,6 +228,18 @@ Public Class EditableView
                 If objShape.HasCaret Then objShape.CaretLose()
                 m_shpCurrent = Nothing
                 m_objTransaction = Nothing
+            Case Shape.VerbResult.Custom
+                ' A splatter in an area already filled gives that shape its colour instead.
+                Dim objFill As Shape = If(TypeOf objShape Is Splatter, DirectCast(objShape, Splatter).FillShape, Nothing)
+                If objFill IsNot Nothing Then
+                    m_objTransaction.Edit(objFill.OuterShape)
+                    Dim objStyle As StyleBase = objFill.StyleObjectForParameter(Parameters.FillColour, True)
+                    Dim intOld As Integer = objStyle(Parameters.FillColour)
+                    objStyle.SetParameterValue(objShape.FillStyle.Colour.ToArgb, Parameters.FillColour, StyleBase.Reason.UserChanged)
+                    objFill.NotifyStyleChanged(Parameters.FillColour, intOld, objShape.FillStyle.Colour.ToArgb)
+                    FinishTransaction()
+                    m_shpCurrent = Nothing
+                End If
         End Select
         RaiseEvent StateChanged()
         Invalidate()

@@ -207,6 +207,36 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' A splatter in an area already splattered gives that fill its colour, as one undoable
+    ''' change, and the tool is ready for the next click.
+    ''' </summary>
+    <Fact>
+    Public Sub Splatter_InASplatteredArea_RecoloursIt()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(-5, -150), New PointF(objPage.Size.Width + 5, -150))
+            UseTool(frm, objView, Shape.Shapes.Splatter, New PointF(100, -50))
+            Dim objSplatter As Shape = objPage.Shapes.Single(Function(X) X.Shape = Shape.Shapes.Splatter)
+            ' The fill made red, then a splatter clicked inside it.
+            objPage.SelectOnly(objSplatter)
+            frm.SetStyle(Parameters.FillColour, Color.Red.ToArgb)
+            objPage.ClearSelection()
+            objView.ClickAt(New PointF(60, -80), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.Equal(2, objPage.Count)
+            Assert.Equal(Shape.FillStyleC.DEFAULTCOLOUR.ToArgb, objSplatter.FillStyle.Colour.ToArgb)
+            ' The next click, above the line, fills that area.
+            objView.ClickAt(New PointF(100, -160), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.Equal(3, objPage.Count)
+            Assert.True(objPage.Shapes.Any(Function(X) X IsNot objSplatter AndAlso X.HitTest(New PointF(100, -160), 1, True)))
+            ' Undone: that fill goes, then the first has its old colour again.
+            frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
+            Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
+            Assert.Equal(Color.Red.ToArgb, objSplatter.FillStyle.Colour.ToArgb)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The transformation tools on a selected line: moved by the pointer's movement, copied (the
     ''' copy moved, the line left), rotated a quarter turn about a centre; each undone.
     ''' </summary>
