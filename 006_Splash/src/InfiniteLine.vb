@@ -146,7 +146,7 @@ Public Class InfiniteLine
     If intIndex <> 2 Then Return Nothing
     intOpposite = 3
     intIndex = 2
-    If Not bolForward Then Misc.Swap(intIndex, intOpposite)
+    If Not bolForward Then intOpposite = 2
     ptEnd = Vertices(intOpposite)
     If Geometry.ApproxEqual(ptEnd, objFrom.Position) Then Return Nothing
     objNewTerm = FindLineSegmentIntersection(intIndex, objFrom.Position, ptEnd)

@@ -237,6 +237,22 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' A splatter below an infinite line fills the area between it and the page's edges.
+    ''' </summary>
+    <Fact>
+    Public Sub Splatter_BelowAnInfiniteLine_FillsTheAreaBelowIt()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            UseTool(frm, objView, Shape.Shapes.InfiniteLine, New PointF(20, -150), New PointF(180, -150))
+            UseTool(frm, objView, Shape.Shapes.Splatter, New PointF(100, -50))
+            Dim objSplatter As Shape = objPage.Shapes.Single(Function(X) X.Shape = Shape.Shapes.Splatter)
+            Assert.True(objSplatter.HitTest(New PointF(10, -140), 1, True))
+            Assert.False(objSplatter.HitTest(New PointF(100, -160), 1, True))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The transformation tools on a selected line: moved by the pointer's movement, copied (the
     ''' copy moved, the line left), rotated a quarter turn about a centre; each undone.
     ''' </summary>
