@@ -677,7 +677,6 @@ Public MustInherit Class Shape
             Try
                 InternalDraw(gr, objResources)
                 DrawLabel(gr, objResources)
-                If HasCaret OrElse HasSelection Then DrawTextSelection(gr, objResources)
             Finally
                 ReleaseDraw()
                 gr.EndGroup()

@@ -113,6 +113,39 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Characters selected with Shift+Left stay drawn: the selection is drawn behind them.
+    ''' </summary>
+    <Fact>
+    Public Sub Equation_SelectedCharactersStillDrawn()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Equation))
+            objView.ClickAt(New PointF(20, -120), EditableView.ClickPosition.Sources.Pointer, False, False)
+            For Each ch As Char In "3+4=7"
+                Press(objView, Keys.None, ch)
+            Next
+            Press(objView, Keys.Left Or Keys.Shift, ChrW(0))
+            Press(objView, Keys.Left Or Keys.Shift, ChrW(0))
+            ' The selection's light blue box, and the dark glyph pixels within it.
+            Dim rctSelection As Rectangle = Rectangle.Empty, intDark As Integer = 0
+            Using bmp As Bitmap = objView.CurrentPage.GenerateThumbnail(1000, 96)
+                For intX As Integer = 0 To bmp.Width - 1
+                    For intY As Integer = 0 To bmp.Height - 1
+                        If bmp.GetPixel(intX, intY).ToArgb = Color.LightBlue.ToArgb Then rctSelection = Rectangle.Union(If(rctSelection.IsEmpty, New Rectangle(intX, intY, 1, 1), rctSelection), New Rectangle(intX, intY, 1, 1))
+                    Next
+                Next
+                For intX As Integer = rctSelection.Left To rctSelection.Right - 1
+                    For intY As Integer = rctSelection.Top To rctSelection.Bottom - 1
+                        If bmp.GetPixel(intX, intY).GetBrightness < 0.5 Then intDark += 1
+                    Next
+                Next
+            End Using
+            Assert.False(rctSelection.IsEmpty)
+            Assert.True(intDark > 20, intDark & " dark pixels in " & rctSelection.ToString)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A key as the keyboard gives it to the view: KeyDown, then KeyPress when it has a character.
     ''' </summary>
     Private Shared Sub Press(ByVal objView As EditableView, ByVal eKey As Keys, ByVal ch As Char)
