@@ -127,7 +127,7 @@ Class AMApplication
 
 		For intI = 0 To Usernames.Count - 1
 			' A missing user file falls back to the age-specific default in the install folder.
-			' For example, user "Ann" reads "user_Ann.amvcfg", otherwise "user_" &
+			' For example, user "Ann" reads "User_Ann.amvcfg", otherwise "user_" &
 			' NominalAgeString & ".amvcfg".
 			Dim objConfig As Config = AM.LoadConfig(AM.UserConfigFile(Usernames(intI)), Config.Levels.User, "user_" & NominalAgeString & ".amvcfg")
 			Userconfigs.Add(objConfig)
@@ -462,7 +462,7 @@ Class AMApplication
         Try
             If InternalFolder.ToLower.Contains("installer files") Then Config.User(0).RecentFiles.Clear() 'Don't store these in the shared folder, as that is not user-specific.  But actually clear it so it can't crash if it does get saved
 
-            If Config.User(1) IsNot Nothing AndAlso Not Config.User(1).AutoCreated Then Config.User(1).SaveTo(ConfigFolder & IO.Path.DirectorySeparatorChar & "Teacher.amvcfg")
+            If Config.User(1) IsNot Nothing AndAlso Not Config.User(1).AutoCreated Then Config.User(1).SaveTo(ConfigFolder & IO.Path.DirectorySeparatorChar & "teacher.amvcfg")
             If bolAllUsers Then
                 For intI As Integer = 0 To Userconfigs.Count - 1
                     Dim objConfig As Config = Userconfigs(intI)
@@ -861,7 +861,7 @@ Class AMApplication
             ' Callers receive Nothing when a user with this localised age name already exists.
             Return Nothing
         Else
-            Dim strDefaultFile As String = AM.UserConfigFile(LicenceBlock.AgeString(eAge))
+            Dim strDefaultFile As String = "user_" & LicenceBlock.AgeString(eAge) & ".amvcfg"
             Dim objUser As Config = AM.LoadConfig("user_" & strName, Config.Levels.User, strDefaultFile)
             objUser.NominalAge = eAge
             objUser.Picture = New MemoryImage(StartUser.GetDefaultUserImage(objUser.NominalAge))
@@ -892,11 +892,11 @@ Class AMApplication
 	End Function
 
     Public Function UserConfigFile(ByVal strName As String) As String
-        ' An empty name maps to "user.amvcfg", and any other name maps to "user_<name>.amvcfg".
+        ' An empty name maps to "User.amvcfg", and any other name maps to "User_<name>.amvcfg".
         If strName = "" Then
-            Return "user.amvcfg"
+            Return "User.amvcfg"
         Else
-            Return "user_" & strName & ".amvcfg"
+            Return "User_" & strName & ".amvcfg"
         End If
     End Function
 

@@ -78,6 +78,26 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
+    ''' A learner made and the teacher's settings changed are saved as the program saves them, and
+    ''' the next start lists the learner, with its settings, and reads the teacher's settings.
+    ''' </summary>
+    <Fact>
+    Public Sub UserAndTeacher_Saved_FoundAtNextStart()
+        Dim objApp As AMApplication = TestApplication.Create()
+        objApp.CreateDefaultUser(LicenceBlock.Products.SplashJunior).Write(Config.Speech_Volume, 40)
+        Config.User(1).Write(Config.Speech_Volume, 60)
+        objApp.SaveUserConfigs(False)
+
+        Dim strName As String = objApp.Usernames.Single
+        objApp.Usernames.Clear()
+        objApp.Userconfigs.Clear()
+        GetType(AMApplication).GetMethod("InitialiseUsers", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objApp, Nothing)
+        Assert.Equal({strName}, objApp.Usernames.ToArray)
+        Assert.Equal(40, objApp.LoadConfig(objApp.UserConfigFile(strName), Config.Levels.User).ReadInteger(Config.Speech_Volume))
+        Assert.Equal(60, objApp.LoadConfig("teacher.amvcfg", Config.Levels.User).ReadInteger(Config.Speech_Volume))
+    End Sub
+
+    ''' <summary>
     ''' The applied settings take each value from the config with priority, and fall back to the
     ''' default only when no config holds it.
     ''' </summary>
