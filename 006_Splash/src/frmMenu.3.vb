@@ -597,7 +597,7 @@ Partial Public Class frmMenu
     Private Sub btnUserPicture_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUserPicture.Click
         If m_intSelected < 0 Then Exit Sub
 
-        Dim strFolder As String = AppCustomization.GetBrowzableResourceFolder("avatars")
+        Dim strFolder As String = AppCustomization.GetBrowzableResourceFolder("Avatars")
         If m_intSelected >= AM.Usernames.Count Then
             strFolder = AppCustomization.GetBrowzableResourceFolder("Avatars_Teacher")
         End If

@@ -56,7 +56,7 @@ Public Class frmNewUser
     End Sub
 
     Private Sub btnPicture_Click(sender As Object, e As EventArgs) Handles btnPicture.Click
-        Dim strFile As String = FileDialog.ShowOpen(FileDialog.Context.AvatarImage, "", AppCustomization.GetBrowzableResourceFolder("avatars"))
+        Dim strFile As String = FileDialog.ShowOpen(FileDialog.Context.AvatarImage, "", AppCustomization.GetBrowzableResourceFolder("Avatars"))
         If strFile = "" Then Exit Sub
         Try
             picPicture.Image = New MemoryImage(strFile).GetImage
