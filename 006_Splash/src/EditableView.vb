@@ -233,10 +233,7 @@ Public Class EditableView
                 Dim objFill As Shape = If(TypeOf objShape Is Splatter, DirectCast(objShape, Splatter).FillShape, Nothing)
                 If objFill IsNot Nothing Then
                     m_objTransaction.Edit(objFill.OuterShape)
-                    Dim objStyle As StyleBase = objFill.StyleObjectForParameter(Parameters.FillColour, True)
-                    Dim intOld As Integer = objStyle(Parameters.FillColour)
-                    objStyle.SetParameterValue(objShape.FillStyle.Colour.ToArgb, Parameters.FillColour, StyleBase.Reason.UserChanged)
-                    objFill.NotifyStyleChanged(Parameters.FillColour, intOld, objShape.FillStyle.Colour.ToArgb)
+                    objFill.SetStyleValue(Parameters.FillColour, objShape.FillStyle.Colour.ToArgb)
                     FinishTransaction()
                     m_shpCurrent = Nothing
                 End If

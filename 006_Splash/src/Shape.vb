@@ -805,6 +805,16 @@ Public MustInherit Class Shape
     End Function
 
     ''' <summary>
+    ''' Sets a style parameter as the user changes it, and tells the shape.
+    ''' </summary>
+    Public Sub SetStyleValue(ByVal eParameter As Parameters, ByVal intValue As Integer)
+        Dim objStyle As StyleBase = StyleObjectForParameter(eParameter, True)
+        Dim intOld As Integer = objStyle(eParameter)
+        objStyle.SetParameterValue(intValue, eParameter, StyleBase.Reason.UserChanged)
+        NotifyStyleChanged(eParameter, intOld, intValue)
+    End Sub
+
+    ''' <summary>
     ''' Called after a style parameter changed value.
     ''' </summary>
     Public Overridable Sub NotifyStyleChanged(ByVal eParameter As Parameters, ByVal intOldValue As Integer, ByVal intNewValue As Integer)

@@ -293,13 +293,9 @@ Public Class frmMain
         If pnlView.CurrentPage Is Nothing Then Return
         Dim objTransaction As New Transaction
         For Each objShape As Shape In pnlView.CurrentPage.SelectedShapes
-            Dim objStyle As StyleBase = objShape.StyleObjectForParameter(eParameter, True)
-            If objStyle Is Nothing Then Continue For
+            If objShape.StyleObjectForParameter(eParameter, True) Is Nothing Then Continue For
             objTransaction.Edit(objShape.OuterShape)
-            objStyle = objShape.StyleObjectForParameter(eParameter, True)
-            Dim intOld As Integer = objStyle(eParameter)
-            objStyle.SetParameterValue(intValue, eParameter, StyleBase.Reason.UserChanged)
-            objShape.NotifyStyleChanged(eParameter, intOld, intValue)
+            objShape.SetStyleValue(eParameter, intValue)
         Next
         StoreNewTransaction(objTransaction, True)
     End Sub
