@@ -134,11 +134,7 @@ Public Class ShapesEditorTests
                         If bmp.GetPixel(intX, intY).ToArgb = Color.LightBlue.ToArgb Then rctSelection = Rectangle.Union(If(rctSelection.IsEmpty, New Rectangle(intX, intY, 1, 1), rctSelection), New Rectangle(intX, intY, 1, 1))
                     Next
                 Next
-                For intX As Integer = rctSelection.Left To rctSelection.Right - 1
-                    For intY As Integer = rctSelection.Top To rctSelection.Bottom - 1
-                        If bmp.GetPixel(intX, intY).GetBrightness < 0.5 Then intDark += 1
-                    Next
-                Next
+                intDark = CountPixels(bmp, rctSelection, Function(X) X.GetBrightness < 0.5)
             End Using
             Assert.False(rctSelection.IsEmpty)
             Assert.True(intDark > 20, intDark & " dark pixels in " & rctSelection.ToString)
@@ -271,12 +267,7 @@ Public Class ShapesEditorTests
             Dim sngScale As Single = 800 / Math.Max(objPage.Size.Width, objPage.Size.Height)
             Dim rctPixels As Rectangle = Rectangle.Round(New RectangleF(rctStamp.X * sngScale, (rctStamp.Y + objPage.Size.Height) * sngScale, rctStamp.Width * sngScale, rctStamp.Height * sngScale))
             Using bmpThumbnail As Bitmap = objPage.GenerateThumbnail(800, 96)
-                Dim intRed As Integer = 0
-                For intX As Integer = rctPixels.Left To rctPixels.Right - 1
-                    For intY As Integer = rctPixels.Top To rctPixels.Bottom - 1
-                        If bmpThumbnail.GetPixel(intX, intY).ToArgb = Color.Red.ToArgb Then intRed += 1
-                    Next
-                Next
+                Dim intRed As Integer = CountPixels(bmpThumbnail, rctPixels, Function(X) X.ToArgb = Color.Red.ToArgb)
                 Assert.True(intRed > rctPixels.Width * rctPixels.Height * 0.9, intRed & " of " & rctPixels.ToString)
             End Using
         End Using
@@ -366,6 +357,19 @@ Public Class ShapesEditorTests
             AssertPoints(aOriginal, objLine.Vertices)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The pixels of a bitmap's area that fit.
+    ''' </summary>
+    Private Shared Function CountPixels(ByVal bmp As Bitmap, ByVal rct As Rectangle, ByVal fnFits As Func(Of Color, Boolean)) As Integer
+        Dim intCount As Integer = 0
+        For intX As Integer = rct.Left To rct.Right - 1
+            For intY As Integer = rct.Top To rct.Bottom - 1
+                If fnFits(bmp.GetPixel(intX, intY)) Then intCount += 1
+            Next
+        Next
+        Return intCount
+    End Function
 
     Private Shared Sub AssertPoints(ByVal aExpected As IEnumerable(Of PointF), ByVal aActual As IEnumerable(Of PointF))
         Assert.Equal(aExpected.Count, aActual.Count)
@@ -511,12 +515,7 @@ Public Class ShapesEditorTests
         End Using
         Using bmpThumbnail As Bitmap = objDocument(0).GenerateThumbnail(300, 96)
             ' The picture is half as high as the page is wide
-            Dim intRed As Integer = 0
-            For intX As Integer = 0 To bmpThumbnail.Width - 1
-                For intY As Integer = 0 To bmpThumbnail.Width \ 2 - 2
-                    If bmpThumbnail.GetPixel(intX, intY).ToArgb = Color.Red.ToArgb Then intRed += 1
-                Next
-            Next
+            Dim intRed As Integer = CountPixels(bmpThumbnail, New Rectangle(0, 0, bmpThumbnail.Width, bmpThumbnail.Width \ 2 - 1), Function(X) X.ToArgb = Color.Red.ToArgb)
             Assert.True(intRed > bmpThumbnail.Width * (bmpThumbnail.Width \ 2 - 1) * 0.9, intRed.ToString)
         End Using
     End Sub
