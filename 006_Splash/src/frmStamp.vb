@@ -25,7 +25,10 @@ Public Class frmStamp
         tbl.RowStyles.Add(New RowStyle(SizeType.AutoSize))
         tbl.RowStyles.Add(New RowStyle(SizeType.Percent, 100))
         cmbFolder = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Dock = DockStyle.Fill}
-        lstImages = New ListView With {.Dock = DockStyle.Fill, .MultiSelect = False, .HideSelection = False, .LargeImageList = New ImageList With {.ImageSize = New Size(48, 48), .ColorDepth = ColorDepth.Depth32Bit}}
+        Dim imlImages As New ImageList With {.ImageSize = New Size(48, 48), .ColorDepth = ColorDepth.Depth32Bit}
+        lstImages = New ListView With {.Dock = DockStyle.Fill, .MultiSelect = False, .HideSelection = False, .LargeImageList = imlImages}
+        ' A ListView does not own its image list, so it goes with the dialog
+        AddHandler Disposed, Sub() imlImages.Dispose()
         tbl.Controls.Add(cmbFolder, 0, 0)
         tbl.Controls.Add(lstImages, 0, 1)
         AddHandler cmbFolder.SelectedIndexChanged, Sub() ShowImages()

@@ -14,6 +14,8 @@ Public Class wizWorksheetTools
     Public Sub New()
         imlTools = New ImageList With {.ImageSize = New Size(32, 32), .ColorDepth = ColorDepth.Depth32Bit}
         lstTools = New ListView With {.Dock = DockStyle.Fill, .CheckBoxes = True, .View = View.List, .SmallImageList = imlTools, .MultiSelect = False}
+        ' A ListView does not own its image list, so it goes with the page
+        AddHandler Disposed, Sub() imlTools.Dispose()
         Controls.Add(lstTools)
         Controls.Add(New Label With {.Text = "[Wizard_Worksheet_Tools]", .Dock = DockStyle.Top, .AutoSize = True, .Padding = New Padding(0, 0, 0, 8)})
     End Sub
