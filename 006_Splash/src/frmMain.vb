@@ -1,4 +1,4 @@
-''' <summary>
+﻿''' <summary>
 ''' The editor: a document's current page in an EditableView, with a toolbar of the tools (kinds of
 ''' shape) and verbs (undo, delete, pages, zoom, save...). Each document keeps its own undo and
 ''' redo lists of transactions. AMApplication shows it through Display; the tool and the palettes'
@@ -112,12 +112,20 @@ Public Class frmMain
     ''' Offers the tools which the settings applied to the user and the shown worksheet switch on.
     ''' </summary>
     Private Sub ShowEnabledTools()
-        Dim objApplied As AppliedConfig = Misc.AM.GenerateAppliedConfig(Misc.AM.User, Misc.AM.CurrentDocument)
-        objApplied.AddConfigAtEnd(Config.SystemConfig)
+        Dim objApplied As AppliedConfig = AppliedSettings()
         For Each btn As ToolStripItem In tbTools.Items
             If TypeOf btn.Tag Is Shape.Shapes Then btn.Available = objApplied.ShapeEnabled(CType(btn.Tag, Shape.Shapes))
         Next
     End Sub
+
+    ''' <summary>
+    ''' The settings applied to the user and the shown worksheet.
+    ''' </summary>
+    Friend Function AppliedSettings() As AppliedConfig
+        Dim objApplied As AppliedConfig = Misc.AM.GenerateAppliedConfig(Misc.AM.User, Misc.AM.CurrentDocument)
+        objApplied.AddConfigAtEnd(Config.SystemConfig)
+        Return objApplied
+    End Function
 
 #Region " Showing documents "
     ''' <summary>
