@@ -321,7 +321,6 @@ Partial Public Class frmMenu
 
         'Change the current user
         AM.SelectUser(AM.Usernames.Count - 1)
-        AM.SaveUserConfigs(False)
 
         'Change the user Picture
         If strPicture <> "" Then
@@ -332,6 +331,7 @@ Partial Public Class frmMenu
 
         'Start the wizard
         frmWizard.Display(New WizardAccessState(True))
+        AM.SaveUserConfigs(False)
 
         'Refresh to allow changes
         UserChanged()

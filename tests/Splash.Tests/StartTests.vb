@@ -89,12 +89,47 @@ Public Class StartTests
         objApp.SaveUserConfigs(False)
 
         Dim strName As String = objApp.Usernames.Single
-        objApp.Usernames.Clear()
-        objApp.Userconfigs.Clear()
-        GetType(AMApplication).GetMethod("InitialiseUsers", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objApp, Nothing)
+        RestartUsers(objApp)
         Assert.Equal({strName}, objApp.Usernames.ToArray)
         Assert.Equal(40, objApp.LoadConfig(objApp.UserConfigFile(strName), Config.Levels.User).ReadInteger(Config.Speech_Volume))
         Assert.Equal(60, objApp.LoadConfig("teacher.amvcfg", Config.Levels.User).ReadInteger(Config.Speech_Volume))
+    End Sub
+
+    ''' <summary>
+    ''' The users listed again as the next start lists them from the shared folder
+    ''' </summary>
+    Private Shared Sub RestartUsers(ByVal objApp As AMApplication)
+        objApp.Usernames.Clear()
+        objApp.Userconfigs.Clear()
+        GetType(AMApplication).GetMethod("InitialiseUsers", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objApp, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Issue 30: a learner added from the menu with a picture, then another learner chosen, is
+    ''' listed at the next start with its picture.
+    ''' </summary>
+    <Fact>
+    Public Sub NewUserWithPicture_OtherChosen_FoundAtNextStart()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Using frm As frmMenu = TestApplication.CreateMenu()
+            FormsDriver.WhileShown(Of frmWizard)(
+                Function() FormsDriver.WhileShown(Of frmNewUser)(
+                    Function()
+                        FormsDriver.Click(FormsDriver.Field(Of Control)(frm, "btnUserAdd"))
+                        Return DialogResult.OK
+                    End Function,
+                    Sub(dlg)
+                        FormsDriver.Field(Of TextBox)(dlg, "txtName").Text = "Zoe"
+                        ' The file the picture dialog returns
+                        GetType(frmNewUser).GetField("m_strPicture", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(dlg, Path.Combine(objApp.ResFolder, "Avatars", "face13.png"))
+                        FormsDriver.Click(FormsDriver.Field(Of Button)(dlg, "btnOK"))
+                    End Sub),
+                Sub(dlg) dlg.DialogResult = DialogResult.Cancel)
+        End Using
+        objApp.SelectUser(0)
+        RestartUsers(objApp)
+        Assert.Contains("Zoe", objApp.Usernames)
+        Assert.NotNull(objApp.LoadConfig(objApp.UserConfigFile("Zoe"), Config.Levels.User).Picture)
     End Sub
 
     ''' <summary>
