@@ -105,6 +105,20 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
+    ''' Issue 30: on a new shared folder the teacher's settings, read as the start reads them (from
+    ''' the install folder's default), changed and saved as the settings dialog's OK saves them, are
+    ''' read at the next start.
+    ''' </summary>
+    <Fact>
+    Public Sub TeacherSettings_NewSharedFolder_FoundAtNextStart()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Config.User(1) = objApp.LoadConfig("teacher.amvcfg", Config.Levels.User)
+        Config.User(1).Write(Config.Speech_Volume, 60)
+        objApp.SaveUserConfigs(False)
+        Assert.Equal(60, objApp.LoadConfig("teacher.amvcfg", Config.Levels.User).ReadInteger(Config.Speech_Volume))
+    End Sub
+
+    ''' <summary>
     ''' Issue 30: a learner added from the menu with a picture, then another learner chosen, is
     ''' listed at the next start with its picture.
     ''' </summary>

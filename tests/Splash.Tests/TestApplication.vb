@@ -16,11 +16,12 @@ Friend Module TestApplication
         objApp.Log = New NullLogger
         objApp.LogPermanent = New NullLogger
         objApp.EXEFolder = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
-        ' The install folder, with the activities, stamps and resource folders that the program's own has
+        ' The install folder, with the activities, stamps, resource folders and teacher's default settings that the program's own has
         objApp.InternalFolder = Path.Combine(strShared, "install")
         Directory.CreateDirectory(Path.Combine(objApp.InternalFolder, "Activities"))
         Directory.CreateDirectory(Path.Combine(objApp.InternalFolder, "Stamps"))
         AppCustomization.CopyDirectory(Path.Combine(objApp.EXEFolder, "res"), Path.Combine(objApp.InternalFolder, "res"))
+        File.Copy(Path.Combine(objApp.EXEFolder, "teacher.amvcfg"), Path.Combine(objApp.InternalFolder, "teacher.amvcfg"))
         objApp.SharedFolder = strShared
         objApp.ConfigFolder = strShared
         objApp.Usernames = New List(Of String)
