@@ -21,7 +21,7 @@ Public Class FileDialog
     ''' Asks for an existing file; returns "" if cancelled
     ''' </summary>
     ''' <param name="strFilter">Filter as "Description|*.ext|…", a string table key in brackets, or "" for the context's default</param>
-    ''' <param name="strFolder">Folder to start in, or "" for the one last used in this context</param>
+    ''' <param name="strFolder">Folder to start in (a folder not rooted is one of AM.ResFolder), or "" for the one last used in this context</param>
     Public Shared Function ShowOpen(ByVal eContext As Context, ByVal strFilter As String, ByVal strFolder As String) As String
         Using dlg As New OpenFileDialog
             dlg.CheckFileExists = True
@@ -42,6 +42,7 @@ Public Class FileDialog
 
     Private Shared Function Show(ByVal dlg As System.Windows.Forms.FileDialog, ByVal eContext As Context, ByVal strFilter As String, ByVal strFolder As String, ByVal strFile As String) As String
         dlg.Filter = GetFilter(eContext, strFilter)
+        If Not String.IsNullOrEmpty(strFolder) AndAlso Not IO.Path.IsPathRooted(strFolder) Then strFolder = IO.Path.Combine(AM.ResFolder, strFolder)
         If String.IsNullOrEmpty(strFolder) Then g_colFolders.TryGetValue(eContext, strFolder)
         If String.IsNullOrEmpty(strFolder) Then strFolder = Environment.GetFolderPath(If(eContext = Context.Image OrElse eContext = Context.AvatarImage, Environment.SpecialFolder.MyPictures, Environment.SpecialFolder.MyDocuments))
         dlg.InitialDirectory = strFolder
