@@ -110,7 +110,8 @@ Public Class EditableView
     ''' </summary>
     Public Event NewTransaction(ByVal objTransaction As Transaction)
     ''' <summary>
-    ''' The shape being made, or the selection, changed (prompts and verb buttons may need updating).
+    ''' The shape being made, the selection, or what is under the pointer changed (prompts and verb
+    ''' buttons may need updating).
     ''' </summary>
     Public Event StateChanged()
 #End Region
@@ -418,6 +419,7 @@ Public Class EditableView
             m_shpCurrent.Float(CreatePosition(pt, eSource))
             Invalidate()
         End If
+        RaiseEvent StateChanged()
     End Sub
 
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)

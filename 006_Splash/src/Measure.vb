@@ -20,10 +20,16 @@ Public MustInherit Class Measure
     Public MustOverride ReadOnly Property Value As Single
 
     ''' <summary>
-    ''' A length (page units, millimetres) for display, in centimetres.
+    ''' The unit lengths are shown in (the Units setting: 0 mm, 1 cm, 2 inch, 3 grid squares) and
+    ''' the size of a grid square (page units); the editor sets them from its settings and page.
+    ''' </summary>
+    Public Shared Units As Integer, GridSquare As Single = Paper.DefaultSpacing
+
+    ''' <summary>
+    ''' A length (page units, millimetres) for display, in Units.
     ''' </summary>
     Public Shared Function FormatLength(ByVal sngLength As Single) As String
-        Return (sngLength / 10).ToString("0.0") & " " & Strings.Item("Unit_CM", False)
+        Return (sngLength / New Single() {1, 10, 25.4!, GridSquare}(Units)).ToString("0.0") & " " & Strings.Item({"mm", "cm", "inch", "GridSquare_Name"}(Units), False)
     End Function
 
     Public Overrides ReadOnly Property Allows As AllowedActions

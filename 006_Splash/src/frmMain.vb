@@ -100,11 +100,16 @@ Public Class frmMain
         Next
         Controls.Add(pnlView)
         Controls.Add(tbTools)
+        Controls.Add(ssPrompts)
         AddHandler Engine.SettingsChanged, AddressOf ShowEnabledTools
+        AddHandler Engine.SettingsChanged, AddressOf ShowPrompts
+        AddHandler Engine.HoverChanged, AddressOf Engine_HoverChanged
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         RemoveHandler Engine.SettingsChanged, AddressOf ShowEnabledTools
+        RemoveHandler Engine.SettingsChanged, AddressOf ShowPrompts
+        RemoveHandler Engine.HoverChanged, AddressOf Engine_HoverChanged
         MyBase.Dispose(disposing)
     End Sub
 
@@ -431,6 +436,60 @@ Public Class frmMain
         End Select
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
+#End Region
+
+#Region " Prompts and measurements "
+    ''' <summary>
+    ''' Below the drawing: the prompts (image and text) for what can be done next, and the
+    ''' measurement of the shape in hand.
+    ''' </summary>
+    Private ReadOnly ssPrompts As New StatusStrip With {.AutoSize = False, .Height = 40, .ImageScalingSize = New Size(32, 32), .SizingGrip = False}
+    ''' <summary>
+    ''' The prompts last handed to Engine.SetHover (for a control of the settings dialog).
+    ''' </summary>
+    Private m_colHoverPrompts As New List(Of Shape.Prompt)
+    ''' <summary>
+    ''' What ssPrompts shows (its prompts and measurement), so it is only refilled on a change.
+    ''' </summary>
+    Private m_strPromptsShown As String
+
+    Private Sub Engine_HoverChanged(ByVal colPrompts As List(Of Shape.Prompt))
+        m_colHoverPrompts = colPrompts
+        ShowPrompts()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the prompts of the shape being made, else of the shape under the pointer, with those
+    ''' handed to Engine.SetHover (while Show_Prompts is on); and the measurement of the shape being
+    ''' made, else of the one selected, in the chosen Units (while Show_InfoMeasurement is on).
+    ''' </summary>
+    Private Sub ShowPrompts() Handles pnlView.StateChanged
+        Dim objSettings As AppliedConfig = AppliedSettings()
+        Dim objPage As Page = pnlView.CurrentPage
+        Dim objShape As Shape = pnlView.CurrentShape
+        Dim colPrompts As New List(Of Shape.Prompt)
+        If objSettings.ReadBoolean(Config.Show_Prompts, True) Then
+            Dim objPrompting As Shape = If(objShape, objPage?.HitTest(pnlView.MouseToData(pnlView.CursorPositionLocalAction), pnlView.Zoom))
+            If objPrompting IsNot Nothing Then colPrompts.AddRange(If(objPrompting.GetPrompts, New List(Of Shape.Prompt)))
+            colPrompts.AddRange(m_colHoverPrompts)
+            colPrompts.RemoveAll(Function(X) X Is Nothing)
+        End If
+        If objShape Is Nothing AndAlso objPage IsNot Nothing AndAlso objPage.SelectedCount = 1 Then objShape = objPage.SelectedShapes(0)
+        Dim strMeasurement As String = ""
+        If objShape IsNot Nothing AndAlso objSettings.ReadBoolean(Config.Show_InfoMeasurement, True) Then
+            Measure.Units = objSettings.ReadInteger(Config.Units)
+            Measure.GridSquare = objPage.Paper.UnitStep
+            strMeasurement = objShape.StatusInformation(objShape Is pnlView.CurrentShape).Trim
+        End If
+        Dim strShown As String = String.Join(vbLf, colPrompts) & vbLf & strMeasurement
+        If strShown = m_strPromptsShown Then Return
+        m_strPromptsShown = strShown
+        ssPrompts.Items.Clear()
+        For Each objPrompt As Shape.Prompt In colPrompts
+            ssPrompts.Items.Add(New ToolStripStatusLabel(objPrompt.Text, objPrompt.GetImage))
+        Next
+        If strMeasurement <> "" Then ssPrompts.Items.Add(strMeasurement)
+    End Sub
 #End Region
 
     ''' <summary>

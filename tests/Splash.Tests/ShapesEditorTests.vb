@@ -422,6 +422,47 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' What the editor shows below the drawing (the prompts and the measurement).
+    ''' </summary>
+    Private Shared Function Shown(ByVal frm As frmMain) As List(Of String)
+        Return FormsDriver.Field(Of StatusStrip)(frm, "ssPrompts").Items.Cast(Of ToolStripItem).Select(Function(X) X.Text).ToList
+    End Function
+
+    ''' <summary>
+    ''' The prompts of a line being made are shown, and none once Show_Prompts is switched off.
+    ''' </summary>
+    <Fact>
+    Public Sub Prompts_OfTheShapeBeingMade_UnlessSwitchedOff()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            objView.ClickAt(New PointF(20, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.Equal({Strings.Item("Line_Choose"), Strings.Item("Line_Finish"), Strings.Item("CancelAll")}, Shown(frm).Take(3))
+            Config.User(0).Write(Config.Show_Prompts, False)
+            Engine.OnSettingsChanged()
+            Assert.DoesNotContain(Strings.Item("Line_Choose"), Shown(frm))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The measurement of the selected shape is shown: a protractor's angle, a line's length in the
+    ''' unit chosen on the Display page.
+    ''' </summary>
+    <Fact>
+    Public Sub Measurement_AngleAndLengthInTheChosenUnit()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            objView.SnapMode = Shape.SnapModes.Off
+            UseTool(frm, objView, Shape.Shapes.Protractor, New PointF(100, -100), New PointF(160, -100), New PointF(100, -160))
+            Assert.Contains(Geometry.FormatAngle(CSng(Math.PI / 2)), Shown(frm))
+            Config.User(0).Write(Config.Units, 2)
+            Engine.OnSettingsChanged()
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(71, -50))
+            Assert.Contains(Strings.Item("Info_Length") & ": 2.0 " & Strings.Item("inch"), Shown(frm))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A number arc line: Space starts an arc at the line's start, a click ends it; Enter gives
     ''' the arc's text the caret, and what is typed there appears once.
     ''' </summary>
