@@ -429,6 +429,12 @@ Public Class frmMain
     End Sub
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
+        ' A key given an action on the Keys page performs it.
+        Dim strAction As String = AppliedSettings().ReadString(Config.KeyKey(keyData))
+        If strAction IsNot Nothing Then
+            PerformAction(New Config.Action(strAction), EditableView.ClickPosition.Sources.Keyboard)
+            Return True
+        End If
         Select Case keyData
             Case Keys.Control Or Keys.Z : Return Undo()
             Case Keys.Control Or Keys.Y : Return Redo()

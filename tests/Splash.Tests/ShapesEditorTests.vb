@@ -463,6 +463,19 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' A key given an action on the Keys page performs it: here it chooses its tool.
+    ''' </summary>
+    <Fact>
+    Public Sub AssignedKey_ChoosesItsTool()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Config.User(0).Write(Config.KeyKey(Keys.F7), New Config.Action(Shape.Shapes.Protractor).ToString)
+            GetType(frmMain).GetMethod("ProcessCmdKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New Message, Keys.F7})
+            Assert.Equal(Shape.Shapes.Protractor, objView.Tool)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A number arc line: Space starts an arc at the line's start, a click ends it; Enter gives
     ''' the arc's text the caret, and what is typed there appears once.
     ''' </summary>
