@@ -114,6 +114,11 @@ Public Class EditableView
     ''' buttons may need updating).
     ''' </summary>
     Public Event StateChanged()
+    ''' <summary>
+    ''' A shape was selected (strSetting Speak_Selected) or right-clicked (Describe_Right_Click;
+    ''' objShape is Nothing where there is none), to be said with speech on.
+    ''' </summary>
+    Public Event ShapeIndicated(ByVal objShape As Shape, ByVal strSetting As String)
 #End Region
 
 #Region " Properties "
@@ -279,6 +284,7 @@ Public Class EditableView
         ActionUsingKeyboard = False
         Dim pt As PointF = MouseToData(e.Location)
         If e.Button = MouseButtons.Right Then
+            RaiseEvent ShapeIndicated(CurrentPage.HitTest(pt, Zoom, Page.HitTestMode.StartSelectionFilled), Config.Describe_Right_Click)
             PerformShapeVerb(frmMain.Verbs.Cancel, CreatePosition(pt, ClickPosition.Sources.Pointer))
             Return
         End If
@@ -355,6 +361,7 @@ Public Class EditableView
             RaiseEvent StateChanged()
             Return
         End If
+        If Not objPage.IsShapeSelected(objHit) Then RaiseEvent ShapeIndicated(objHit, Config.Speak_Selected)
         If bolExtend Then
             If objPage.IsShapeSelected(objHit) Then objPage.RemoveFromSelection(objHit) Else objPage.AddToSelection(objHit)
         ElseIf Not objPage.IsShapeSelected(objHit) Then

@@ -444,7 +444,7 @@ Public Class frmMain
     End Function
 #End Region
 
-#Region " Prompts and measurements "
+#Region " Prompts, measurements and speech "
     ''' <summary>
     ''' Below the drawing: the prompts (image and text) for what can be done next, and the
     ''' measurement of the shape in hand.
@@ -495,6 +495,16 @@ Public Class frmMain
             ssPrompts.Items.Add(New ToolStripStatusLabel(objPrompt.Text, objPrompt.GetImage))
         Next
         If strMeasurement <> "" Then ssPrompts.Items.Add(strMeasurement)
+    End Sub
+
+    ''' <summary>
+    ''' With speech on, says the kind and text of a shape selected (Speak_Selected) or right-clicked
+    ''' (Describe_Right_Click), as strSetting names.
+    ''' </summary>
+    Private Sub pnlView_ShapeIndicated(ByVal objShape As Shape, ByVal strSetting As String) Handles pnlView.ShapeIndicated
+        Dim objSettings As AppliedConfig = AppliedSettings()
+        If objShape Is Nothing OrElse Not objSettings.ReadBoolean(Config.Use_Speech) OrElse Not objSettings.ReadBoolean(strSetting) Then Return
+        Misc.AM.Speech?.Speak(Strings.Item(objShape.Name, False) & " " & objShape.Text, objSettings)
     End Sub
 #End Region
 
