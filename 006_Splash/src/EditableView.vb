@@ -110,9 +110,15 @@ Public Class EditableView
     ''' </summary>
     Public Event NewTransaction(ByVal objTransaction As Transaction)
     ''' <summary>
-    ''' The shape being made, or the selection, changed (prompts and verb buttons may need updating).
+    ''' The shape being made, the selection, or what is under the pointer changed (prompts and verb
+    ''' buttons may need updating).
     ''' </summary>
     Public Event StateChanged()
+    ''' <summary>
+    ''' A shape was selected (strSetting Speak_Selected) or right-clicked (Describe_Right_Click;
+    ''' objShape is Nothing where there is none), to be said with speech on.
+    ''' </summary>
+    Public Event ShapeIndicated(ByVal objShape As Shape, ByVal strSetting As String)
 #End Region
 
 #Region " Properties "
@@ -278,6 +284,7 @@ Public Class EditableView
         ActionUsingKeyboard = False
         Dim pt As PointF = MouseToData(e.Location)
         If e.Button = MouseButtons.Right Then
+            RaiseEvent ShapeIndicated(CurrentPage.HitTest(pt, Zoom, Page.HitTestMode.StartSelectionFilled), Config.Describe_Right_Click)
             PerformShapeVerb(frmMain.Verbs.Cancel, CreatePosition(pt, ClickPosition.Sources.Pointer))
             Return
         End If
@@ -354,6 +361,7 @@ Public Class EditableView
             RaiseEvent StateChanged()
             Return
         End If
+        If Not objPage.IsShapeSelected(objHit) Then RaiseEvent ShapeIndicated(objHit, Config.Speak_Selected)
         If bolExtend Then
             If objPage.IsShapeSelected(objHit) Then objPage.RemoveFromSelection(objHit) Else objPage.AddToSelection(objHit)
         ElseIf Not objPage.IsShapeSelected(objHit) Then
@@ -418,6 +426,7 @@ Public Class EditableView
             m_shpCurrent.Float(CreatePosition(pt, eSource))
             Invalidate()
         End If
+        RaiseEvent StateChanged()
     End Sub
 
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
