@@ -59,7 +59,7 @@ Public Class AppliedConfig
     ''' <summary>
     ''' The first config holding the key, or Nothing.
     ''' </summary>
-    Private Function Source(ByVal strKey As String) As Config
+    Friend Function Source(ByVal strKey As String) As Config
         Return m_colConfigs.FirstOrDefault(Function(X) X.HasValue(strKey))
     End Function
 

@@ -393,11 +393,13 @@ Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Saves the document (asking for a file if it has none, or bolAs).
+    ''' Saves the document to its file; one with no file goes where the Saving page says (Save_To),
+    ''' or asks for a file (as bolAs does).
     ''' </summary>
     Public Function Save(ByVal bolAs As Boolean) As Boolean
         pnlView.ConcludeOngoing(True)
         Dim strFile As String = m_objDocument.Filename
+        If Not bolAs AndAlso String.IsNullOrEmpty(strFile) Then strFile = AutoSaveFile()
         If bolAs OrElse String.IsNullOrEmpty(strFile) Then
             strFile = FileDialog.ShowSave(FileDialog.Context.Document, Document.LoadFilter, m_objDocument.Name & Document.EXTENSION)
             If String.IsNullOrEmpty(strFile) Then Return False
@@ -411,6 +413,27 @@ Public Class frmMain
         End Try
         UpdateTitle()
         Return True
+    End Function
+
+    ''' <summary>
+    ''' Where a document with no file is saved without asking (Save_To), named after it: in the
+    ''' folder chosen, or in the folder of the menu page chosen, which then lists it; Nothing to ask.
+    ''' </summary>
+    Private Function AutoSaveFile() As String
+        Dim objConfig As Config = AppliedSettings().Source(Config.Save_To)
+        If objConfig Is Nothing Then Return Nothing
+        Select Case objConfig.SaveOption
+            Case Config.SaveOptions.AutoFolder
+                Return IO.Path.Combine(objConfig.SaveAutoPath, Misc.ReplaceCharacters(m_objDocument.Name, IO.Path.GetInvalidFileNameChars, "-"c) & Document.EXTENSION)
+            Case Config.SaveOptions.AutoMenu
+                Dim objPage As StartPage = CType(objConfig.FindStartItemFromPath(objConfig.SaveAutoPath, True), StartPage)
+                If objPage Is Nothing Then Return Nothing
+                Dim objItem As New StartUserFile("", objPage) With {.Text = m_objDocument.Name}
+                objPage.Items.Add(objItem)
+                Misc.AM.StartPageFolder(objPage, True)
+                Return objItem.File
+        End Select
+        Return Nothing
     End Function
 
     Private Sub ToolButton_Click(ByVal sender As Object, ByVal e As EventArgs)

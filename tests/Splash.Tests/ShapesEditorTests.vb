@@ -78,6 +78,34 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 34: with a folder chosen on the Saving page (Save_To), a new worksheet is saved
+    ''' there, named after it, without the file dialog.
+    ''' </summary>
+    <Fact>
+    Public Sub Save_IntoTheChosenFolder_WithoutADialog()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Config.User(0).Write(Config.Save_To, "Folder:" & Misc.AM.SharedFolder)
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, frm.Document.Name & Document.EXTENSION)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
+            WithoutDialog(Sub() Assert.True(frm.PerformVerb(frmMain.Verbs.Save, EditableView.ClickPosition.Sources.VerbButton)))
+            Assert.Equal(strFile, frm.Document.Filename)
+            Assert.Single(Document.FromFile(strFile, False)(0).Shapes)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The user's step, which must open no dialog: one that opens is closed and fails the test.
+    ''' </summary>
+    Private Shared Sub WithoutDialog(ByVal fnStep As Action)
+        FormsDriver.WhileShown(Of Form)(Function()
+                                            fnStep()
+                                            Return DialogResult.None
+                                        End Function,
+                                        Sub(dlg) Throw New Exception("A dialog was shown: " & dlg.Text))
+    End Sub
+
+    ''' <summary>
     ''' Keys reach the shapes with their characters (CombinedKey): digits typed on a number line
     ''' make its value, Backspace takes the last digit off; in an equation, letters are typed once
     ''' each and the arrows move the caret.
