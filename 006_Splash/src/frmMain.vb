@@ -194,12 +194,17 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Whether the current document may be put away: unchanged, saved, or the user agrees to lose
-    ''' the changes (bolAsk; without it a changed document may not be discarded).
+    ''' Whether the current document may be put away: unchanged, saved or dropped (Save_Discard), or
+    ''' the user agrees to lose the changes (bolAsk; without it a changed document may not be
+    ''' discarded).
     ''' </summary>
     Public Function CheckDiscardCurrent(ByVal bolAsk As Boolean) As Boolean
         pnlView.ConcludeOngoing(True)
         If m_objDocument Is Nothing OrElse Not m_objDocument.Changed OrElse m_objDocument.IsEmpty Then Return True
+        Select Case CType(AppliedSettings().ReadInteger(Config.Save_Discard), Config.DiscardOptions)
+            Case Config.DiscardOptions.Save : Return Save(False)
+            Case Config.DiscardOptions.Discard : Return True
+        End Select
         If Not bolAsk Then Return False
         Select Case MessageBox.Show(Me, Strings.Item("Document_SaveChanges", False), Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             Case DialogResult.Yes : Return Save(False)
@@ -220,6 +225,7 @@ Public Class frmMain
         MyBase.OnFormClosing(e)
         If e.CloseReason = CloseReason.UserClosing Then
             e.Cancel = True
+            If Not CheckDiscardCurrent(True) Then Return
             If Misc.AM IsNot Nothing Then Misc.AM.ShowMenu() Else Hide()
         End If
     End Sub

@@ -95,6 +95,22 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 34: with "discard" chosen for closing (Save_Discard), the editor closed with changes
+    ''' goes back to the menu without asking, and nothing is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub Closing_WithDiscardChosen_DropsTheChanges()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView), frmStart As frmMenu = TestApplication.CreateMenu()
+            Config.User(0).Write(Config.Save_Discard, CInt(Config.DiscardOptions.Discard))
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
+            WithoutDialog(Sub() GetType(frmMain).GetMethod("OnFormClosing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New FormClosingEventArgs(CloseReason.UserClosing, False)}))
+            Assert.Null(Misc.AM.CurrentDocument)
+            Assert.Equal("", frm.Document.Filename)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The user's step, which must open no dialog: one that opens is closed and fails the test.
     ''' </summary>
     Private Shared Sub WithoutDialog(ByVal fnStep As Action)
