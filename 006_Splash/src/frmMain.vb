@@ -194,13 +194,14 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Whether the current document may be put away: unchanged, saved or dropped (Save_Discard), or
-    ''' the user agrees to lose the changes (bolAsk; without it a changed document may not be
-    ''' discarded).
+    ''' Whether the current document may be put away: unchanged, saved (a learner's own copy, or as
+    ''' Save_Discard says), dropped (Save_Discard), or the user agrees to lose the changes (bolAsk;
+    ''' without it a changed document may not be discarded).
     ''' </summary>
     Public Function CheckDiscardCurrent(ByVal bolAsk As Boolean) As Boolean
         pnlView.ConcludeOngoing(True)
         If m_objDocument Is Nothing OrElse Not m_objDocument.Changed OrElse m_objDocument.IsEmpty Then Return True
+        If ShadowWorksheetFile() IsNot Nothing Then Return Save(False)
         Select Case CType(AppliedSettings().ReadInteger(Config.Save_Discard), Config.DiscardOptions)
             Case Config.DiscardOptions.Save : Return Save(False)
             Case Config.DiscardOptions.Discard : Return True
@@ -399,12 +400,13 @@ Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Saves the document to its file; one with no file goes where the Saving page says (Save_To),
-    ''' or asks for a file (as bolAs does).
+    ''' Saves the document: a learner's own copy of a menu worksheet, or to its file; one with no
+    ''' file goes where the Saving page says (Save_To), or asks for a file (as bolAs does).
     ''' </summary>
     Public Function Save(ByVal bolAs As Boolean) As Boolean
         pnlView.ConcludeOngoing(True)
-        Dim strFile As String = m_objDocument.Filename
+        Dim strShadow As String = If(bolAs, Nothing, ShadowWorksheetFile())
+        Dim strFile As String = If(strShadow, m_objDocument.Filename)
         If Not bolAs AndAlso String.IsNullOrEmpty(strFile) Then strFile = AutoSaveFile()
         If bolAs OrElse String.IsNullOrEmpty(strFile) Then
             strFile = FileDialog.ShowSave(FileDialog.Context.Document, Document.LoadFilter, m_objDocument.Name & Document.EXTENSION)
@@ -412,13 +414,29 @@ Public Class frmMain
         End If
         Try
             m_objDocument.SaveToFile(strFile)
-            If Config.User(0) IsNot Nothing Then Config.User(0).RememberFile(strFile)
+            If strShadow IsNot Nothing Then
+                ' The worksheet's menu button shows the copy as its preview
+                Misc.AM.CombinedResources.Worksheets(m_objDocument.ID).OnShadowFileChanged()
+            ElseIf Config.User(0) IsNot Nothing Then
+                Config.User(0).RememberFile(strFile)
+            End If
         Catch ex As Exception
             Misc.LogSubError(ex, False, True)
             Return False
         End Try
         UpdateTitle()
         Return True
+    End Function
+
+    ''' <summary>
+    ''' The learner's own copy (Save_ShadowWorksheet) of the shown worksheet of the menu's resources
+    ''' (the document's ID is the worksheet's), which StartResource opens instead of the shared
+    ''' worksheet; Nothing if none is kept or the document has another file of its own.
+    ''' </summary>
+    Private Function ShadowWorksheetFile() As String
+        If Misc.AM.User <> Users.User OrElse Not AppliedSettings().ReadBoolean(Config.Save_ShadowWorksheet) OrElse Not Misc.AM.CombinedResources.Worksheets.ContainsKey(m_objDocument.ID) Then Return Nothing
+        Dim strFile As String = Misc.AM.CurrentUserShadowWorksheetFile(m_objDocument.ID)
+        Return If(m_objDocument.Filename = "" OrElse m_objDocument.Filename = strFile, strFile, Nothing)
     End Function
 
     ''' <summary>

@@ -111,6 +111,33 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 34: a learner who keeps copies (Save_ShadowWorksheet) saves a worksheet of the menu's
+    ''' resources, without a dialog, as their own copy, which its menu button opens the next time.
+    ''' </summary>
+    <Fact>
+    Public Sub LearnersCopy_WrittenAndOpenedNextTime()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim strSource As String = Path.Combine(Misc.AM.SharedFolder, "source")
+            PackageTests.SaveWorksheet(Path.Combine(strSource, "Shapes", "Triangles.splash"))
+            Dim objList As New WorksheetList With {.Name = "Maths", .ResourceType = WorksheetList.ResourceTypes.Worksheet}
+            objList.ScanFolder(strSource, Path.Combine(Misc.AM.SharedFolder, "maths.splix"), False, False)
+            Misc.AM.CombinedResources.Merge(WorksheetList.FromIndexFile(Path.Combine(Misc.AM.SharedFolder, "maths.splix")))
+            Dim objItem As New StartResource(Misc.AM.CombinedResources.Worksheets.Values.Single, Nothing)
+            Config.User(0).Write(Config.Save_ShadowWorksheet, True)
+            Dim objDocument As Document = Nothing
+            Assert.True(objItem.Start(objDocument, Nothing))
+            Misc.AM.CurrentDocument = objDocument
+            frm.DisplayDocument(objDocument)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
+            WithoutDialog(Sub() Assert.True(frm.PerformVerb(frmMain.Verbs.Save, EditableView.ClickPosition.Sources.VerbButton)))
+            Assert.True(objItem.HasShadowFile)
+            Assert.True(objItem.Start(objDocument, Nothing))
+            Assert.Single(objDocument(0).Shapes)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The user's step, which must open no dialog: one that opens is closed and fails the test.
     ''' </summary>
     Private Shared Sub WithoutDialog(ByVal fnStep As Action)
