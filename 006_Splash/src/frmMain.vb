@@ -199,12 +199,18 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Whether the current document may be put away: unchanged, saved, or the user agrees to lose
-    ''' the changes (bolAsk; without it a changed document may not be discarded).
+    ''' Whether the current document may be put away: unchanged, saved (a learner's own copy, or as
+    ''' Save_Discard says), dropped (Save_Discard), or the user agrees to lose the changes (bolAsk;
+    ''' without it a changed document may not be discarded).
     ''' </summary>
     Public Function CheckDiscardCurrent(ByVal bolAsk As Boolean) As Boolean
         pnlView.ConcludeOngoing(True)
         If m_objDocument Is Nothing OrElse Not m_objDocument.Changed OrElse m_objDocument.IsEmpty Then Return True
+        If ShadowWorksheetFile() IsNot Nothing Then Return Save(False)
+        Select Case CType(AppliedSettings().ReadInteger(Config.Save_Discard), Config.DiscardOptions)
+            Case Config.DiscardOptions.Save : Return Save(False)
+            Case Config.DiscardOptions.Discard : Return True
+        End Select
         If Not bolAsk Then Return False
         Select Case MessageBox.Show(Me, Strings.Item("Document_SaveChanges", False), Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             Case DialogResult.Yes : Return Save(False)
@@ -225,6 +231,7 @@ Public Class frmMain
         MyBase.OnFormClosing(e)
         If e.CloseReason = CloseReason.UserClosing Then
             e.Cancel = True
+            If Not CheckDiscardCurrent(True) Then Return
             If Misc.AM IsNot Nothing Then Misc.AM.ShowMenu() Else Hide()
         End If
     End Sub
@@ -398,24 +405,64 @@ Public Class frmMain
     End Function
 
     ''' <summary>
-    ''' Saves the document (asking for a file if it has none, or bolAs).
+    ''' Saves the document: a learner's own copy of a menu worksheet, or to its file; one with no
+    ''' file goes where the Saving page says (Save_To), or asks for a file (as bolAs does).
     ''' </summary>
     Public Function Save(ByVal bolAs As Boolean) As Boolean
         pnlView.ConcludeOngoing(True)
-        Dim strFile As String = m_objDocument.Filename
+        Dim strShadow As String = If(bolAs, Nothing, ShadowWorksheetFile())
+        Dim strFile As String = If(strShadow, m_objDocument.Filename)
+        If Not bolAs AndAlso String.IsNullOrEmpty(strFile) Then strFile = AutoSaveFile()
         If bolAs OrElse String.IsNullOrEmpty(strFile) Then
             strFile = FileDialog.ShowSave(FileDialog.Context.Document, Document.LoadFilter, m_objDocument.Name & Document.EXTENSION)
             If String.IsNullOrEmpty(strFile) Then Return False
         End If
         Try
             m_objDocument.SaveToFile(strFile)
-            If Config.User(0) IsNot Nothing Then Config.User(0).RememberFile(strFile)
+            If strShadow IsNot Nothing Then
+                ' The worksheet's menu button shows the copy as its preview
+                Misc.AM.CombinedResources.Worksheets(m_objDocument.ID).OnShadowFileChanged()
+            ElseIf Config.User(0) IsNot Nothing Then
+                Config.User(0).RememberFile(strFile)
+            End If
         Catch ex As Exception
             Misc.LogSubError(ex, False, True)
             Return False
         End Try
         UpdateTitle()
         Return True
+    End Function
+
+    ''' <summary>
+    ''' The learner's own copy (Save_ShadowWorksheet) of the shown worksheet of the menu's resources
+    ''' (the document's ID is the worksheet's), which StartResource opens instead of the shared
+    ''' worksheet; Nothing if none is kept or the document has another file of its own.
+    ''' </summary>
+    Private Function ShadowWorksheetFile() As String
+        If Misc.AM.User <> Users.User OrElse Not AppliedSettings().ReadBoolean(Config.Save_ShadowWorksheet) OrElse Not Misc.AM.CombinedResources.Worksheets.ContainsKey(m_objDocument.ID) Then Return Nothing
+        Dim strFile As String = Misc.AM.CurrentUserShadowWorksheetFile(m_objDocument.ID)
+        Return If(m_objDocument.Filename = "" OrElse m_objDocument.Filename = strFile, strFile, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Where a document with no file is saved without asking (Save_To), named after it: in the
+    ''' folder chosen, or in the folder of the menu page chosen, which then lists it; Nothing to ask.
+    ''' </summary>
+    Private Function AutoSaveFile() As String
+        Dim objConfig As Config = AppliedSettings().Source(Config.Save_To)
+        If objConfig Is Nothing Then Return Nothing
+        Select Case objConfig.SaveOption
+            Case Config.SaveOptions.AutoFolder
+                Return IO.Path.Combine(objConfig.SaveAutoPath, Misc.ReplaceCharacters(m_objDocument.Name, IO.Path.GetInvalidFileNameChars, "-"c) & Document.EXTENSION)
+            Case Config.SaveOptions.AutoMenu
+                Dim objPage As StartPage = CType(objConfig.FindStartItemFromPath(objConfig.SaveAutoPath, True), StartPage)
+                If objPage Is Nothing Then Return Nothing
+                Dim objItem As New StartUserFile("", objPage) With {.Text = m_objDocument.Name}
+                objPage.Items.Add(objItem)
+                Misc.AM.StartPageFolder(objPage, True)
+                Return objItem.File
+        End Select
+        Return Nothing
     End Function
 
     Private Sub ToolButton_Click(ByVal sender As Object, ByVal e As EventArgs)

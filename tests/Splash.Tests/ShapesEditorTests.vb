@@ -78,6 +78,77 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 34: with a folder chosen on the Saving page (Save_To), a new worksheet is saved
+    ''' there, named after it, without the file dialog.
+    ''' </summary>
+    <Fact>
+    Public Sub Save_IntoTheChosenFolder_WithoutADialog()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Config.User(0).Write(Config.Save_To, "Folder:" & Misc.AM.SharedFolder)
+            Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, frm.Document.Name & Document.EXTENSION)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
+            WithoutDialog(Sub() Assert.True(frm.PerformVerb(frmMain.Verbs.Save, EditableView.ClickPosition.Sources.VerbButton)))
+            Assert.Equal(strFile, frm.Document.Filename)
+            Assert.Single(Document.FromFile(strFile, False)(0).Shapes)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Issue 34: with "discard" chosen for closing (Save_Discard), the editor closed with changes
+    ''' goes back to the menu without asking, and nothing is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub Closing_WithDiscardChosen_DropsTheChanges()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView), frmStart As frmMenu = TestApplication.CreateMenu()
+            Config.User(0).Write(Config.Save_Discard, CInt(Config.DiscardOptions.Discard))
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
+            WithoutDialog(Sub() GetType(frmMain).GetMethod("OnFormClosing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New FormClosingEventArgs(CloseReason.UserClosing, False)}))
+            Assert.Null(Misc.AM.CurrentDocument)
+            Assert.Equal("", frm.Document.Filename)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Issue 34: a learner who keeps copies (Save_ShadowWorksheet) saves a worksheet of the menu's
+    ''' resources, without a dialog, as their own copy, which its menu button opens the next time.
+    ''' </summary>
+    <Fact>
+    Public Sub LearnersCopy_WrittenAndOpenedNextTime()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim strSource As String = Path.Combine(Misc.AM.SharedFolder, "source")
+            PackageTests.SaveWorksheet(Path.Combine(strSource, "Shapes", "Triangles.splash"))
+            Dim objList As New WorksheetList With {.Name = "Maths", .ResourceType = WorksheetList.ResourceTypes.Worksheet}
+            objList.ScanFolder(strSource, Path.Combine(Misc.AM.SharedFolder, "maths.splix"), False, False)
+            Misc.AM.CombinedResources.Merge(WorksheetList.FromIndexFile(Path.Combine(Misc.AM.SharedFolder, "maths.splix")))
+            Dim objItem As New StartResource(Misc.AM.CombinedResources.Worksheets.Values.Single, Nothing)
+            Config.User(0).Write(Config.Save_ShadowWorksheet, True)
+            Dim objDocument As Document = Nothing
+            Assert.True(objItem.Start(objDocument, Nothing))
+            Misc.AM.CurrentDocument = objDocument
+            frm.DisplayDocument(objDocument)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
+            WithoutDialog(Sub() Assert.True(frm.PerformVerb(frmMain.Verbs.Save, EditableView.ClickPosition.Sources.VerbButton)))
+            Assert.True(objItem.HasShadowFile)
+            Assert.True(objItem.Start(objDocument, Nothing))
+            Assert.Single(objDocument(0).Shapes)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The user's step, which must open no dialog: one that opens is closed and fails the test.
+    ''' </summary>
+    Private Shared Sub WithoutDialog(ByVal fnStep As Action)
+        FormsDriver.WhileShown(Of Form)(Function()
+                                            fnStep()
+                                            Return DialogResult.None
+                                        End Function,
+                                        Sub(dlg) Throw New Exception("A dialog was shown: " & dlg.Text))
+    End Sub
+
+    ''' <summary>
     ''' Keys reach the shapes with their characters (CombinedKey): digits typed on a number line
     ''' make its value, Backspace takes the last digit off; in an equation, letters are typed once
     ''' each and the arrows move the caret.
