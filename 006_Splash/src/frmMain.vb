@@ -1,4 +1,4 @@
-﻿''' <summary>
+''' <summary>
 ''' The editor: a document's current page in an EditableView, with a toolbar of the tools (kinds of
 ''' shape) and verbs (undo, delete, pages, zoom, save...). Each document keeps its own undo and
 ''' redo lists of transactions. AMApplication shows it through Display; the tool and the palettes'
