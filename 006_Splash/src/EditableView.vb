@@ -115,6 +115,25 @@ Public Class EditableView
     Public Event StateChanged()
 #End Region
 
+    Public Sub New()
+        AddHandler Engine.SettingsChanged, AddressOf ReadSettings
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        RemoveHandler Engine.SettingsChanged, AddressOf ReadSettings
+        MyBase.Dispose(disposing)
+    End Sub
+
+    ''' <summary>
+    ''' Takes the settings applied to the user and the shown worksheet from the editor, and the
+    ''' angle snapping step they give.
+    ''' </summary>
+    Private Sub ReadSettings()
+        Settings = DirectCast(FindForm(), frmMain).AppliedSettings()
+        Geometry.AngleStep = If(Settings.ReadBoolean(Config.Angle_45), Geometry.PI / 4, Geometry.SNAPANGLE)
+        Invalidate()
+    End Sub
+
 #Region " Properties "
     ''' <summary>
     ''' The shape being made, if any.

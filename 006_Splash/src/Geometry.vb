@@ -17,6 +17,11 @@ Public Module Geometry
     ''' The step to which angles snap: 15 degrees.
     ''' </summary>
     Public Const SNAPANGLE As Single = CSng(Math.PI / 12)
+    ''' <summary>
+    ''' The step to which angles snap now: SNAPANGLE, or 45 degrees with the Angle_45 setting (which
+    ''' the editor's view sets as it reads the settings).
+    ''' </summary>
+    Public AngleStep As Single = SNAPANGLE
 #End Region
 
 #Region " Conversions "
@@ -250,7 +255,7 @@ Public Module Geometry
     End Function
 
     Private Function RoundToSnapAngle(ByVal sngAngle As Single) As Single
-        Return NormaliseAngle(CSng(Math.Round(sngAngle / SNAPANGLE)) * SNAPANGLE)
+        Return NormaliseAngle(CSng(Math.Round(sngAngle / AngleStep)) * AngleStep)
     End Function
 
     ''' <summary>

@@ -28,6 +28,11 @@ Public Class StaticView
     ''' Whether the whole page is fitted in the control (Zoom follows the control's size).
     ''' </summary>
     Public FitPage As Boolean = True
+    ''' <summary>
+    ''' The settings applied to the user and the shown worksheet, which the drawing follows (the
+    ''' editor's view reads them as they change).
+    ''' </summary>
+    Friend Settings As New AppliedConfig
 
     Public Sub New()
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw Or ControlStyles.Selectable, True)

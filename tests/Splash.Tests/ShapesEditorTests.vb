@@ -575,4 +575,24 @@ Public Class ShapesEditorTests
         Assert.True(Geometry.ApproxEqual(New PointF(100, 0), ptSnapped))
     End Sub
 
+    ''' <summary>
+    ''' With Angle_45, a line's end dragged with angle snapping turns in 45 degree steps.
+    ''' </summary>
+    <Fact>
+    Public Sub Angle45_SnapsAngleIn45DegreeSteps()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
+            Config.User(0).Write(Config.Angle_45, True)
+            Engine.OnSettingsChanged()
+            objView.SnapMode = Shape.SnapModes.Angle
+            frm.PerformAction(New Config.Action(Shape.Shapes.Selector))
+            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(90, -70), EditableView.ClickPosition.Sources.Pointer)
+            objView.ConcludeOngoing(True)
+            ' 63 degrees from straight up goes to 45 (to 60 in 15 degree steps), its length along it.
+            AssertPoints({New PointF(50, -50), New PointF(80, -80)}, objView.CurrentPage.Shapes.Single.Vertices)
+        End Using
+    End Sub
+
 End Class
