@@ -616,6 +616,11 @@ Public Class EditableView
                 Next
             End Using
         Next
+        If objPage.SelectedCount > 0 AndAlso Settings.ReadBoolean(Config.Selection_Bounds) Then
+            Using objStroke As Stroke = gr.CreateStroke(Shape.HIGHLIGHTCOLOUR, 2 / Zoom)
+                gr.Rectangle(Geometry.UnionRectangles(objPage.SelectedShapes.Select(Function(X) X.Bounds)), objStroke)
+            End Using
+        End If
         If m_shpCurrent IsNot Nothing AndAlso Not objPage.Shapes.Contains(m_shpCurrent) Then m_shpCurrent.Draw(gr, Zoom, gr.DpiX / 25.4!, Me, InvalidationBuffer.Current)
     End Sub
 #End Region

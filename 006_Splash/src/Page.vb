@@ -385,10 +385,10 @@ Public Class Page
 #Region " Drawing "
     ''' <summary>
     ''' Draws the white page, its background image, paper and (bolPixels) the pixel layer.
-    ''' bolPaper: draw the paper's grid.
+    ''' bolPaper: draw the paper's grid; objPaper, if given, is drawn in place of the white.
     ''' </summary>
-    Public Sub DrawBackground(ByVal gr As Canvas, ByVal sngZoom As Single, ByVal bolPixels As Boolean, ByVal bolPaper As Boolean)
-        gr.Rectangle(Bounds, Nothing, gr.WhiteBrush)
+    Public Sub DrawBackground(ByVal gr As Canvas, ByVal sngZoom As Single, ByVal bolPixels As Boolean, ByVal bolPaper As Boolean, Optional ByVal objPaper As Fill = Nothing)
+        gr.Rectangle(Bounds, Nothing, If(objPaper, gr.WhiteBrush))
         If BackgroundImage IsNot Nothing Then
             Dim szImage As SizeF = BackgroundImage.Size
             Dim rct As RectangleF = Bounds

@@ -134,8 +134,9 @@ Public Class StaticView
         Dim objState As Drawing2D.GraphicsState = gr.Save
         gr.ScaleTransform(m_sngZoom, m_sngZoom)
         gr.TranslateTransform(-m_ptOrigin.X, -m_ptOrigin.Y)
-        Using objCanvas As New NetCanvas(gr, False)
-            m_objPage.DrawBackground(objCanvas, m_sngZoom, True, True)
+        ' With VI_ReplaceBackground the page's white is drawn in the VI_Background colour.
+        Using objCanvas As New NetCanvas(gr, False), objPaper As Fill = If(Settings.ReadBoolean(Config.VI_ReplaceBackground), objCanvas.CreateFill(Color.FromArgb(Settings.ReadInteger(Config.VI_Background, Config.VI_Background_Default))), Nothing)
+            m_objPage.DrawBackground(objCanvas, m_sngZoom, True, True, objPaper)
             m_objPage.DrawShapes(objCanvas, gr.DpiX / 25.4!, m_sngZoom, Me)
             DrawOverlay(objCanvas)
         End Using

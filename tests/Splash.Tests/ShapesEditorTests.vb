@@ -595,4 +595,26 @@ Public Class ShapesEditorTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' With Selection_Bounds, the view draws a rectangle round the selected shapes' bounds.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectionBounds_DrawnRoundTheSelection()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            objView.SnapMode = Shape.SnapModes.Off
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -150), New PointF(90, -190))
+            Config.User(0).Write(Config.Selection_Bounds, True)
+            Engine.OnSettingsChanged()
+            ' The middle of the bounds' lower edge, away from the line.
+            Dim pt As Point = Point.Round(objView.DataToClient(New PointF(70, objView.CurrentPage.Shapes.Single.Bounds.Bottom)))
+            Using bmp As New Bitmap(objView.Width, objView.Height)
+                Using gr As Graphics = Graphics.FromImage(bmp)
+                    GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {New PaintEventArgs(gr, objView.ClientRectangle)})
+                End Using
+                Assert.True(CountPixels(bmp, New Rectangle(pt.X - 3, pt.Y - 3, 7, 7), Function(X) X.R > 200 AndAlso X.B < 128) > 0)
+            End Using
+        End Using
+    End Sub
+
 End Class
