@@ -353,6 +353,15 @@ Imports FreeShape = Splash.Shape
         Return Me.Centre + Geometry.ScalarToVector(Me.Radius, sngAngle)
     End Function
 
+    ''' <summary>
+    ''' Draws as a lined shape does, with the circle's centre marked (with the centre pen, if
+    ''' prepared).
+    ''' </summary>
+    Protected Overrides Sub InternalDraw(ByVal gr As Canvas, ByVal objResources As DrawResources)
+        MyBase.InternalDraw(gr, objResources)
+        DrawCentre(gr, objResources, Centre)
+    End Sub
+
 #End Region
 
 #Region "MustOverride Methods"

@@ -127,11 +127,12 @@ Public MustInherit Class Lined
     End Sub
 
     ''' <summary>
-    ''' Marks the centre of the shape (with the centre pen, if prepared).
+    ''' Marks the centre of the shape, ptCentre if given, else Middle (with the centre pen, if
+    ''' prepared).
     ''' </summary>
-    Protected Sub DrawCentre(ByVal gr As Canvas, ByVal objResources As DrawResources)
+    Protected Sub DrawCentre(ByVal gr As Canvas, ByVal objResources As DrawResources, Optional ByVal ptCentre As PointF? = Nothing)
         If objResources.CentrePen Is Nothing Then Return
-        Dim pt As PointF = Middle()
+        Dim pt As PointF = If(ptCentre, Middle())
         gr.DrawLine(pt.X - 1, pt.Y, pt.X + 1, pt.Y, objResources.CentrePen)
         gr.DrawLine(pt.X, pt.Y - 1, pt.X, pt.Y + 1, objResources.CentrePen)
     End Sub

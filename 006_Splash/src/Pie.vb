@@ -70,6 +70,7 @@ Public Class Pie
 
   Protected Overrides Sub InternalDraw(ByVal gr As Canvas, ByVal objResources As Shape.DrawResources)
     InternalDrawFromPath(gr, objResources)
+    DrawCentre(gr, objResources, Centre)
   End Sub
 
 

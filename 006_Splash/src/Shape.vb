@@ -674,6 +674,8 @@ Public MustInherit Class Shape
             objResources.ViewIsFocal = pnlView IsNot Nothing AndAlso pnlView.IsFocal
             gr.StartGroup()
             PrepareDraw(objResources)
+            ' With Display_Centres a shape which marks its centre (DrawCentre) does so in the view.
+            If objResources.CentrePen Is Nothing AndAlso pnlView IsNot Nothing AndAlso pnlView.Settings.ReadBoolean(Config.Display_Centres) Then objResources.CentrePen = gr.CreateStroke(Color.FromArgb(intEdgeAlpha, Color.Black), 1 / sngScale)
             Try
                 InternalDraw(gr, objResources)
                 DrawLabel(gr, objResources)
