@@ -333,7 +333,7 @@ Public Class EditableView
                 End If
                 objTransaction.Cancel()
             End If
-            Dim objShape As Shape = Shape.CreateShape(Tool)
+            Dim objShape As Shape = Shape.CreateShape(Tool, If(Settings.ReadBoolean(Config.Transform_Copy), Transformation.Modes.Copy, Transformation.Modes.Move))
             If objShape IsNot Nothing Then
                 objShape.DefaultStylesApplied()
                 objShape.Parent = CurrentPage

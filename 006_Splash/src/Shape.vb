@@ -228,9 +228,10 @@ Public MustInherit Class Shape
 
     ''' <summary>
     ''' An empty shape of the kind, for loading or for a tool; Nothing for a kind which has no
-    ''' class of its own (or needs arguments, as the transient tools do).
+    ''' class of its own (or needs arguments, as the transient tools do). The transform tools start
+    ''' in eTransformMode (Copy with the Transform_Copy setting).
     ''' </summary>
-    Public Shared Function CreateShape(ByVal eShape As Shapes) As Shape
+    Public Shared Function CreateShape(ByVal eShape As Shapes, Optional ByVal eTransformMode As Transformation.Modes = Transformation.Modes.Move) As Shape
         Select Case eShape
             Case Shapes.Line : Return New Line
             Case Shapes.Arrow : Return New Arrow
@@ -249,12 +250,12 @@ Public MustInherit Class Shape
             Case Shapes.Stamp : Return New Stamp
             Case Shapes.JigsawPiece : Return New Jigsaw.Piece
             Case Shapes.Crayon, Shapes.Acrylic, Shapes.Chalk : Return New Crayon(eShape)
-            Case Shapes.TransformRotate : Return New TransformRotate(Transformation.Modes.Move)
-            Case Shapes.TransformScale : Return New TransformScale(Transformation.Modes.Move)
-            Case Shapes.TransformLinearScale : Return New TransformLinearScale(Transformation.Modes.Move)
-            Case Shapes.TransformMove : Return New TransformMove(Transformation.Modes.Move)
+            Case Shapes.TransformRotate : Return New TransformRotate(eTransformMode)
+            Case Shapes.TransformScale : Return New TransformScale(eTransformMode)
+            Case Shapes.TransformLinearScale : Return New TransformLinearScale(eTransformMode)
+            Case Shapes.TransformMove : Return New TransformMove(eTransformMode)
             Case Shapes.TransformCopy : Return New TransformMove(Transformation.Modes.Copy)
-            Case Shapes.TransformMoveVH : Return New TransformMoveVH(Transformation.Modes.Move)
+            Case Shapes.TransformMoveVH : Return New TransformMoveVH(eTransformMode)
         End Select
         Return Nothing
     End Function

@@ -617,4 +617,23 @@ Public Class ShapesEditorTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' With Transform_Copy, the move tool starts as a copy: the selected line stays, a copy moves.
+    ''' </summary>
+    <Fact>
+    Public Sub TransformCopy_MoveToolStartsAsCopy()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
+            Dim objLine As Shape = objPage.Shapes.Single
+            Config.User(0).Write(Config.Transform_Copy, True)
+            Engine.OnSettingsChanged()
+            UseTool(frm, objView, Shape.Shapes.TransformMove, New PointF(60, -50), New PointF(60, -100))
+            Assert.Equal(2, objPage.Count)
+            AssertPoints({New PointF(50, -50), New PointF(90, -50)}, objLine.Vertices)
+        End Using
+    End Sub
+
 End Class
