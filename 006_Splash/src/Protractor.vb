@@ -351,6 +351,7 @@ Imports Splash.EditableView
   Protected Overrides Sub PrepareDraw(objResources As DrawResources)
     MyBase.PrepareDraw(objResources)
     objResources.CentrePen = objResources.Graphics.CreateStroke(Color.FromArgb(objResources.FillAlpha, Color.Black), 11 / 25)
+    objResources.CustomPen = objResources.Graphics.CreateStroke(Color.FromArgb(objResources.FillAlpha, Color.FromArgb(AM.CurrentConfig.ReadInteger(Config.Measure_Indicator_Colour, Config.Measure_Indicator_Default))), 11 / 25)
   End Sub
 
   Protected Overrides Sub PrepareHighlight(objResources As DrawResources)

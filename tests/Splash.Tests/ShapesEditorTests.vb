@@ -636,4 +636,24 @@ Public Class ShapesEditorTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The protractor's measuring line is drawn in the Measure_Indicator_Colour.
+    ''' </summary>
+    <Fact>
+    Public Sub Protractor_MeasuringLineInTheIndicatorColour()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            objView.SnapMode = Shape.SnapModes.Off
+            Config.User(0).Write(Config.Measure_Indicator_Colour, Color.Lime.ToArgb)
+            UseTool(frm, objView, Shape.Shapes.Protractor, New PointF(100, -100), New PointF(160, -100), New PointF(142.4F, -142.4F))
+            Dim objPage As Page = objView.CurrentPage
+            ' Halfway out along the 45 degrees measured; the thumbnail's pixel of a page point is (X, Y + page height) × scale
+            Dim sngScale As Single = 800 / Math.Max(objPage.Size.Width, objPage.Size.Height)
+            Dim pt As Point = Point.Round(New PointF(121.2F * sngScale, (-121.2F + objPage.Size.Height) * sngScale))
+            Using bmp As Bitmap = objPage.GenerateThumbnail(800, 96)
+                Assert.True(CountPixels(bmp, New Rectangle(pt.X - 3, pt.Y - 3, 7, 7), Function(X) X.G > 200 AndAlso X.R < 100 AndAlso X.B < 100) > 0)
+            End Using
+        End Using
+    End Sub
+
 End Class
