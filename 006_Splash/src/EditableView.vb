@@ -104,6 +104,10 @@ Public Class EditableView
     Private m_ptMoveStart As PointF
     Private m_ptMoveLast As PointF
     Private m_bolMoved As Boolean
+    ''' <summary>
+    ''' Where the left button went down (until it comes up), for placing a point by dragging.
+    ''' </summary>
+    Private m_ptPressed As PointF?
 
     ''' <summary>
     ''' A change is finished: its transaction is ready to store for undo.
@@ -301,6 +305,7 @@ Public Class EditableView
             Return
         End If
         If e.Button <> MouseButtons.Left Then Return
+        m_ptPressed = pt
         ClickAt(pt, ClickPosition.Sources.Pointer, (ModifierKeys And Keys.Shift) <> 0, e.Clicks > 1)
     End Sub
 
@@ -443,6 +448,11 @@ Public Class EditableView
         MyBase.OnMouseUp(e)
         If m_objGrab IsNot Nothing Then EndGrab()
         If m_colMoving IsNot Nothing Then EndMove()
+        ' With Allow_Drag_Placement, a press dragged away places the next point where it is
+        ' released, as a second click would (a press released where it was is one click).
+        Dim pt As PointF = MouseToData(e.Location)
+        If e.Button = MouseButtons.Left AndAlso m_shpCurrent IsNot Nothing AndAlso m_ptPressed.HasValue AndAlso Shape.DirtyDistance(pt, m_ptPressed.Value) * Zoom >= 3 AndAlso Settings.ReadBoolean(Config.Allow_Drag_Placement, True) Then ClickAt(pt, ClickPosition.Sources.Pointer, False, False)
+        m_ptPressed = Nothing
     End Sub
 
     Private Sub EndGrab()

@@ -656,4 +656,38 @@ Public Class ShapesEditorTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A press dragged and released places the next point where it is released; a click places
+    ''' one point; with Allow_Drag_Placement off, a drag places none.
+    ''' </summary>
+    <Fact>
+    Public Sub DragPlacement_PressDragAndRelease()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            Dim fnMouse = Sub(strEvent As String, pt As Point) GetType(Control).GetMethod(strEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)})
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            fnMouse("OnMouseDown", New Point(100, 100))
+            fnMouse("OnMouseMove", New Point(200, 100))
+            fnMouse("OnMouseUp", New Point(200, 100))
+            AssertPoints({objView.MouseToData(New Point(100, 100)), objView.MouseToData(New Point(200, 100))}, objPage.Shapes.Single.Vertices)
+            ' A click (the pointer moving a pixel) starts the next line only; a second click ends it.
+            fnMouse("OnMouseDown", New Point(100, 200))
+            fnMouse("OnMouseUp", New Point(101, 200))
+            Assert.Equal(1, objPage.Count)
+            fnMouse("OnMouseMove", New Point(200, 200))
+            fnMouse("OnMouseDown", New Point(200, 200))
+            fnMouse("OnMouseUp", New Point(200, 200))
+            Assert.Equal(2, objPage.Count)
+            Config.User(0).Write(Config.Allow_Drag_Placement, False)
+            Engine.OnSettingsChanged()
+            fnMouse("OnMouseDown", New Point(100, 300))
+            fnMouse("OnMouseMove", New Point(200, 300))
+            fnMouse("OnMouseUp", New Point(200, 300))
+            Assert.Equal(2, objPage.Count)
+            Assert.NotNull(objView.CurrentShape)
+        End Using
+    End Sub
+
 End Class
