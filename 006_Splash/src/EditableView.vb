@@ -104,6 +104,10 @@ Public Class EditableView
     Private m_ptMoveStart As PointF
     Private m_ptMoveLast As PointF
     Private m_bolMoved As Boolean
+    ''' <summary>
+    ''' Where the left button went down (until it comes up), for placing a point by dragging.
+    ''' </summary>
+    Private m_ptPressed As PointF?
 
     ''' <summary>
     ''' A change is finished: its transaction is ready to store for undo.
@@ -120,6 +124,25 @@ Public Class EditableView
     ''' </summary>
     Public Event ShapeIndicated(ByVal objShape As Shape, ByVal strSetting As String)
 #End Region
+
+    Public Sub New()
+        AddHandler Engine.SettingsChanged, AddressOf ReadSettings
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        RemoveHandler Engine.SettingsChanged, AddressOf ReadSettings
+        MyBase.Dispose(disposing)
+    End Sub
+
+    ''' <summary>
+    ''' Takes the settings applied to the user and the shown worksheet from the editor, and the
+    ''' angle snapping step they give.
+    ''' </summary>
+    Private Sub ReadSettings()
+        Settings = DirectCast(FindForm(), frmMain).AppliedSettings()
+        Geometry.AngleStep = If(Settings.ReadBoolean(Config.Angle_45), Geometry.PI / 4, Geometry.SNAPANGLE)
+        Invalidate()
+    End Sub
 
 #Region " Properties "
     ''' <summary>
@@ -289,6 +312,7 @@ Public Class EditableView
             Return
         End If
         If e.Button <> MouseButtons.Left Then Return
+        m_ptPressed = pt
         ClickAt(pt, ClickPosition.Sources.Pointer, (ModifierKeys And Keys.Shift) <> 0, e.Clicks > 1)
     End Sub
 
@@ -321,7 +345,7 @@ Public Class EditableView
                 End If
                 objTransaction.Cancel()
             End If
-            Dim objShape As Shape = Shape.CreateShape(Tool)
+            Dim objShape As Shape = Shape.CreateShape(Tool, If(Settings.ReadBoolean(Config.Transform_Copy), Transformation.Modes.Copy, Transformation.Modes.Move))
             If objShape IsNot Nothing Then
                 objShape.DefaultStylesApplied()
                 objShape.Parent = CurrentPage
@@ -433,6 +457,11 @@ Public Class EditableView
         MyBase.OnMouseUp(e)
         If m_objGrab IsNot Nothing Then EndGrab()
         If m_colMoving IsNot Nothing Then EndMove()
+        ' With Allow_Drag_Placement, a press dragged away places the next point where it is
+        ' released, as a second click would (a press released where it was is one click).
+        Dim pt As PointF = MouseToData(e.Location)
+        If e.Button = MouseButtons.Left AndAlso m_shpCurrent IsNot Nothing AndAlso m_ptPressed.HasValue AndAlso Shape.DirtyDistance(pt, m_ptPressed.Value) * Zoom >= 3 AndAlso Settings.ReadBoolean(Config.Allow_Drag_Placement, True) Then ClickAt(pt, ClickPosition.Sources.Pointer, False, False)
+        m_ptPressed = Nothing
     End Sub
 
     Private Sub EndGrab()
@@ -606,6 +635,11 @@ Public Class EditableView
                 Next
             End Using
         Next
+        If objPage.SelectedCount > 0 AndAlso Settings.ReadBoolean(Config.Selection_Bounds) Then
+            Using objStroke As Stroke = gr.CreateStroke(Shape.HIGHLIGHTCOLOUR, 2 / Zoom)
+                gr.Rectangle(Geometry.UnionRectangles(objPage.SelectedShapes.Select(Function(X) X.Bounds)), objStroke)
+            End Using
+        End If
         If m_shpCurrent IsNot Nothing AndAlso Not objPage.Shapes.Contains(m_shpCurrent) Then m_shpCurrent.Draw(gr, Zoom, gr.DpiX / 25.4!, Me, InvalidationBuffer.Current)
     End Sub
 #End Region

@@ -28,6 +28,11 @@ Public Class StaticView
     ''' Whether the whole page is fitted in the control (Zoom follows the control's size).
     ''' </summary>
     Public FitPage As Boolean = True
+    ''' <summary>
+    ''' The settings applied to the user and the shown worksheet, which the drawing follows (the
+    ''' editor's view reads them as they change).
+    ''' </summary>
+    Friend Settings As New AppliedConfig
 
     Public Sub New()
         SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw Or ControlStyles.Selectable, True)
@@ -129,8 +134,9 @@ Public Class StaticView
         Dim objState As Drawing2D.GraphicsState = gr.Save
         gr.ScaleTransform(m_sngZoom, m_sngZoom)
         gr.TranslateTransform(-m_ptOrigin.X, -m_ptOrigin.Y)
-        Using objCanvas As New NetCanvas(gr, False)
-            m_objPage.DrawBackground(objCanvas, m_sngZoom, True, True)
+        ' With VI_ReplaceBackground the page's white is drawn in the VI_Background colour.
+        Using objCanvas As New NetCanvas(gr, False), objPaper As Fill = If(Settings.ReadBoolean(Config.VI_ReplaceBackground), objCanvas.CreateFill(Color.FromArgb(Settings.ReadInteger(Config.VI_Background, Config.VI_Background_Default))), Nothing)
+            m_objPage.DrawBackground(objCanvas, m_sngZoom, True, True, objPaper)
             m_objPage.DrawShapes(objCanvas, gr.DpiX / 25.4!, m_sngZoom, Me)
             DrawOverlay(objCanvas)
         End Using

@@ -700,4 +700,119 @@ Public Class ShapesEditorTests
         Assert.True(Geometry.ApproxEqual(New PointF(100, 0), ptSnapped))
     End Sub
 
+    ''' <summary>
+    ''' With Angle_45, a line's end dragged with angle snapping turns in 45 degree steps.
+    ''' </summary>
+    <Fact>
+    Public Sub Angle45_SnapsAngleIn45DegreeSteps()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
+            Config.User(0).Write(Config.Angle_45, True)
+            Engine.OnSettingsChanged()
+            objView.SnapMode = Shape.SnapModes.Angle
+            frm.PerformAction(New Config.Action(Shape.Shapes.Selector))
+            objView.ClickAt(New PointF(90, -50), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.FloatAt(New PointF(90, -70), EditableView.ClickPosition.Sources.Pointer)
+            objView.ConcludeOngoing(True)
+            ' 63 degrees from straight up goes to 45 (to 60 in 15 degree steps), its length along it.
+            AssertPoints({New PointF(50, -50), New PointF(80, -80)}, objView.CurrentPage.Shapes.Single.Vertices)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' With Selection_Bounds, the view draws a rectangle round the selected shapes' bounds.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectionBounds_DrawnRoundTheSelection()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            objView.SnapMode = Shape.SnapModes.Off
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -150), New PointF(90, -190))
+            Config.User(0).Write(Config.Selection_Bounds, True)
+            Engine.OnSettingsChanged()
+            ' The middle of the bounds' lower edge, away from the line.
+            Dim pt As Point = Point.Round(objView.DataToClient(New PointF(70, objView.CurrentPage.Shapes.Single.Bounds.Bottom)))
+            Using bmp As New Bitmap(objView.Width, objView.Height)
+                Using gr As Graphics = Graphics.FromImage(bmp)
+                    GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {New PaintEventArgs(gr, objView.ClientRectangle)})
+                End Using
+                Assert.True(CountPixels(bmp, New Rectangle(pt.X - 3, pt.Y - 3, 7, 7), Function(X) X.R > 200 AndAlso X.B < 128) > 0)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' With Transform_Copy, the move tool starts as a copy: the selected line stays, a copy moves.
+    ''' </summary>
+    <Fact>
+    Public Sub TransformCopy_MoveToolStartsAsCopy()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
+            Dim objLine As Shape = objPage.Shapes.Single
+            Config.User(0).Write(Config.Transform_Copy, True)
+            Engine.OnSettingsChanged()
+            UseTool(frm, objView, Shape.Shapes.TransformMove, New PointF(60, -50), New PointF(60, -100))
+            Assert.Equal(2, objPage.Count)
+            AssertPoints({New PointF(50, -50), New PointF(90, -50)}, objLine.Vertices)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The protractor's measuring line is drawn in the Measure_Indicator_Colour.
+    ''' </summary>
+    <Fact>
+    Public Sub Protractor_MeasuringLineInTheIndicatorColour()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            objView.SnapMode = Shape.SnapModes.Off
+            Config.User(0).Write(Config.Measure_Indicator_Colour, Color.Lime.ToArgb)
+            UseTool(frm, objView, Shape.Shapes.Protractor, New PointF(100, -100), New PointF(160, -100), New PointF(142.4F, -142.4F))
+            Dim objPage As Page = objView.CurrentPage
+            ' Halfway out along the 45 degrees measured; the thumbnail's pixel of a page point is (X, Y + page height) × scale
+            Dim sngScale As Single = 800 / Math.Max(objPage.Size.Width, objPage.Size.Height)
+            Dim pt As Point = Point.Round(New PointF(121.2F * sngScale, (-121.2F + objPage.Size.Height) * sngScale))
+            Using bmp As Bitmap = objPage.GenerateThumbnail(800, 96)
+                Assert.True(CountPixels(bmp, New Rectangle(pt.X - 3, pt.Y - 3, 7, 7), Function(X) X.G > 200 AndAlso X.R < 100 AndAlso X.B < 100) > 0)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A press dragged and released places the next point where it is released; a click places
+    ''' one point; with Allow_Drag_Placement off, a drag places none.
+    ''' </summary>
+    <Fact>
+    Public Sub DragPlacement_PressDragAndRelease()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            objView.SnapMode = Shape.SnapModes.Off
+            Dim fnMouse = Sub(strEvent As String, pt As Point) GetType(Control).GetMethod(strEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(objView, {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)})
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            fnMouse("OnMouseDown", New Point(100, 100))
+            fnMouse("OnMouseMove", New Point(200, 100))
+            fnMouse("OnMouseUp", New Point(200, 100))
+            AssertPoints({objView.MouseToData(New Point(100, 100)), objView.MouseToData(New Point(200, 100))}, objPage.Shapes.Single.Vertices)
+            ' A click (the pointer moving a pixel) starts the next line only; a second click ends it.
+            fnMouse("OnMouseDown", New Point(100, 200))
+            fnMouse("OnMouseUp", New Point(101, 200))
+            Assert.Equal(1, objPage.Count)
+            fnMouse("OnMouseMove", New Point(200, 200))
+            fnMouse("OnMouseDown", New Point(200, 200))
+            fnMouse("OnMouseUp", New Point(200, 200))
+            Assert.Equal(2, objPage.Count)
+            Config.User(0).Write(Config.Allow_Drag_Placement, False)
+            Engine.OnSettingsChanged()
+            fnMouse("OnMouseDown", New Point(100, 300))
+            fnMouse("OnMouseMove", New Point(200, 300))
+            fnMouse("OnMouseUp", New Point(200, 300))
+            Assert.Equal(2, objPage.Count)
+            Assert.NotNull(objView.CurrentShape)
+        End Using
+    End Sub
+
 End Class
