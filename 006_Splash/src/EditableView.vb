@@ -316,6 +316,7 @@ Public Class EditableView
             End If
             Dim objShape As Shape = Shape.CreateShape(Tool)
             If objShape IsNot Nothing Then
+                Engine.ApplyChosenValues(objShape)
                 objShape.DefaultStylesApplied()
                 objShape.Parent = CurrentPage
                 m_shpCurrent = objShape

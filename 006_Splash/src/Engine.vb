@@ -52,10 +52,15 @@ Public Module Engine
 #Region " Style parameters "
     Private ReadOnly g_colParameters As New Dictionary(Of Parameters, Integer) From {
         {Parameters.FillColour, Color.Transparent.ToArgb}, {Parameters.LineColour, Color.Black.ToArgb},
-        {Parameters.TextColour, Color.Black.ToArgb}, {Parameters.LineWidth, 200}, {Parameters.FontSize, 12}}
+        {Parameters.TextColour, Color.Black.ToArgb}, {Parameters.LineWidth, 200}, {Parameters.FontSize, CInt(TextStyleC.DEFAULTSIZE * 100)},
+        {Parameters.MarkerSize, 3}}
+    ''' <summary>
+    ''' The parameters whose value the user has chosen: shapes started afterwards take these.
+    ''' </summary>
+    Private ReadOnly g_colChosen As New HashSet(Of Parameters)
 
     ''' <summary>
-    ''' The current value of a style parameter, which new shapes take; 0 when never set.
+    ''' The current value of a style parameter (shown selected in its palette); 0 when it has none.
     ''' </summary>
     Public Function ParameterValue(ByVal eParameter As Parameters) As Integer
         Dim intValue As Integer
@@ -64,9 +69,21 @@ Public Module Engine
     End Function
 
     Public Sub SetParameterValue(ByVal eParameter As Parameters, ByVal intValue As Integer)
+        g_colChosen.Add(eParameter)
         If g_colParameters.ContainsKey(eParameter) AndAlso g_colParameters(eParameter) = intValue Then Return
         g_colParameters(eParameter) = intValue
         RaiseEvent ParameterChanged(eParameter)
+    End Sub
+
+    ''' <summary>
+    ''' Gives a shape being started the values the user has chosen, before its kind's own defaults
+    ''' (DefaultStylesApplied); a shape refuses them by having no style for applying defaults.
+    ''' </summary>
+    Public Sub ApplyChosenValues(ByVal objShape As Shape)
+        For Each eParameter As Parameters In g_colChosen
+            Dim objStyle As StyleBase = objShape.StyleObjectForParameter(eParameter, True)
+            If objStyle IsNot Nothing Then objStyle.SetParameterValue(g_colParameters(eParameter), eParameter, StyleBase.Reason.Defaults)
+        Next
     End Sub
 #End Region
 

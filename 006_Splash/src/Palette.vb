@@ -90,7 +90,8 @@ Public Class Palette
         End Property
 
         ''' <summary>
-        ''' Every purpose a palette can have.
+        ''' Every purpose a palette can have: those Config.PaletteKeyFragment knows (line widths are
+        ''' buttons of the line pattern palette).
         ''' </summary>
         Public Shared ReadOnly Property PossiblePurposes As List(Of Purpose)
             Get
@@ -98,7 +99,7 @@ Public Class Palette
                 For Each eSpecial As Specials In {Specials.Tools, Specials.Verbs, Specials.NumberPad, Specials.Keyboard}
                     col.Add(New Purpose(eSpecial))
                 Next
-                For Each eParameter As Parameters In {Parameters.FillColour, Parameters.LineColour, Parameters.LinePattern, Parameters.LineWidth, Parameters.FillPattern, Parameters.MarkerType, Parameters.FontSize, Parameters.ArrowheadEndType}
+                For Each eParameter As Parameters In {Parameters.FillColour, Parameters.LineColour, Parameters.LinePattern, Parameters.FillPattern, Parameters.MarkerType, Parameters.FontSize, Parameters.ArrowheadEndType}
                     col.Add(New Purpose(eParameter))
                 Next
                 Return col

@@ -47,7 +47,7 @@ Public Module ParameterSupport
         Return Strings.Item("Parameter_" & eParameter.ToString, False)
     End Function
 
-    Private Function IsColour(ByVal eParameter As Parameters) As Boolean
+    Public Function IsColour(ByVal eParameter As Parameters) As Boolean
         Return eParameter = Parameters.FillColour OrElse eParameter = Parameters.LineColour OrElse eParameter = Parameters.TextColour OrElse eParameter = Parameters.TextLineColour
     End Function
 

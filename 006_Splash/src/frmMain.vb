@@ -66,6 +66,15 @@ Public Class frmMain
 
     Friend WithEvents pnlView As EditableView
     Private WithEvents tbTools As ToolStrip
+    ''' <summary>
+    ''' The style palettes beside the drawing; the pads pop up over it (in pnlView).
+    ''' </summary>
+    Private ReadOnly pnlPalettes As New FlowLayoutPanel With {.Dock = DockStyle.Right, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoScroll = True}
+    Private ReadOnly m_colPalettes As New List(Of ButtonPalette)
+    ''' <summary>
+    ''' The palette last switched to (Action_Palette), on which Action_Palette_Button acts.
+    ''' </summary>
+    Private m_palCurrent As ButtonPalette
     Private m_objDocument As Document
     Private ReadOnly m_colUndo As New Dictionary(Of Document, Stack(Of Transaction))
     Private ReadOnly m_colRedo As New Dictionary(Of Document, Stack(Of Transaction))
@@ -98,8 +107,17 @@ Public Class frmMain
             AddHandler btn.Click, AddressOf VerbButton_Click
             tbTools.Items.Add(btn)
         Next
+        ' A palette for each purpose; the Tools and Verbs palettes are the toolbar's two groups.
+        For Each objPurpose As Palette.Purpose In Palette.Purpose.PossiblePurposes
+            Dim objPalette As New Palette(objPurpose.Value.ToString, objPurpose)
+            If Not objPurpose.IsParameter AndAlso Not objPurpose.IsPopupPad Then Continue For
+            Dim pal As New ButtonPalette(objPalette, Me)
+            m_colPalettes.Add(pal)
+            If objPurpose.IsPopupPad Then pal.Dock = DockStyle.Bottom : pnlView.Controls.Add(pal) Else pnlPalettes.Controls.Add(pal)
+        Next
         Controls.Add(pnlView)
         Controls.Add(tbTools)
+        Controls.Add(pnlPalettes)
         AddHandler Engine.SettingsChanged, AddressOf ShowEnabledTools
     End Sub
 
@@ -109,13 +127,21 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Offers the tools which the settings applied to the user and the shown worksheet switch on.
+    ''' Offers the tools which the settings applied to the user and the shown worksheet switch on,
+    ''' and shows the palettes switched on.
     ''' </summary>
     Private Sub ShowEnabledTools()
         Dim objApplied As AppliedConfig = AppliedSettings()
+        Dim intSize As Integer = Config.Toolbar_ButtonSize_Default
         For Each btn As ToolStripItem In tbTools.Items
             If TypeOf btn.Tag Is Shape.Shapes Then btn.Available = objApplied.ShapeEnabled(CType(btn.Tag, Shape.Shapes))
         Next
+        For Each pal As ButtonPalette In m_colPalettes
+            pal.Visible = objApplied.ShowPalette(pal.Palette)
+            ' Three buttons across beside the drawing; the pads one row high
+            pal.Size = New Size(3 * intSize, If(pal.Palette.PalettePurpose.IsPopupPad, 1, (pal.Controls.Count + 2) \ 3) * intSize)
+        Next
+        pnlPalettes.Width = If(m_colPalettes.Any(Function(X) X.Parent Is pnlPalettes AndAlso objApplied.ShowPalette(X.Palette)), 3 * intSize + SystemInformation.VerticalScrollBarWidth, 0)
     End Sub
 
     ''' <summary>
@@ -289,7 +315,14 @@ Public Class frmMain
                 pnlView.KeyPressed(CType(CInt(Val(objAction.TextValue)), Keys), ChrW(0), True)
             Case Parameters.Action_Snap
                 pnlView.SnapMode = CType(CInt(Val(objAction.TextValue)), Shape.SnapModes)
+            Case Parameters.Action_Palette
+                m_palCurrent = m_colPalettes.FirstOrDefault(Function(X) X.Palette.ID = objAction.TextValue)
+                If m_palCurrent IsNot Nothing Then m_palCurrent.Select()
+            Case Parameters.Action_Palette_Button
+                If m_palCurrent IsNot Nothing Then m_palCurrent.PerformButton(objAction)
             Case Parameters.FirstStyle To Parameters.LastStyle
+                ' Also the value which shapes started afterwards take
+                Engine.SetParameterValue(objAction.Change, CInt(Val(objAction.TextValue)))
                 SetStyle(objAction.Change, CInt(Val(objAction.TextValue)))
         End Select
     End Sub

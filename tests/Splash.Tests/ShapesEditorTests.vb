@@ -475,6 +475,8 @@ Public Class ShapesEditorTests
             Assert.Equal(Color.Red.ToArgb, objLine.LineStyle.Colour.ToArgb)
             frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
             Assert.Equal(Color.Black.ToArgb, objLine.LineStyle.Colour.ToArgb)
+            ' Black again for the lines of the other tests
+            frm.PerformAction(New Config.Action(Parameters.LineColour, Color.Black.ToArgb))
         End Using
     End Sub
 
@@ -496,6 +498,42 @@ Public Class ShapesEditorTests
             Config.User(0).Write(Config.ShapeEnableKey(Shape.Shapes.Line), False)
             Engine.OnSettingsChanged()
             Assert.False(fnOffered(Shape.Shapes.Line))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A colour button of the fill colour palette colours the selected shape, as one undoable
+    ''' change, and the next shape started takes the colour.
+    ''' </summary>
+    <Fact>
+    Public Sub FillColourPalette_ColoursTheSelection_AndNewShapes()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            UseTool(frm, objView, Shape.Shapes.Pie, New PointF(50, -50), New PointF(80, -50), New PointF(50, -80))
+            Dim objPie As Shape = objView.CurrentPage.Shapes.Single
+            Dim objPalette As ButtonPalette = FormsDriver.Find(Of ButtonPalette)(frm, Function(X) X.Palette.PalettePurpose.Parameter = Parameters.FillColour)
+            Dim fnButton = Function(col As Color) FormsDriver.Find(Of RoundButton)(objPalette, Function(X) New Config.Action(Parameters.FillColour, col.ToArgb).Equals(X.Tag))
+            FormsDriver.Click(fnButton(Color.Red))
+            Assert.Equal(Color.Red.ToArgb, objPie.FillStyle.Colour.ToArgb)
+            frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton)
+            Assert.NotEqual(Color.Red.ToArgb, objPie.FillStyle.Colour.ToArgb)
+            UseTool(frm, objView, Shape.Shapes.Pie, New PointF(150, -50), New PointF(180, -50), New PointF(150, -80))
+            Assert.Equal(Color.Red.ToArgb, objView.CurrentPage.Shapes.Last.FillStyle.Colour.ToArgb)
+            ' No fill again for the shapes of the other tests
+            FormsDriver.Click(fnButton(Color.Transparent))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Palette_SwitchedOff_NotShown()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            frm.Show()
+            Dim objPalette As ButtonPalette = FormsDriver.Find(Of ButtonPalette)(frm, Function(X) X.Palette.PalettePurpose.Parameter = Parameters.LineColour)
+            Assert.True(objPalette.Visible)
+            Config.User(0).Write(Config.ShowPaletteKey(Parameters.LineColour), False)
+            Engine.OnSettingsChanged()
+            Assert.False(objPalette.Visible)
         End Using
     End Sub
 
