@@ -606,7 +606,8 @@ Public Class Config
     Public Sub New()
     End Sub
     ''' <summary>
-    ''' Creates the transformations folder and assigns the five transform tools to it by folder ID.
+    ''' Creates the transformations folder and assigns the five transform tools to it by folder ID,
+    ''' and lists the verbs the toolbar shows.
     ''' </summary>
     Friend Sub InitialiseAsDefaultSystem()
         Dim objFolder As ShapeFolder = New ShapeFolder("[Folder_Transformations]")
@@ -616,6 +617,10 @@ Public Class Config
         Write(Config.ShapeFolderKey(w.Shapes.TransformRotate), objFolder.ID)
         Write(Config.ShapeFolderKey(w.Shapes.TransformScale), objFolder.ID)
         Write(Config.ShapeFolderKey(w.Shapes.TransformMirror), objFolder.ID)
+        For Each eVerb As frmMain.Verbs In {frmMain.Verbs.Undo, frmMain.Verbs.Redo, frmMain.Verbs.Delete, frmMain.Verbs.PagePrevious, frmMain.Verbs.PageNext, frmMain.Verbs.PageInsertAfter,
+            frmMain.Verbs.ZoomIn, frmMain.Verbs.ZoomOut, frmMain.Verbs.ZoomPage, frmMain.Verbs.Open, frmMain.Verbs.Save, frmMain.Verbs.ExportPDF}
+            Write(ToolbarIncludeKey(eVerb), True)
+        Next
     End Sub
 
     Friend Sub EnsureUserResources()

@@ -86,24 +86,23 @@ Public Class frmMain
     ''' <summary>
     ''' The tools on the toolbar: the kinds of shape which have a class.
     ''' </summary>
-    Private Shared ReadOnly g_aTools() As Shape.Shapes = Shape.UserShapes.Where(Function(X) X <> Shape.Shapes.TransformCopy AndAlso X <> Shape.Shapes.TransformMoveVH AndAlso X <> Shape.Shapes.TransformLinearScale AndAlso X <> Shape.Shapes.Acrylic AndAlso X <> Shape.Shapes.Chalk).ToArray
-    Private Shared ReadOnly g_aToolbarVerbs() As Verbs = {Verbs.Undo, Verbs.Redo, Verbs.Delete, Verbs.PagePrevious, Verbs.PageNext, Verbs.PageInsertAfter,
-        Verbs.ZoomIn, Verbs.ZoomOut, Verbs.ZoomPage, Verbs.Open, Verbs.Save, Verbs.ExportPDF}
+    Private Shared ReadOnly g_aTools() As Shape.Shapes = Shape.UserShapes.Where(Function(X) X <> Shape.Shapes.TransformMoveVH AndAlso X <> Shape.Shapes.TransformLinearScale AndAlso X <> Shape.Shapes.Acrylic AndAlso X <> Shape.Shapes.Chalk).ToArray
 
     Public Sub New()
         Text = "Splash"
         KeyPreview = False
         Size = New Size(1000, 750)
         pnlView = New EditableView With {.Dock = DockStyle.Fill}
-        tbTools = New ToolStrip With {.Dock = DockStyle.Top, .ImageScalingSize = New Size(32, 32)}
+        tbTools = New ToolStrip With {.Dock = DockStyle.Top, .ImageScalingSize = New Size(32, 32), .AutoSize = False}
         For Each eTool As Shape.Shapes In g_aTools
-            Dim btn As New ToolStripButton(Strings.Item("Shape_" & eTool.ToString, False)) With {.Tag = eTool, .Image = GUIUtilities.ShapeImage(eTool, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eTool.ToString}
+            Dim btn As New ToolStripButton(Strings.Item("Shape_" & eTool.ToString, False)) With {.Tag = eTool, .Image = GUIUtilities.ShapeImage(eTool, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eTool.ToString, .AutoSize = False}
             AddHandler btn.Click, AddressOf ToolButton_Click
             tbTools.Items.Add(btn)
         Next
         tbTools.Items.Add(New ToolStripSeparator)
-        For Each eVerb As Verbs In g_aToolbarVerbs
-            Dim btn As New ToolStripButton(Strings.Item("Verb_" & eVerb.ToString, False)) With {.Tag = eVerb, .Image = GUIUtilities.VariableSizeImage("Verb", "_" & eVerb.ToString, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eVerb.ToString}
+        ' Any verb may be listed for the toolbar (TBShow_ settings)
+        For Each eVerb As Verbs In [Enum].GetValues(GetType(Verbs))
+            Dim btn As New ToolStripButton(Strings.Item("Verb_" & eVerb.ToString, False)) With {.Tag = eVerb, .Image = GUIUtilities.VariableSizeImage("Verb", "_" & eVerb.ToString, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eVerb.ToString, .AutoSize = False}
             AddHandler btn.Click, AddressOf VerbButton_Click
             tbTools.Items.Add(btn)
         Next
@@ -127,14 +126,33 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Offers the tools which the settings applied to the user and the shown worksheet switch on,
-    ''' and shows the palettes switched on.
+    ''' Follows the settings applied to the user and the shown worksheet: the toolbar offers the
+    ''' tools switched on (while Show_Tools and the Tools palette are on) and the verbs listed for
+    ''' it (while Show_Toolbar and the Verbs palette are on), at the buttons' size; the palettes
+    ''' switched on are shown.
     ''' </summary>
     Private Sub ShowEnabledTools()
         Dim objApplied As AppliedConfig = AppliedSettings()
-        Dim intSize As Integer = Config.Toolbar_ButtonSize_Default
+        Dim intSize As Integer = objApplied.ReadInteger(Config.Toolbar_ButtonSize, Config.Toolbar_ButtonSize_Default)
+        Dim intToolSize As Integer = If(objApplied.ReadBoolean(Config.Smaller_Tools), intSize * 3 \ 4, intSize)
+        Dim bolTools As Boolean = objApplied.ReadBoolean(Config.Show_Tools, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Tools).ToString))
+        Dim bolVerbs As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Verbs).ToString))
+        ' With Toolbar_OnlyExplicit the verbs are those of the document's own list only
+        Dim objOwnList As Config = If(objApplied.ReadBoolean(Config.Toolbar_OnlyExplicit), Misc.AM.CurrentDocument.UserSettings, Nothing)
+        tbTools.Visible = bolTools OrElse bolVerbs
+        ' The toolbar does not size itself to buttons which do not size themselves
+        tbTools.Height = intSize + tbTools.Padding.Vertical + tbTools.Items(0).Margin.Vertical
+        tbTools.ImageScalingSize = New Size(intToolSize * 4 \ 5, intToolSize * 4 \ 5)
         For Each btn As ToolStripItem In tbTools.Items
-            If TypeOf btn.Tag Is Shape.Shapes Then btn.Available = objApplied.ShapeEnabled(CType(btn.Tag, Shape.Shapes))
+            If TypeOf btn.Tag Is Shape.Shapes Then
+                Dim eTool As Shape.Shapes = CType(btn.Tag, Shape.Shapes)
+                btn.Available = bolTools AndAlso objApplied.ShapeEnabled(eTool) AndAlso (eTool <> Shape.Shapes.TransformCopy OrElse objApplied.ReadBoolean(Config.Show_TransformCopy, True))
+                btn.Size = New Size(intToolSize, intToolSize)
+            ElseIf TypeOf btn.Tag Is Verbs Then
+                Dim strKey As String = Config.ToolbarIncludeKey(CType(btn.Tag, Verbs))
+                btn.Available = bolVerbs AndAlso If(objOwnList Is Nothing, objApplied.ReadBoolean(strKey), objOwnList.ReadBooleanEx(strKey))
+                btn.Size = New Size(intSize, intSize)
+            End If
         Next
         For Each pal As ButtonPalette In m_colPalettes
             pal.Visible = objApplied.ShowPalette(pal.Palette)

@@ -538,6 +538,25 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' The toolbar shows the verbs listed for it (the system's defaults here) at the buttons' size.
+    ''' </summary>
+    <Fact>
+    Public Sub Toolbar_FollowsItsVerbsAndButtonSize()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Config.SystemConfig.InitialiseAsDefaultSystem()
+            Engine.OnSettingsChanged()
+            Dim fnButton = Function(eVerb As frmMain.Verbs) FormsDriver.Field(Of ToolStrip)(frm, "tbTools").Items.Cast(Of ToolStripItem).Single(Function(X) Equals(X.Tag, eVerb))
+            Assert.True(fnButton(frmMain.Verbs.Undo).Available)
+            Config.User(0).Write(Config.ToolbarIncludeKey(frmMain.Verbs.Undo), False)
+            Config.User(0).Write(Config.Toolbar_ButtonSize, 60)
+            Engine.OnSettingsChanged()
+            Assert.False(fnButton(frmMain.Verbs.Undo).Available)
+            Assert.Equal(New Size(60, 60), fnButton(frmMain.Verbs.Redo).Size)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
     ''' drawing of a thumbnail, over the top of the page where it fits.
     ''' </summary>
