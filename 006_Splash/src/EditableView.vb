@@ -347,6 +347,7 @@ Public Class EditableView
             End If
             Dim objShape As Shape = Shape.CreateShape(Tool, If(Settings.ReadBoolean(Config.Transform_Copy), Transformation.Modes.Copy, Transformation.Modes.Move))
             If objShape IsNot Nothing Then
+                Engine.ApplyChosenValues(objShape)
                 objShape.DefaultStylesApplied()
                 objShape.Parent = CurrentPage
                 m_shpCurrent = objShape

@@ -66,6 +66,15 @@ Public Class frmMain
 
     Friend WithEvents pnlView As EditableView
     Private WithEvents tbTools As ToolStrip
+    ''' <summary>
+    ''' The style palettes beside the drawing; the pads pop up over it (in pnlView).
+    ''' </summary>
+    Private ReadOnly pnlPalettes As New FlowLayoutPanel With {.Dock = DockStyle.Right, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoScroll = True}
+    Private ReadOnly m_colPalettes As New List(Of ButtonPalette)
+    ''' <summary>
+    ''' The palette last switched to (Action_Palette), on which Action_Palette_Button acts.
+    ''' </summary>
+    Private m_palCurrent As ButtonPalette
     Private m_objDocument As Document
     Private ReadOnly m_colUndo As New Dictionary(Of Document, Stack(Of Transaction))
     Private ReadOnly m_colRedo As New Dictionary(Of Document, Stack(Of Transaction))
@@ -77,30 +86,38 @@ Public Class frmMain
     ''' <summary>
     ''' The tools on the toolbar: the kinds of shape which have a class.
     ''' </summary>
-    Private Shared ReadOnly g_aTools() As Shape.Shapes = Shape.UserShapes.Where(Function(X) X <> Shape.Shapes.TransformCopy AndAlso X <> Shape.Shapes.TransformMoveVH AndAlso X <> Shape.Shapes.TransformLinearScale AndAlso X <> Shape.Shapes.Acrylic AndAlso X <> Shape.Shapes.Chalk).ToArray
-    Private Shared ReadOnly g_aToolbarVerbs() As Verbs = {Verbs.Undo, Verbs.Redo, Verbs.Delete, Verbs.PagePrevious, Verbs.PageNext, Verbs.PageInsertAfter,
-        Verbs.ZoomIn, Verbs.ZoomOut, Verbs.ZoomPage, Verbs.Open, Verbs.Save, Verbs.ExportPDF}
+    Private Shared ReadOnly g_aTools() As Shape.Shapes = Shape.UserShapes.Where(Function(X) X <> Shape.Shapes.TransformMoveVH AndAlso X <> Shape.Shapes.TransformLinearScale AndAlso X <> Shape.Shapes.Acrylic AndAlso X <> Shape.Shapes.Chalk).ToArray
 
     Public Sub New()
         Text = "Splash"
         KeyPreview = False
         Size = New Size(1000, 750)
         pnlView = New EditableView With {.Dock = DockStyle.Fill}
-        tbTools = New ToolStrip With {.Dock = DockStyle.Top, .ImageScalingSize = New Size(32, 32)}
+        tbTools = New ToolStrip With {.Dock = DockStyle.Top, .ImageScalingSize = New Size(32, 32), .AutoSize = False}
         For Each eTool As Shape.Shapes In g_aTools
-            Dim btn As New ToolStripButton(Strings.Item("Shape_" & eTool.ToString, False)) With {.Tag = eTool, .Image = GUIUtilities.ShapeImage(eTool, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eTool.ToString}
+            Dim btn As New ToolStripButton(Strings.Item("Shape_" & eTool.ToString, False)) With {.Tag = eTool, .Image = GUIUtilities.ShapeImage(eTool, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eTool.ToString, .AutoSize = False}
             AddHandler btn.Click, AddressOf ToolButton_Click
             tbTools.Items.Add(btn)
         Next
         tbTools.Items.Add(New ToolStripSeparator)
-        For Each eVerb As Verbs In g_aToolbarVerbs
-            Dim btn As New ToolStripButton(Strings.Item("Verb_" & eVerb.ToString, False)) With {.Tag = eVerb, .Image = GUIUtilities.VariableSizeImage("Verb", "_" & eVerb.ToString, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eVerb.ToString}
+        ' Any verb may be listed for the toolbar (TBShow_ settings)
+        For Each eVerb As Verbs In [Enum].GetValues(GetType(Verbs))
+            Dim btn As New ToolStripButton(Strings.Item("Verb_" & eVerb.ToString, False)) With {.Tag = eVerb, .Image = GUIUtilities.VariableSizeImage("Verb", "_" & eVerb.ToString, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eVerb.ToString, .AutoSize = False}
             AddHandler btn.Click, AddressOf VerbButton_Click
             tbTools.Items.Add(btn)
+        Next
+        ' A palette for each purpose; the Tools and Verbs palettes are the toolbar's two groups.
+        For Each objPurpose As Palette.Purpose In Palette.Purpose.PossiblePurposes
+            Dim objPalette As New Palette(objPurpose.Value.ToString, objPurpose)
+            If Not objPurpose.IsParameter AndAlso Not objPurpose.IsPopupPad Then Continue For
+            Dim pal As New ButtonPalette(objPalette, Me)
+            m_colPalettes.Add(pal)
+            If objPurpose.IsPopupPad Then pal.Dock = DockStyle.Bottom : pnlView.Controls.Add(pal) Else pnlPalettes.Controls.Add(pal)
         Next
         Controls.Add(pnlView)
         Controls.Add(tbTools)
         Controls.Add(ssPrompts)
+        Controls.Add(pnlPalettes)
         AddHandler Engine.SettingsChanged, AddressOf ShowEnabledTools
         AddHandler Engine.SettingsChanged, AddressOf ShowPrompts
         AddHandler Engine.HoverChanged, AddressOf Engine_HoverChanged
@@ -114,13 +131,40 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Offers the tools which the settings applied to the user and the shown worksheet switch on.
+    ''' Follows the settings applied to the user and the shown worksheet: the toolbar offers the
+    ''' tools switched on (while Show_Tools and the Tools palette are on) and the verbs listed for
+    ''' it (while Show_Toolbar and the Verbs palette are on), at the buttons' size; the palettes
+    ''' switched on are shown.
     ''' </summary>
     Private Sub ShowEnabledTools()
         Dim objApplied As AppliedConfig = AppliedSettings()
+        Dim intSize As Integer = objApplied.ReadInteger(Config.Toolbar_ButtonSize, Config.Toolbar_ButtonSize_Default)
+        Dim intToolSize As Integer = If(objApplied.ReadBoolean(Config.Smaller_Tools), intSize * 3 \ 4, intSize)
+        Dim bolTools As Boolean = objApplied.ReadBoolean(Config.Show_Tools, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Tools).ToString))
+        Dim bolVerbs As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Verbs).ToString))
+        ' With Toolbar_OnlyExplicit the verbs are those of the document's own list only
+        Dim objOwnList As Config = If(objApplied.ReadBoolean(Config.Toolbar_OnlyExplicit), Misc.AM.CurrentDocument?.UserSettings, Nothing)
+        tbTools.Visible = bolTools OrElse bolVerbs
+        ' The toolbar does not size itself to buttons which do not size themselves
+        tbTools.Height = intSize + tbTools.Padding.Vertical + tbTools.Items(0).Margin.Vertical
+        tbTools.ImageScalingSize = New Size(intToolSize * 4 \ 5, intToolSize * 4 \ 5)
         For Each btn As ToolStripItem In tbTools.Items
-            If TypeOf btn.Tag Is Shape.Shapes Then btn.Available = objApplied.ShapeEnabled(CType(btn.Tag, Shape.Shapes))
+            If TypeOf btn.Tag Is Shape.Shapes Then
+                Dim eTool As Shape.Shapes = CType(btn.Tag, Shape.Shapes)
+                btn.Available = bolTools AndAlso objApplied.ShapeEnabled(eTool) AndAlso (eTool <> Shape.Shapes.TransformCopy OrElse objApplied.ReadBoolean(Config.Show_TransformCopy, True))
+                btn.Size = New Size(intToolSize, intToolSize)
+            ElseIf TypeOf btn.Tag Is Verbs Then
+                Dim strKey As String = Config.ToolbarIncludeKey(CType(btn.Tag, Verbs))
+                btn.Available = bolVerbs AndAlso If(objOwnList Is Nothing, objApplied.ReadBoolean(strKey), objOwnList.ReadBooleanEx(strKey))
+                btn.Size = New Size(intSize, intSize)
+            End If
         Next
+        For Each pal As ButtonPalette In m_colPalettes
+            pal.Visible = objApplied.ShowPalette(pal.Palette)
+            ' Three buttons across beside the drawing; the pads one row high
+            pal.Size = New Size(3 * intSize, If(pal.Palette.PalettePurpose.IsPopupPad, 1, (pal.Controls.Count + 2) \ 3) * intSize)
+        Next
+        pnlPalettes.Width = If(m_colPalettes.Any(Function(X) X.Parent Is pnlPalettes AndAlso objApplied.ShowPalette(X.Palette)), 3 * intSize + SystemInformation.VerticalScrollBarWidth, 0)
     End Sub
 
     ''' <summary>
@@ -301,7 +345,14 @@ Public Class frmMain
                 pnlView.KeyPressed(CType(CInt(Val(objAction.TextValue)), Keys), ChrW(0), True)
             Case Parameters.Action_Snap
                 pnlView.SnapMode = CType(CInt(Val(objAction.TextValue)), Shape.SnapModes)
+            Case Parameters.Action_Palette
+                m_palCurrent = m_colPalettes.FirstOrDefault(Function(X) X.Palette.ID = objAction.TextValue)
+                If m_palCurrent IsNot Nothing Then m_palCurrent.Select()
+            Case Parameters.Action_Palette_Button
+                If m_palCurrent IsNot Nothing Then m_palCurrent.PerformButton(objAction)
             Case Parameters.FirstStyle To Parameters.LastStyle
+                ' Also the value which shapes started afterwards take
+                Engine.SetParameterValue(objAction.Change, CInt(Val(objAction.TextValue)))
                 SetStyle(objAction.Change, CInt(Val(objAction.TextValue)))
         End Select
     End Sub
