@@ -568,7 +568,7 @@ Public Class frmMain
     ''' made, else of the one selected, in the chosen Units (while Show_InfoMeasurement is on).
     ''' </summary>
     Private Sub ShowPrompts() Handles pnlView.StateChanged
-        Dim objSettings As AppliedConfig = AppliedSettings()
+        Dim objSettings As AppliedConfig = pnlView.Settings
         Dim objPage As Page = pnlView.CurrentPage
         Dim objShape As Shape = pnlView.CurrentShape
         Dim colPrompts As New List(Of Shape.Prompt)
