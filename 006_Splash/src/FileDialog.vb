@@ -36,7 +36,7 @@ Public Class FileDialog
     Public Shared Function ShowSave(ByVal eContext As Context, ByVal strFilter As String, ByVal strDefault As String) As String
         Using dlg As New SaveFileDialog
             dlg.OverwritePrompt = True
-            Return Show(dlg, eContext, strFilter, IO.Path.GetDirectoryName(strDefault), IO.Path.GetFileName(strDefault))
+            Return Show(dlg, eContext, strFilter, If(strDefault = "", "", IO.Path.GetDirectoryName(strDefault)), IO.Path.GetFileName(strDefault))
         End Using
     End Function
 
