@@ -137,7 +137,7 @@ Public Class frmMain
     ''' switched on are shown.
     ''' </summary>
     Private Sub ShowEnabledTools()
-        Dim objApplied As AppliedConfig = AppliedSettings()
+        Dim objApplied As AppliedConfig = pnlView.Settings
         Dim intSize As Integer = objApplied.ReadInteger(Config.Toolbar_ButtonSize, Config.Toolbar_ButtonSize_Default)
         Dim intToolSize As Integer = If(objApplied.ReadBoolean(Config.Smaller_Tools), intSize * 3 \ 4, intSize)
         Dim bolTools As Boolean = objApplied.ReadBoolean(Config.Show_Tools, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Tools).ToString))
@@ -168,7 +168,8 @@ Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' The settings applied to the user and the shown worksheet.
+    ''' The settings applied to the user and the shown worksheet, which the view reads on
+    ''' Engine.SettingsChanged (before the editor's own handlers) and holds for the editor as Settings.
     ''' </summary>
     Friend Function AppliedSettings() As AppliedConfig
         Dim objApplied As AppliedConfig = Misc.AM.GenerateAppliedConfig(Misc.AM.User, Misc.AM.CurrentDocument)
@@ -251,7 +252,7 @@ Public Class frmMain
         pnlView.ConcludeOngoing(True)
         If m_objDocument Is Nothing OrElse Not m_objDocument.Changed OrElse m_objDocument.IsEmpty Then Return True
         If ShadowWorksheetFile() IsNot Nothing Then Return Save(False)
-        Select Case CType(AppliedSettings().ReadInteger(Config.Save_Discard), Config.DiscardOptions)
+        Select Case CType(pnlView.Settings.ReadInteger(Config.Save_Discard), Config.DiscardOptions)
             Case Config.DiscardOptions.Save : Return Save(False)
             Case Config.DiscardOptions.Discard : Return True
         End Select
@@ -490,7 +491,7 @@ Public Class frmMain
     ''' worksheet; Nothing if none is kept or the document has another file of its own.
     ''' </summary>
     Private Function ShadowWorksheetFile() As String
-        If Misc.AM.User <> Users.User OrElse Not AppliedSettings().ReadBoolean(Config.Save_ShadowWorksheet) OrElse Not Misc.AM.CombinedResources.Worksheets.ContainsKey(m_objDocument.ID) Then Return Nothing
+        If Misc.AM.User <> Users.User OrElse Not pnlView.Settings.ReadBoolean(Config.Save_ShadowWorksheet) OrElse Not Misc.AM.CombinedResources.Worksheets.ContainsKey(m_objDocument.ID) Then Return Nothing
         Dim strFile As String = Misc.AM.CurrentUserShadowWorksheetFile(m_objDocument.ID)
         Return If(m_objDocument.Filename = "" OrElse m_objDocument.Filename = strFile, strFile, Nothing)
     End Function
@@ -500,7 +501,7 @@ Public Class frmMain
     ''' folder chosen, or in the folder of the menu page chosen, which then lists it; Nothing to ask.
     ''' </summary>
     Private Function AutoSaveFile() As String
-        Dim objConfig As Config = AppliedSettings().Source(Config.Save_To)
+        Dim objConfig As Config = pnlView.Settings.Source(Config.Save_To)
         If objConfig Is Nothing Then Return Nothing
         Select Case objConfig.SaveOption
             Case Config.SaveOptions.AutoFolder
@@ -528,7 +529,7 @@ Public Class frmMain
 
     Protected Overrides Function ProcessCmdKey(ByRef msg As Message, ByVal keyData As Keys) As Boolean
         ' A key given an action on the Keys page performs it.
-        Dim strAction As String = AppliedSettings().ReadString(Config.KeyKey(keyData))
+        Dim strAction As String = pnlView.Settings.ReadString(Config.KeyKey(keyData))
         If strAction IsNot Nothing Then
             PerformAction(New Config.Action(strAction), EditableView.ClickPosition.Sources.Keyboard)
             Return True
@@ -600,7 +601,7 @@ Public Class frmMain
     ''' (Describe_Right_Click), as strSetting names.
     ''' </summary>
     Private Sub pnlView_ShapeIndicated(ByVal objShape As Shape, ByVal strSetting As String) Handles pnlView.ShapeIndicated
-        Dim objSettings As AppliedConfig = AppliedSettings()
+        Dim objSettings As AppliedConfig = pnlView.Settings
         If objShape Is Nothing OrElse Not objSettings.ReadBoolean(Config.Use_Speech) OrElse Not objSettings.ReadBoolean(strSetting) Then Return
         Misc.AM.Speech?.Speak(Strings.Item(objShape.Name, False) & " " & objShape.Text, objSettings)
     End Sub

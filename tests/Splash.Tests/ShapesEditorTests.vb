@@ -86,6 +86,7 @@ Public Class ShapesEditorTests
         Dim objView As EditableView = Nothing
         Using frm As frmMain = OpenEditor(objView)
             Config.User(0).Write(Config.Save_To, "Folder:" & Misc.AM.SharedFolder)
+            Engine.OnSettingsChanged()
             Dim strFile As String = Path.Combine(Misc.AM.SharedFolder, frm.Document.Name & Document.EXTENSION)
             UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
             WithoutDialog(Sub() Assert.True(frm.PerformVerb(frmMain.Verbs.Save, EditableView.ClickPosition.Sources.VerbButton)))
@@ -103,6 +104,7 @@ Public Class ShapesEditorTests
         Dim objView As EditableView = Nothing
         Using frm As frmMain = OpenEditor(objView), frmStart As frmMenu = TestApplication.CreateMenu()
             Config.User(0).Write(Config.Save_Discard, CInt(Config.DiscardOptions.Discard))
+            Engine.OnSettingsChanged()
             UseTool(frm, objView, Shape.Shapes.Line, New PointF(20, -50), New PointF(80, -50))
             WithoutDialog(Sub() GetType(frmMain).GetMethod("OnFormClosing", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New FormClosingEventArgs(CloseReason.UserClosing, False)}))
             Assert.Null(Misc.AM.CurrentDocument)
@@ -125,6 +127,7 @@ Public Class ShapesEditorTests
             Misc.AM.CombinedResources.Merge(WorksheetList.FromIndexFile(Path.Combine(Misc.AM.SharedFolder, "maths.splix")))
             Dim objItem As New StartResource(Misc.AM.CombinedResources.Worksheets.Values.Single, Nothing)
             Config.User(0).Write(Config.Save_ShadowWorksheet, True)
+            Engine.OnSettingsChanged()
             Dim objDocument As Document = Nothing
             Assert.True(objItem.Start(objDocument, Nothing))
             Misc.AM.CurrentDocument = objDocument
@@ -541,6 +544,7 @@ Public Class ShapesEditorTests
         Dim objView As EditableView = Nothing
         Using frm As frmMain = OpenEditor(objView)
             Config.User(0).Write(Config.KeyKey(Keys.F7), New Config.Action(Shape.Shapes.Protractor).ToString)
+            Engine.OnSettingsChanged()
             GetType(frmMain).GetMethod("ProcessCmdKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New Message, Keys.F7})
             Assert.Equal(Shape.Shapes.Protractor, objView.Tool)
         End Using
