@@ -180,6 +180,7 @@ Public Class EditableView
         If m_shpCurrent IsNot Nothing Then eSnap = m_shpCurrent.SnapNext(SnapMode)
         Dim objPosition As New ClickPosition(pt, CurrentPage, Zoom, SnapMode, eSnap, Me, eSource)
         If eSnap <> Shape.SnapModes.Grid AndAlso m_shpCurrent IsNot Nothing Then objPosition.Snapped = ClickPosition.SnapPoint(pt, CurrentPage, Zoom, eSnap, m_shpCurrent)
+        If eSnap = Shape.SnapModes.Angle AndAlso TypeOf m_shpCurrent Is Transformation Then objPosition.Snapped = DirectCast(m_shpCurrent, Transformation).DoSnapAngle(pt)
         objPosition.Transaction = m_objTransaction
         Return objPosition
     End Function

@@ -51,6 +51,8 @@ Public Class TransformMove
     End Function
 
     Public Overrides Function SnapNext(ByVal eRequested As SnapModes) As SnapModes
+        ' Angles are snapped from the first point, so only once it is set.
+        If eRequested = SnapModes.Angle AndAlso Not m_bolStarted Then Return SnapModes.Off
         Return eRequested
     End Function
 

@@ -782,6 +782,24 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 37: with angle snapping, a rotation turns in steps of 15 degrees.
+    ''' </summary>
+    <Fact>
+    Public Sub Rotate_WithAngleSnapping_TurnsInSteps()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            objView.SnapMode = Shape.SnapModes.Off
+            UseTool(frm, objView, Shape.Shapes.Line, New PointF(50, -50), New PointF(90, -50))
+            Dim objLine As Shape = objView.CurrentPage.Shapes.Single
+            objView.CurrentPage.SelectOnly(objLine)
+            objView.SnapMode = Shape.SnapModes.Angle
+            ' The centre, a start on the line, then 63 degrees swept, which goes to 60.
+            UseTool(frm, objView, Shape.Shapes.TransformRotate, New PointF(50, -50), New PointF(70, -50), New PointF(60, -30))
+            Assert.Equal(150, Geometry.Degrees(Geometry.VectorAngle(objLine.Vertices(0), objLine.Vertices(1))), 2)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' With Selection_Bounds, the view draws a rectangle round the selected shapes' bounds.
     ''' </summary>
     <Fact>
