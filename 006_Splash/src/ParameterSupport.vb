@@ -68,13 +68,17 @@ Public Module ParameterSupport
 
     ''' <summary>
     ''' A square image showing the value: a swatch of a colour, a line of a width, or the character
-    ''' (for the character, symbol and glyph actions, whose value is the character code).
+    ''' (for the character, symbol and glyph actions, whose value is the character code). Line
+    ''' patterns, arrowheads, fill patterns and text sizes are drawn by the shapes' own style objects:
+    ''' a line in the dash style or ending in the arrowhead, a swatch in the pattern (on the default
+    ''' fill colour), a letter at the size (as a page shows it at 100%).
     ''' </summary>
     Public Function CreateParameterSampleImage(ByVal eParameter As Parameters, ByVal intValue As Integer, Optional ByVal intSize As Integer = 32) As Bitmap
         Dim bmp As New Bitmap(intSize, intSize, Imaging.PixelFormat.Format32bppArgb)
         Using gr As Graphics = Graphics.FromImage(bmp)
             gr.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             Dim rct As New Rectangle(2, 2, intSize - 5, intSize - 5)
+            Dim objCanvas As New NetCanvas(gr, False)
             If IsColour(eParameter) Then
                 Using br As New SolidBrush(Color.FromArgb(intValue))
                     gr.FillRectangle(br, rct)
@@ -83,6 +87,31 @@ Public Module ParameterSupport
             ElseIf eParameter = Parameters.LineWidth Then
                 Using objPen As New Pen(Color.Black, Math.Max(1, Math.Min(intSize \ 2, intValue \ 100)))
                     gr.DrawLine(objPen, 2, intSize \ 2, intSize - 3, intSize \ 2)
+                End Using
+            ElseIf eParameter = Parameters.LinePattern OrElse eParameter = Parameters.ArrowheadEndType OrElse eParameter = Parameters.ArrowheadStartType Then
+                Dim objLine As New Shape.LineStyleC With {.Width = intSize / 12.0!}
+                objLine.SetParameterValue(intValue, eParameter, StyleBase.Reason.Defaults)
+                Dim objArrowhead As New ArrowheadC(eParameter <> Parameters.ArrowheadStartType)
+                objArrowhead.SetParameterValue(intValue, eParameter, StyleBase.Reason.Defaults)
+                Using objStroke As Stroke = objLine.CreateStroke(objCanvas)
+                    objCanvas.DrawLine(2, intSize \ 2, intSize - 3, intSize \ 2, objStroke)
+                    objArrowhead.Draw(objCanvas, New PointF(intSize - 3, intSize \ 2), New PointF(2, intSize \ 2), objStroke, objLine.Width)
+                End Using
+            ElseIf eParameter = Parameters.FillPattern Then
+                Dim objFill As New Shape.FillStyleC With {.Colour = Shape.FillStyleC.DEFAULTCOLOUR}
+                objFill.SetParameterValue(intValue, eParameter, StyleBase.Reason.Defaults)
+                Using objBrush As Fill = objFill.CreateFill(objCanvas)
+                    objCanvas.Rectangle(rct, Nothing, objBrush)
+                End Using
+                gr.DrawRectangle(Pens.Gray, rct)
+            ElseIf eParameter = Parameters.FontSize Then
+                Dim objText As New TextStyleC
+                objText.SetParameterValue(intValue, eParameter, StyleBase.Reason.Defaults)
+                ' Page units are millimetres, drawn at DPI / 25.4 pixels each at 100%.
+                Dim sngScale As Single = GUIUtilities.SystemDPI / 25.4!
+                gr.ScaleTransform(sngScale, sngScale)
+                Using fnt As Font = objText.CreateFont
+                    gr.DrawString("A", fnt, Brushes.Black, New RectangleF(0, 0, intSize / sngScale, intSize / sngScale), GUIUtilities.StringFormatCentreCentre)
                 End Using
             Else
                 Dim strText As String
