@@ -19,8 +19,8 @@ Public Class ButtonPalette
             Dim btn As RoundButton = If(objAction.Change = Parameters.MarkerType OrElse objAction.Change = Parameters.MarkerSize, New MarkerButton, New RoundButton)
             btn.Tag = objAction
             If objAction.IsParamSelectable Then btn.AttachParameter(objAction.Change, objAction.ValueAsInteger)
-            ' Refine has no image of its own
-            If objAction.Change <> Parameters.Action_Palette_Button Then btn.Image = objAction.CreateSampleImage
+            ' Refine has no image of its own: its description shows as text
+            If objAction.Change <> Parameters.Action_Palette_Button Then btn.Image = objAction.CreateSampleImage Else btn.Text = objAction.DescriptionWithoutAccelerator
             AddHandler btn.Click, Sub() PerformButton(objAction)
             Controls.Add(btn)
         Next

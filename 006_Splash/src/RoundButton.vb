@@ -108,7 +108,8 @@ Public Class RoundButton
     End Property
 
     ''' <summary>
-    ''' Draws the round button for the current state and, if bolImage, the icon inside it
+    ''' Draws the round button for the current state and, if bolImage, the icon inside it (or, with
+    ''' no icon, the Text)
     ''' </summary>
     Protected Sub DrawInternalBackground(ByVal e As PaintEventArgs, ByVal bolImage As Boolean)
         Dim rct As RectangleF = ButtonRectangle
@@ -116,6 +117,7 @@ Public Class RoundButton
         If Not bolImage Then Exit Sub
         Dim img As Image = m_img
         If img Is Nothing AndAlso m_strImageName <> "" Then img = TryCast(GUIUtilities.RM.GetObject(m_strImageName), Image)
+        If img Is Nothing Then e.Graphics.DrawString(Text, Font, Brushes.Black, rct, GUIUtilities.StringFormatCentreCentre)
         If img Is Nothing Then Exit Sub
         ' The icon fills the middle 60% of the button
         rct.Inflate(-rct.Width * 0.2F, -rct.Height * 0.2F)
