@@ -825,6 +825,7 @@ Public MustInherit Class Shape
             Case Parameters.FontFace, Parameters.FontSize, Parameters.FontStyle
                 m_objFont = Nothing
                 ClearTextCache()
+                FormatText()
         End Select
         DiscardPath()
     End Sub

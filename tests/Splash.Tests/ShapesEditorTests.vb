@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class ShapesEditorTests
 
-    Private Shared Function OpenEditor(ByRef objView As EditableView) As frmMain
+    Friend Shared Function OpenEditor(ByRef objView As EditableView) As frmMain
         TestApplication.Create("Ann")
         Dim frm As New frmMain With {.Size = New Size(800, 600)}
         ' The application's editor, as ShowMainScreen makes it (tools store their changes through it).

@@ -78,6 +78,33 @@ Public Class ShapesEquationTests
         Assert.True(intInside > 100 AndAlso intOutside < intInside / 20, intInside & " inside " & intOutside & " outside " & rctBounds.ToString)
     End Sub
 
+    ''' <summary>
+    ''' "12" given the largest text size from the palette is laid out at that size: its bounds grow,
+    ''' and the selector picks it by its enlarged "2".
+    ''' </summary>
+    <Fact>
+    Public Sub LargerTextSize_GrowsTheBounds()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = ShapesEditorTests.OpenEditor(objView)
+            Dim objPage As Page = objView.CurrentPage
+            frm.PerformAction(New Config.Action(Shape.Shapes.Equation))
+            objView.ClickAt(New PointF(40, -120), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.KeyPressed(Keys.D1, "1"c, False)
+            objView.KeyPressed(Keys.D2, "2"c, False)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Selector))
+            Dim objEquation As Equation = objPage.Shapes.OfType(Of Equation).Single
+            Dim rctOld As RectangleF = objEquation.Bounds
+            objPage.SelectOnly(objEquation)
+            frm.PerformAction(New Config.Action(Parameters.FontSize, 2800))
+            Assert.True(objEquation.Bounds.Width > rctOld.Width * 1.5, rctOld.ToString & " became " & objEquation.Bounds.ToString)
+            objPage.ClearSelection()
+            objView.ClickAt(New PointF(rctOld.Right + 2, rctOld.Top + 5), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.True(objPage.IsShapeSelected(objEquation))
+            ' The usual size again for the equations of the other tests
+            frm.PerformAction(New Config.Action(Parameters.FontSize, CInt(TextStyleC.DEFAULTSIZE * 100)))
+        End Using
+    End Sub
+
     Private Shared Function GetFragments(ByVal objShape As Shape) As List(Of Shape.Fragment)
         Return DirectCast(GetType(Shape).GetField("m_colFragments", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(objShape), List(Of Shape.Fragment))
     End Function
