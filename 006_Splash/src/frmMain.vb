@@ -93,7 +93,7 @@ Public Class frmMain
         KeyPreview = False
         Size = New Size(1000, 750)
         pnlView = New EditableView With {.Dock = DockStyle.Fill}
-        tbTools = New ToolStrip With {.Dock = DockStyle.Top, .ImageScalingSize = New Size(32, 32), .AutoSize = False}
+        tbTools = New ToolStrip With {.Dock = DockStyle.Top, .ImageScalingSize = New Size(32, 32), .AutoSize = False, .LayoutStyle = ToolStripLayoutStyle.Flow}
         For Each eTool As Shape.Shapes In g_aTools
             Dim btn As New ToolStripButton(Strings.Item("Shape_" & eTool.ToString, False)) With {.Tag = eTool, .Image = GUIUtilities.ShapeImage(eTool, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eTool.ToString, .AutoSize = False}
             AddHandler btn.Click, AddressOf ToolButton_Click
@@ -145,8 +145,6 @@ Public Class frmMain
         ' With Toolbar_OnlyExplicit the verbs are those of the document's own list only
         Dim objOwnList As Config = If(objApplied.ReadBoolean(Config.Toolbar_OnlyExplicit), Misc.AM.CurrentDocument?.UserSettings, Nothing)
         tbTools.Visible = bolTools OrElse bolVerbs
-        ' The toolbar does not size itself to buttons which do not size themselves
-        tbTools.Height = intSize + tbTools.Padding.Vertical + tbTools.Items(0).Margin.Vertical
         tbTools.ImageScalingSize = New Size(intToolSize * 4 \ 5, intToolSize * 4 \ 5)
         For Each btn As ToolStripItem In tbTools.Items
             If TypeOf btn.Tag Is Shape.Shapes Then
@@ -176,6 +174,14 @@ Public Class frmMain
         objApplied.AddConfigAtEnd(Config.SystemConfig)
         Return objApplied
     End Function
+
+    ''' <summary>
+    ''' The toolbar's buttons wrap onto further rows (its Flow layout, which Mono never overflows);
+    ''' the bar, which does not size itself, is as high as its rows.
+    ''' </summary>
+    Private Sub tbTools_LayoutCompleted(ByVal sender As Object, ByVal e As EventArgs) Handles tbTools.LayoutCompleted
+        tbTools.Height = tbTools.Items.Cast(Of ToolStripItem).Where(Function(X) X.Available).Select(Function(X) X.Bounds.Bottom + X.Margin.Bottom).DefaultIfEmpty(0).Max + tbTools.Padding.Bottom
+    End Sub
 
 #Region " Showing documents "
     ''' <summary>

@@ -686,6 +686,27 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 37: at the editor's own size (here after a smaller one) every toolbar button offered
+    ''' lies within the bar and over no other, or in the overflow drop-down.
+    ''' </summary>
+    <Fact>
+    Public Sub Toolbar_EveryButtonHasItsPlace()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Config.SystemConfig.InitialiseAsDefaultSystem()
+            Engine.OnSettingsChanged()
+            frm.Size = New Size(1000, 750)
+            frm.Show()
+            Application.DoEvents()
+            Dim tbTools As ToolStrip = FormsDriver.Field(Of ToolStrip)(frm, "tbTools")
+            Dim colShown As List(Of ToolStripItem) = tbTools.Items.Cast(Of ToolStripItem).Where(Function(X) X.Available AndAlso X.Placement <> ToolStripItemPlacement.Overflow).ToList
+            For Each btn As ToolStripItem In colShown
+                Assert.True(btn.Placement = ToolStripItemPlacement.Main AndAlso tbTools.ClientRectangle.Contains(btn.Bounds) AndAlso Not colShown.Any(Function(X) X IsNot btn AndAlso X.Bounds.IntersectsWith(btn.Bounds)), btn.ToolTipText & " " & btn.Bounds.ToString)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
     ''' drawing of a thumbnail, over the top of the page where it fits.
     ''' </summary>
