@@ -66,7 +66,7 @@ Public Class Palette
         End Property
 
         ''' <summary>
-        ''' A pad which pops up over the drawing (the number pad, the keyboard).
+        ''' A pad shown below the drawing (the number pad, the keyboard).
         ''' </summary>
         Public ReadOnly Property IsPopupPad As Boolean
             Get

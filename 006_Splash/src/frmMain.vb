@@ -67,7 +67,7 @@ Public Class frmMain
     Friend WithEvents pnlView As EditableView
     Private WithEvents tbTools As ToolStrip
     ''' <summary>
-    ''' The style palettes beside the drawing; the pads pop up over it (in pnlView).
+    ''' The style palettes beside the drawing; the pads are below it.
     ''' </summary>
     Private ReadOnly pnlPalettes As New FlowLayoutPanel With {.Dock = DockStyle.Right, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .AutoScroll = True}
     Private ReadOnly m_colPalettes As New List(Of ButtonPalette)
@@ -106,15 +106,16 @@ Public Class frmMain
             AddHandler btn.Click, AddressOf VerbButton_Click
             tbTools.Items.Add(btn)
         Next
+        ' The pads dock below the view, before it fills the rest (a control added later docks first)
+        Controls.Add(pnlView)
         ' A palette for each purpose; the Tools and Verbs palettes are the toolbar's two groups.
         For Each objPurpose As Palette.Purpose In Palette.Purpose.PossiblePurposes
             Dim objPalette As New Palette(objPurpose.Value.ToString, objPurpose)
             If Not objPurpose.IsParameter AndAlso Not objPurpose.IsPopupPad Then Continue For
             Dim pal As New ButtonPalette(objPalette, Me)
             m_colPalettes.Add(pal)
-            If objPurpose.IsPopupPad Then pal.Dock = DockStyle.Bottom : pnlView.Controls.Add(pal) Else pnlPalettes.Controls.Add(pal)
+            If objPurpose.IsPopupPad Then pal.Dock = DockStyle.Bottom : Controls.Add(pal) Else pnlPalettes.Controls.Add(pal)
         Next
-        Controls.Add(pnlView)
         Controls.Add(tbTools)
         Controls.Add(ssPrompts)
         Controls.Add(pnlPalettes)

@@ -707,6 +707,28 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 37: the number pad and the keyboard leave the whole page in view above them: a click
+    ''' near the page's foot reaches the view and places a point.
+    ''' </summary>
+    <Fact>
+    Public Sub Pads_LeaveThePageFootToClick()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Engine.OnSettingsChanged()
+            frm.Show()
+            frm.PerformVerb(frmMain.Verbs.ZoomPage, EditableView.ClickPosition.Sources.VerbButton)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            Cursor.Position = objView.PointToScreen(Point.Round(objView.DataToClient(New PointF(100, -3))))
+            Dim ctrUnder As Control = frmMain.YoungestChildUnderMouse(frm)
+            For Each strEvent As String In {"OnMouseDown", "OnMouseUp"}
+                Dim pt As Point = ctrUnder.PointToClient(Cursor.Position)
+                GetType(Control).GetMethod(strEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(ctrUnder, {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)})
+            Next
+            Assert.NotNull(objView.CurrentShape)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
     ''' drawing of a thumbnail, over the top of the page where it fits.
     ''' </summary>
