@@ -100,6 +100,14 @@ Public Class frmMain
             tbTools.Items.Add(btn)
         Next
         tbTools.Items.Add(New ToolStripSeparator)
+        ' The snap modes which have images
+        For Each eSnap As Shape.SnapModes In {Shape.SnapModes.Off, Shape.SnapModes.Grid, Shape.SnapModes.Shape, Shape.SnapModes.Angle}
+            Dim objAction As New Config.Action(Parameters.Action_Snap, CInt(eSnap))
+            Dim btn As New ToolStripButton(objAction.DescriptionWithoutAccelerator) With {.Tag = objAction, .Image = objAction.CreateSampleImage, .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eSnap.ToString, .AutoSize = False}
+            AddHandler btn.Click, AddressOf SnapButton_Click
+            tbTools.Items.Add(btn)
+        Next
+        tbTools.Items.Add(New ToolStripSeparator)
         ' Any verb may be listed for the toolbar (TBShow_ settings)
         For Each eVerb As Verbs In [Enum].GetValues(GetType(Verbs))
             Dim btn As New ToolStripButton(Strings.Item("Verb_" & eVerb.ToString, False)) With {.Tag = eVerb, .Image = GUIUtilities.VariableSizeImage("Verb", "_" & eVerb.ToString, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eVerb.ToString, .AutoSize = False}
@@ -133,8 +141,9 @@ Public Class frmMain
 
     ''' <summary>
     ''' Follows the settings applied to the user and the shown worksheet: the toolbar offers the
-    ''' tools switched on (while Show_Tools and the Tools palette are on) and the verbs listed for
-    ''' it (while Show_Toolbar and the Verbs palette are on), at the buttons' size; the palettes
+    ''' tools switched on (while Show_Tools and the Tools palette are on), the snap modes (while
+    ''' Show_Toolbar and Show_ToolbarSnap are on) and the verbs listed for it (while Show_Toolbar,
+    ''' Show_ToolbarVerbs and the Verbs palette are on), at the buttons' size; the palettes
     ''' switched on are shown.
     ''' </summary>
     Private Sub ShowEnabledTools()
@@ -142,10 +151,11 @@ Public Class frmMain
         Dim intSize As Integer = objApplied.ReadInteger(Config.Toolbar_ButtonSize, Config.Toolbar_ButtonSize_Default)
         Dim intToolSize As Integer = If(objApplied.ReadBoolean(Config.Smaller_Tools), intSize * 3 \ 4, intSize)
         Dim bolTools As Boolean = objApplied.ReadBoolean(Config.Show_Tools, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Tools).ToString))
-        Dim bolVerbs As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Verbs).ToString))
+        Dim bolSnap As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True) AndAlso objApplied.ReadBoolean(Config.Show_ToolbarSnap, True)
+        Dim bolVerbs As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True) AndAlso objApplied.ReadBoolean(Config.Show_ToolbarVerbs, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Verbs).ToString))
         ' With Toolbar_OnlyExplicit the verbs are those of the document's own list only
         Dim objOwnList As Config = If(objApplied.ReadBoolean(Config.Toolbar_OnlyExplicit), Misc.AM.CurrentDocument?.UserSettings, Nothing)
-        tbTools.Visible = bolTools OrElse bolVerbs
+        tbTools.Visible = bolTools OrElse bolSnap OrElse bolVerbs
         tbTools.ImageScalingSize = New Size(intToolSize * 4 \ 5, intToolSize * 4 \ 5)
         For Each btn As ToolStripItem In tbTools.Items
             If TypeOf btn.Tag Is Shape.Shapes Then
@@ -155,6 +165,9 @@ Public Class frmMain
             ElseIf TypeOf btn.Tag Is Verbs Then
                 Dim strKey As String = Config.ToolbarIncludeKey(CType(btn.Tag, Verbs))
                 btn.Available = bolVerbs AndAlso If(objOwnList Is Nothing, objApplied.ReadBoolean(strKey), objOwnList.ReadBooleanEx(strKey))
+                btn.Size = New Size(intSize, intSize)
+            ElseIf TypeOf btn.Tag Is Config.Action Then
+                btn.Available = bolSnap
                 btn.Size = New Size(intSize, intSize)
             End If
         Next
@@ -228,6 +241,7 @@ Public Class frmMain
         intPage = Math.Max(0, Math.Min(intPage, objDocument.Count - 1))
         objDocument.CurrentPage = intPage
         pnlView.SnapMode = objDocument.SnapMode
+        ShowSnapMode()
         pnlView.CurrentPage = objDocument(intPage)
         UpdateTitle()
     End Sub
@@ -353,6 +367,7 @@ Public Class frmMain
                 pnlView.KeyPressed(CType(CInt(Val(objAction.TextValue)), Keys), ChrW(0), True)
             Case Parameters.Action_Snap
                 pnlView.SnapMode = CType(CInt(Val(objAction.TextValue)), Shape.SnapModes)
+                ShowSnapMode()
             Case Parameters.Action_Palette
                 m_palCurrent = m_colPalettes.FirstOrDefault(Function(X) X.Palette.ID = objAction.TextValue)
                 If m_palCurrent IsNot Nothing Then m_palCurrent.Select()
@@ -527,6 +542,20 @@ Public Class frmMain
     Private Sub ToolButton_Click(ByVal sender As Object, ByVal e As EventArgs)
         PerformAction(New Config.Action(CType(DirectCast(sender, ToolStripItem).Tag, Shape.Shapes)), EditableView.ClickPosition.Sources.VerbButton)
         pnlView.Focus()
+    End Sub
+
+    Private Sub SnapButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        PerformAction(CType(DirectCast(sender, ToolStripItem).Tag, Config.Action), EditableView.ClickPosition.Sources.VerbButton)
+        pnlView.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' The snap button of the view's snap mode is shown checked.
+    ''' </summary>
+    Private Sub ShowSnapMode()
+        For Each btn As ToolStripButton In tbTools.Items.OfType(Of ToolStripButton).Where(Function(X) TypeOf X.Tag Is Config.Action)
+            btn.Checked = CType(btn.Tag, Config.Action).ValueAsInteger = pnlView.SnapMode
+        Next
     End Sub
 
     Private Sub VerbButton_Click(ByVal sender As Object, ByVal e As EventArgs)

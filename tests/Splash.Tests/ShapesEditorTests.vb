@@ -729,6 +729,26 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 37: the toolbar's snap buttons (while Show_ToolbarSnap is on) set the view's snap
+    ''' mode, the current one checked.
+    ''' </summary>
+    <Fact>
+    Public Sub SnapButton_SetsTheSnapMode()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Engine.OnSettingsChanged()
+            Dim fnButton = Function(eSnap As Shape.SnapModes) FormsDriver.Field(Of ToolStrip)(frm, "tbTools").Items.OfType(Of ToolStripButton).Single(Function(X) Equals(X.Tag, New Config.Action(Parameters.Action_Snap, CInt(eSnap))))
+            Assert.True(fnButton(Shape.SnapModes.Grid).Available)
+            fnButton(Shape.SnapModes.Grid).PerformClick()
+            Assert.Equal(Shape.SnapModes.Grid, objView.SnapMode)
+            Assert.True(fnButton(Shape.SnapModes.Grid).Checked AndAlso Not fnButton(Shape.SnapModes.Off).Checked)
+            Config.User(0).Write(Config.Show_ToolbarSnap, False)
+            Engine.OnSettingsChanged()
+            Assert.False(fnButton(Shape.SnapModes.Grid).Available)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
     ''' drawing of a thumbnail, over the top of the page where it fits.
     ''' </summary>
