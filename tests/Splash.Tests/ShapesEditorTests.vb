@@ -686,6 +686,69 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
+    ''' Issue 37: at the editor's own size (here after a smaller one) every toolbar button offered
+    ''' lies within the bar and over no other, or in the overflow drop-down.
+    ''' </summary>
+    <Fact>
+    Public Sub Toolbar_EveryButtonHasItsPlace()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Config.SystemConfig.InitialiseAsDefaultSystem()
+            Engine.OnSettingsChanged()
+            frm.Size = New Size(1000, 750)
+            frm.Show()
+            Application.DoEvents()
+            Dim tbTools As ToolStrip = FormsDriver.Field(Of ToolStrip)(frm, "tbTools")
+            Dim colShown As List(Of ToolStripItem) = tbTools.Items.Cast(Of ToolStripItem).Where(Function(X) X.Available AndAlso X.Placement <> ToolStripItemPlacement.Overflow).ToList
+            For Each btn As ToolStripItem In colShown
+                Assert.True(btn.Placement = ToolStripItemPlacement.Main AndAlso tbTools.ClientRectangle.Contains(btn.Bounds) AndAlso Not colShown.Any(Function(X) X IsNot btn AndAlso X.Bounds.IntersectsWith(btn.Bounds)), btn.ToolTipText & " " & btn.Bounds.ToString)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Issue 37: the number pad and the keyboard leave the whole page in view above them: a click
+    ''' near the page's foot reaches the view and places a point.
+    ''' </summary>
+    <Fact>
+    Public Sub Pads_LeaveThePageFootToClick()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Engine.OnSettingsChanged()
+            frm.Show()
+            frm.PerformVerb(frmMain.Verbs.ZoomPage, EditableView.ClickPosition.Sources.VerbButton)
+            frm.PerformAction(New Config.Action(Shape.Shapes.Line))
+            Cursor.Position = objView.PointToScreen(Point.Round(objView.DataToClient(New PointF(100, -3))))
+            Dim ctrUnder As Control = frmMain.YoungestChildUnderMouse(frm)
+            For Each strEvent As String In {"OnMouseDown", "OnMouseUp"}
+                Dim pt As Point = ctrUnder.PointToClient(Cursor.Position)
+                GetType(Control).GetMethod(strEvent, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(ctrUnder, {New MouseEventArgs(MouseButtons.Left, 1, pt.X, pt.Y, 0)})
+            Next
+            Assert.NotNull(objView.CurrentShape)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Issue 37: the toolbar's snap buttons (while Show_ToolbarSnap is on) set the view's snap
+    ''' mode, the current one checked.
+    ''' </summary>
+    <Fact>
+    Public Sub SnapButton_SetsTheSnapMode()
+        Dim objView As EditableView = Nothing
+        Using frm As frmMain = OpenEditor(objView)
+            Engine.OnSettingsChanged()
+            Dim fnButton = Function(eSnap As Shape.SnapModes) FormsDriver.Field(Of ToolStrip)(frm, "tbTools").Items.OfType(Of ToolStripButton).Single(Function(X) Equals(X.Tag, New Config.Action(Parameters.Action_Snap, CInt(eSnap))))
+            Assert.True(fnButton(Shape.SnapModes.Grid).Available)
+            fnButton(Shape.SnapModes.Grid).PerformClick()
+            Assert.Equal(Shape.SnapModes.Grid, objView.SnapMode)
+            Assert.True(fnButton(Shape.SnapModes.Grid).Checked AndAlso Not fnButton(Shape.SnapModes.Off).Checked)
+            Config.User(0).Write(Config.Show_ToolbarSnap, False)
+            Engine.OnSettingsChanged()
+            Assert.False(fnButton(Shape.SnapModes.Grid).Available)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A page's background picture (as the background wizard gives it) is drawn in the scaled
     ''' drawing of a thumbnail, over the top of the page where it fits.
     ''' </summary>
