@@ -117,8 +117,10 @@ Public Class RoundButton
         If Not bolImage Then Exit Sub
         Dim img As Image = m_img
         If img Is Nothing AndAlso m_strImageName <> "" Then img = TryCast(GUIUtilities.RM.GetObject(m_strImageName), Image)
-        If img Is Nothing Then e.Graphics.DrawString(Text, Font, Brushes.Black, rct, GUIUtilities.StringFormatCentreCentre)
-        If img Is Nothing Then Exit Sub
+        If img Is Nothing Then
+            e.Graphics.DrawString(Text, Font, Brushes.Black, rct, GUIUtilities.StringFormatCentreCentre)
+            Exit Sub
+        End If
         ' The icon fills the middle 60% of the button
         rct.Inflate(-rct.Width * 0.2F, -rct.Height * 0.2F)
         e.Graphics.DrawImage(img, rct)

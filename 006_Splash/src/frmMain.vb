@@ -151,8 +151,9 @@ Public Class frmMain
         Dim intSize As Integer = objApplied.ReadInteger(Config.Toolbar_ButtonSize, Config.Toolbar_ButtonSize_Default)
         Dim intToolSize As Integer = If(objApplied.ReadBoolean(Config.Smaller_Tools), intSize * 3 \ 4, intSize)
         Dim bolTools As Boolean = objApplied.ReadBoolean(Config.Show_Tools, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Tools).ToString))
-        Dim bolSnap As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True) AndAlso objApplied.ReadBoolean(Config.Show_ToolbarSnap, True)
-        Dim bolVerbs As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True) AndAlso objApplied.ReadBoolean(Config.Show_ToolbarVerbs, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Verbs).ToString))
+        Dim bolToolbar As Boolean = objApplied.ReadBoolean(Config.Show_Toolbar, True)
+        Dim bolSnap As Boolean = bolToolbar AndAlso objApplied.ReadBoolean(Config.Show_ToolbarSnap, True)
+        Dim bolVerbs As Boolean = bolToolbar AndAlso objApplied.ReadBoolean(Config.Show_ToolbarVerbs, True) AndAlso objApplied.ShowPalette(Palette.List(CInt(Palette.Purpose.Specials.Verbs).ToString))
         ' With Toolbar_OnlyExplicit the verbs are those of the document's own list only
         Dim objOwnList As Config = If(objApplied.ReadBoolean(Config.Toolbar_OnlyExplicit), Misc.AM.CurrentDocument?.UserSettings, Nothing)
         tbTools.Visible = bolTools OrElse bolSnap OrElse bolVerbs
