@@ -826,6 +826,7 @@ Public MustInherit Class Shape
                 m_objFont = Nothing
                 ClearTextCache()
                 FormatText()
+                If HasCaret Then Caret.LineHeight = 0 : CaretRealculateCoordinates(False)
         End Select
         DiscardPath()
     End Sub

@@ -107,7 +107,7 @@ Public Class frmMain
             AddHandler btn.Click, AddressOf SnapButton_Click
             tbTools.Items.Add(btn)
         Next
-        tbTools.Items.Add(New ToolStripSeparator)
+        tbTools.Items.Add(New ToolStripSeparator With {.Name = "sepSnap"})
         ' Any verb may be listed for the toolbar (TBShow_ settings)
         For Each eVerb As Verbs In [Enum].GetValues(GetType(Verbs))
             Dim btn As New ToolStripButton(Strings.Item("Verb_" & eVerb.ToString, False)) With {.Tag = eVerb, .Image = GUIUtilities.VariableSizeImage("Verb", "_" & eVerb.ToString, 32), .DisplayStyle = ToolStripItemDisplayStyle.Image, .ToolTipText = eVerb.ToString, .AutoSize = False}
@@ -158,6 +158,7 @@ Public Class frmMain
         Dim objOwnList As Config = If(objApplied.ReadBoolean(Config.Toolbar_OnlyExplicit), Misc.AM.CurrentDocument?.UserSettings, Nothing)
         tbTools.Visible = bolTools OrElse bolSnap OrElse bolVerbs
         tbTools.ImageScalingSize = New Size(intToolSize * 4 \ 5, intToolSize * 4 \ 5)
+        tbTools.Items("sepSnap").Available = bolSnap
         For Each btn As ToolStripItem In tbTools.Items
             If TypeOf btn.Tag Is Shape.Shapes Then
                 Dim eTool As Shape.Shapes = CType(btn.Tag, Shape.Shapes)
