@@ -206,6 +206,10 @@ namespace Reporting
         /// </summary>
         protected static string GetElementValue(XmlReader reader)
         {
+            if (reader.IsEmptyElement)
+            {
+                return null;
+            }
             while (reader.Read())
             {
                 if (reader.NodeType == XmlNodeType.Text)
