@@ -557,7 +557,7 @@ namespace Obmevel.Express
 				{
 					this.SetAttribute("Radius", radialBrush.Radius.ToString());
 				}
-				if (radialBrush.Radius.X != 0.5f || radialBrush.Radius.Y != 0.5f) 
+				if (radialBrush.Focus.X != 0.5f || radialBrush.Focus.Y != 0.5f) 
 				{
 					this.SetAttribute("Focus", radialBrush.Focus.ToString());
 				}
@@ -581,7 +581,7 @@ namespace Obmevel.Express
 				{
 					this.SetAttribute("Radius", radialDirectBrush.Radius.ToString());
 				}
-				if (radialDirectBrush.Radius.X != 0.5f || radialDirectBrush.Radius.Y != 0.5f) 
+				if (radialDirectBrush.Focus.X != 0.5f || radialDirectBrush.Focus.Y != 0.5f) 
 				{
 					this.SetAttribute("Focus", radialDirectBrush.Focus.ToString());
 				}
