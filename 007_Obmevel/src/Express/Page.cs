@@ -297,7 +297,7 @@ namespace Obmevel.Express
 
 					// The output holds just this page, sized in points from the page size, e.g.
 					// 612 x 792 for Letter.
-					Obmevel.PDF.Page page = document.AddPage(_size.Width, _size.Height);
+					Obmevel.PDF.Page page = (_orientation == Orientation.Portrait) ? document.AddPage(_size.Width, _size.Height) : document.AddPage(_size.Height, _size.Width);
 					Draw(page.Graphics);
 
 					// Flush the page graphics before Generate so all drawing reaches the page
@@ -334,7 +334,7 @@ namespace Obmevel.Express
 
 
 					// As with PDF, only this page is written, at the page size's dimensions.
-					Obmevel.XPS.Page page = document.AddPage(_size.Width, _size.Height);
+					Obmevel.XPS.Page page = (_orientation == Orientation.Portrait) ? document.AddPage(_size.Width, _size.Height) : document.AddPage(_size.Height, _size.Width);
 					Draw(page.Graphics);
 
 					page.Graphics.Flush();
