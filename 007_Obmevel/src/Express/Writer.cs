@@ -436,7 +436,7 @@ namespace Obmevel.Express
                     if (brush3.Radius.X != 0.5f || brush3.Radius.Y != 0.5f)
                         SetAttribute("Radius", brush3.Radius.ToString());
 
-                    if (brush3.Radius.X != 0.5f || brush3.Radius.Y != 0.5f)
+                    if (brush3.Focus.X != 0.5f || brush3.Focus.Y != 0.5f)
                         SetAttribute("Focus", brush3.Focus.ToString());
 
                     if (brush3.Blend.Count == 2)
@@ -456,7 +456,7 @@ namespace Obmevel.Express
                     if (brush4.Radius.X != 0.5f || brush4.Radius.Y != 0.5f)
                         SetAttribute("Radius", brush4.Radius.ToString());
 
-                    if (brush4.Radius.X != 0.5f || brush4.Radius.Y != 0.5f)
+                    if (brush4.Focus.X != 0.5f || brush4.Focus.Y != 0.5f)
                         SetAttribute("Focus", brush4.Focus.ToString());
 
                     SetAttribute("Transform", brush4.Transform.ToString());
@@ -691,6 +691,7 @@ namespace Obmevel.Express
                         {
                             _writer.WriteEndElement();
                             spanOpened = false;
+                            spanExited = true;
                         }
 
                         _writer.WriteStartElement("Link");
