@@ -14,6 +14,18 @@ public class Font
 
 	private S3DT.PrivateFontCollection _pfc;
 	private object[] _nativeFonts;
+	private IntPtr _fontMemory = IntPtr.Zero;
+
+	~Font()
+	{
+		if (_fontMemory != IntPtr.Zero)
+		{
+			if (_pfc != null)
+				_pfc.Dispose();
+			System.Runtime.InteropServices.Marshal.FreeHGlobal(_fontMemory);
+			_fontMemory = IntPtr.Zero;
+		}
+	}
 	
 
 	public IO.Stream Stream { get; private set; }
@@ -121,9 +133,9 @@ public class Font
 			if (_pfc == null)
 				_pfc = new S3DT.PrivateFontCollection();
 
-			// AddMemoryFont is given unmanaged memory that is freed right after adding it.
+			// AddMemoryFont is given unmanaged memory that is kept until this font is finalized.
 			_pfc.AddMemoryFont(pMF, length);
-			System.Runtime.InteropServices.Marshal.FreeHGlobal(pMF);
+			_fontMemory = pMF;
 
 
 			// The styles are tried in order, and the first one the family supports is used. This
