@@ -337,6 +337,7 @@ public Rectangle GetBounds()
 public Path Clone()
 {
 	Path path = new Path();
+	path._mode = _mode;
 
 	foreach (ICommand cmd in _commands)
 		path.Commands.Add(cmd.Clone());
