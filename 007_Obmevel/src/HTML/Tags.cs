@@ -168,9 +168,9 @@ namespace Obmevel.HTML
                 // reads beyond it.
                 char c = _name[_position];
                 _position++;
-                // The comparison is an exact char match, so any case folding has to happen before
+                // The comparison ignores case, so callers need not fold the input before
                 // Process is called.
-                if (ch == c)
+                if (char.ToLowerInvariant(ch) == char.ToLowerInvariant(c))
                 {
                     // Acceptance happens only when the final character of the name matches. For
                     // the name "br", a 'b' keeps the scanner active and a following 'r' sets
