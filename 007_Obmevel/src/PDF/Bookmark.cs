@@ -40,8 +40,8 @@ namespace Obmevel.PDF
         }
 
         /// <summary>
-        /// The number of visible descendants. A child that is open and has children adds its own
-        /// count, and any other child adds one. The result is negated when this bookmark is closed.
+        /// The number of visible descendants. A child that is open and has children adds one plus its
+        /// own count, and any other child adds one. The result is negated when this bookmark is closed.
         /// For example, two leaf children under a closed bookmark give -2.
         /// </summary>
         private int Count
@@ -57,7 +57,7 @@ namespace Obmevel.PDF
                     {
                         // A child's count is negative when that child is closed, so a closed
                         // subtree reduces the total rather than adding to it.
-                        n += bookmark.Count;
+                        n += 1 + bookmark.Count;
                     }
                     else
                     {
