@@ -11,7 +11,7 @@ namespace Obmevel.PDF
 
         public CIDSet()
         {
-            _map = new byte[65536 / 16];
+            _map = new byte[65536 / 8];
         }
 
         public void SetFlag(int code)
