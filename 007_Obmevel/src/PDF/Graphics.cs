@@ -886,7 +886,7 @@ namespace Obmevel.PDF
 
 		/// <summary>
 		/// Writes the fill colour or pattern only when it changed or an apply flag is set. When
-		/// both colour and pattern are null, _fillColor is cleared. Callers then skip the fill.
+		/// both colour and pattern are null, _fillColor and _fillPattern are cleared. Callers skip the fill.
 		/// </summary>
 		private void UpdateFill(Target target)
 		{
@@ -912,6 +912,7 @@ namespace Obmevel.PDF
 				if (_brushColor == null)
 				{
 					_fillColor = null;
+					_fillPattern = null;
 					_applyFillColor = false;
 					return;
 				}
