@@ -89,7 +89,7 @@ namespace Obmevel.PDF
             }
             else
             {
-                Array.Copy(Padding, 0, encryptedOwner, 0, 32);
+                Array.Copy(encryptedUser, 0, encryptedOwner, 0, 32);
             }
             // One hash plus 50 more rounds, 51 MD5 passes in all. The 16-byte result is the key
             // for the owner entry.
