@@ -71,7 +71,7 @@ namespace Obmevel.PDF
 					parms.Add(new Name("Rows"), new Integer(_image.Height));
 					parms.Add(new Name("EndOfLine"), new Atoms.Boolean(false));
 					parms.Add(new Name("EncodedByteAlign"), new Atoms.Boolean(false));
-					parms.Add(new Name("Blackls1"), new Atoms.Boolean(true));
+					parms.Add(new Name("BlackIs1"), new Atoms.Boolean(true));
 					dictionary.Add(new Name("DecodeParms"), parms);
 					break;
 				case CompressorType.Flate:
