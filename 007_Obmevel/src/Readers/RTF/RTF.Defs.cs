@@ -97,8 +97,8 @@ namespace Obmevel.Readers.RTF
             /// Names and Symbols are paired by field name, not by position; code that maps keyword
             /// text to a symbol byte must match fields by name.
             /// </summary>
-            public const string FI = "li";
-            public const string LI = "fi";
+            public const string FI = "fi";
+            public const string LI = "li";
             public const string RI = "ri";
             public const string ROW = "row";
             public const string CELL = "cell";
