@@ -53,7 +53,7 @@ namespace Obmevel.Report
 		{
 			if (_growCapacity == 0)
 			{
-				_capacity += _capacity;
+				_capacity += _capacity > 0 ? _capacity : 1;
 			}
 			else
 			{
