@@ -79,6 +79,7 @@ namespace Obmevel.Report
 
 		public Borders(Pen h, Pen v)
 		{
+			_left = _right = _top = _bottom = _defaultBorder;
 			if (h != null)
 			{
 				_top = new Border(h);
