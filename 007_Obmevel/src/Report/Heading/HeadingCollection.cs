@@ -50,7 +50,7 @@ namespace Obmevel.Report.Heading {
 
 		private void Grow() {
 
-			if (_growCapacity == 0) _capacity += _capacity;
+			if (_growCapacity == 0) _capacity += (_capacity > 0) ? _capacity : 1;
 			else _capacity += _growCapacity;
 
 			IHeading[] b = new IHeading[_capacity];
