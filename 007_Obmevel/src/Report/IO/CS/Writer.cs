@@ -68,43 +68,43 @@ namespace Obmevel.Report.IO.CS {
             IInfo info = _report.Info;
             _writer.WriteLine();
             if(!string.IsNullOrEmpty(info.Title)) {
-                _writer.WriteLine("report.Info.Title = " + FormatValue(info.Title) + ";");
+                _writer.WriteLine("report.Info.Title = " + FormatValue(EscapeString(info.Title)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Subject)) {
-                _writer.WriteLine("report.Info.Subject = " + FormatValue(info.Subject) + ";");
+                _writer.WriteLine("report.Info.Subject = " + FormatValue(EscapeString(info.Subject)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Author)) {
-                _writer.WriteLine("report.Info.Author = " + FormatValue(info.Author) + ";");
+                _writer.WriteLine("report.Info.Author = " + FormatValue(EscapeString(info.Author)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Manager)) {
-                _writer.WriteLine("report.Info.Manager = " + FormatValue(info.Manager) + ";");
+                _writer.WriteLine("report.Info.Manager = " + FormatValue(EscapeString(info.Manager)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Company)) {
-                _writer.WriteLine("report.Info.Company = " + FormatValue(info.Company) + ";");
+                _writer.WriteLine("report.Info.Company = " + FormatValue(EscapeString(info.Company)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Creator)) {
-                _writer.WriteLine("report.Info.Creator = " + FormatValue(info.Creator) + ";");
+                _writer.WriteLine("report.Info.Creator = " + FormatValue(EscapeString(info.Creator)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Copyright)) {
-                _writer.WriteLine("report.Info.Copyright = " + FormatValue(info.Copyright) + ";");
+                _writer.WriteLine("report.Info.Copyright = " + FormatValue(EscapeString(info.Copyright)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Category)) {
-                _writer.WriteLine("report.Info.Category = " + FormatValue(info.Category) + ";");
+                _writer.WriteLine("report.Info.Category = " + FormatValue(EscapeString(info.Category)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Keywords)) {
-                _writer.WriteLine("report.Info.Keywords = " + FormatValue(info.Keywords) + ";");
+                _writer.WriteLine("report.Info.Keywords = " + FormatValue(EscapeString(info.Keywords)) + ";");
             }
 
             if(!string.IsNullOrEmpty(info.Comments)) {
-                _writer.WriteLine("report.Info.Comments = " + FormatValue(info.Comments) + ";");
+                _writer.WriteLine("report.Info.Comments = " + FormatValue(EscapeString(info.Comments)) + ";");
             }
 
             _writer.WriteLine("report.Info.Created = " + FormatValue(info.Created) + ";");
@@ -120,7 +120,7 @@ namespace Obmevel.Report.IO.CS {
         }
 
         private void SaveInfoProperty(KeyValuePair<string, string> property) {
-            _writer.WriteLine("report.Info.AddProperty(" + FormatValue(property.Key) + ", " + FormatValue(property.Value) + ");");
+            _writer.WriteLine("report.Info.AddProperty(" + FormatValue(EscapeString(property.Key)) + ", " + FormatValue(EscapeString(property.Value)) + ");");
         }
 
         private void SavePreferences() {
@@ -167,11 +167,11 @@ namespace Obmevel.Report.IO.CS {
         /// </summary>
         private void SavePassword(Obmevel.Report.Preferences.PDF.IPassword password) {
             if(password.Owner != null) {
-                _writer.WriteLine("report.Preferences.PDF.Encryptor.Password.Owner = " + FormatValue(password.Owner) + ";");
+                _writer.WriteLine("report.Preferences.PDF.Encryptor.Password.Owner = " + FormatValue(EscapeString(password.Owner)) + ";");
             }
 
             if(password.User != null) {
-                _writer.WriteLine("report.Preferences.PDF.Encryptor.Password.User = " + FormatValue(password.User) + ";");
+                _writer.WriteLine("report.Preferences.PDF.Encryptor.Password.User = " + FormatValue(EscapeString(password.User)) + ";");
             }
         }
 
@@ -214,12 +214,12 @@ namespace Obmevel.Report.IO.CS {
             if(_report.AttachmentSaver != null) {
                 string path = _report.AttachmentSaver.Save(attachment.Content, attachment.Name, attachment.MimeType, attachment.Description);
                 if(path != null) {
-                    _writer.WriteLine("report.AttachFile(" + FormatValue(path) + ", " + FormatValue(attachment.Name) + ", " + FormatValue(attachment.MimeType) + ", " + FormatValue(attachment.Description) + ");");
+                    _writer.WriteLine("report.AttachFile(" + FormatValue(EscapeString(path)) + ", " + FormatValue(EscapeString(attachment.Name)) + ", " + FormatValue(EscapeString(attachment.MimeType)) + ", " + FormatValue(EscapeString(attachment.Description)) + ");");
                     return;
                 }
             }
 
-            _writer.WriteLine("report.AttachFile(" + FormatValue($"../Attachments/attachment") + ", " + FormatValue(attachment.Name) + ", " + FormatValue(attachment.MimeType) + ", " + FormatValue(attachment.Description) + ");");
+            _writer.WriteLine("report.AttachFile(" + FormatValue($"../Attachments/attachment") + ", " + FormatValue(EscapeString(attachment.Name)) + ", " + FormatValue(EscapeString(attachment.MimeType)) + ", " + FormatValue(EscapeString(attachment.Description)) + ");");
         }
 
         /// <summary>
@@ -284,30 +284,30 @@ namespace Obmevel.Report.IO.CS {
 
         /// <summary>
         /// Images use the same rule as attachments. A non-null path from ImageSaver wins. Otherwise
-        /// a fixed relative path is written.
+        /// a relative path named by the id is written.
         /// </summary>
         private void SaveImage(Obmevel.Graphics.Image image, int id) {
             if(_report.ImageSaver != null) {
                 string path = _report.ImageSaver.Save(image);
                 if(path != null) {
-                    _writer.WriteLine("Obmevel.Graphics.Image image" + id + " = new Obmevel.Graphics.Image(" + FormatValue(path) + ");");
+                    _writer.WriteLine("Obmevel.Graphics.Image image" + id + " = new Obmevel.Graphics.Image(" + FormatValue(EscapeString(path)) + ");");
                     return;
                 }
             }
 
-            _writer.WriteLine("Obmevel.Graphics.Image image" + id + " = new Obmevel.Graphics.Image(" + FormatValue($"../Images/image") + ");");
+            _writer.WriteLine("Obmevel.Graphics.Image image" + id + " = new Obmevel.Graphics.Image(" + FormatValue($"../Images/image{id}") + ");");
         }
 
         private void SaveMetafile(Obmevel.Graphics.Metafile metafile, int id) {
             if(_report.MetafileSaver != null) {
                 string path = _report.MetafileSaver.Save(metafile);
                 if(path != null) {
-                    _writer.WriteLine("Obmevel.Graphics.Metafile metafile" + id + " = new Obmevel.Graphics.Metafile(" + FormatValue(path) + ");");
+                    _writer.WriteLine("Obmevel.Graphics.Metafile metafile" + id + " = new Obmevel.Graphics.Metafile(" + FormatValue(EscapeString(path)) + ");");
                     return;
                 }
             }
 
-            _writer.WriteLine("Obmevel.Graphics.Metafile metafile" + id + " = new Obmevel.Graphics.Metafile(" + FormatValue($"../Metafiles/metafile") + ");");
+            _writer.WriteLine("Obmevel.Graphics.Metafile metafile" + id + " = new Obmevel.Graphics.Metafile(" + FormatValue($"../Metafiles/metafile{id}") + ");");
         }
 
         /// <summary>
@@ -536,7 +536,7 @@ namespace Obmevel.Report.IO.CS {
             if(_report.FontSaver != null) {
                 string name = _report.FontSaver.Save(font);
                 if(name != null) {
-                    _writer.WriteLine("Obmevel.Graphics.Font font" + id + " = new Obmevel.Graphics.Font(" + FormatFont(font) + ", " + FormatValue(name) + ");");
+                    _writer.WriteLine("Obmevel.Graphics.Font font" + id + " = new Obmevel.Graphics.Font(" + FormatFont(font) + ", " + FormatValue(EscapeString(name)) + ");");
                     return;
                 }
             }
@@ -673,7 +673,7 @@ namespace Obmevel.Report.IO.CS {
             _writer.WriteLine(objectName + " = new Obmevel.Report.Section.PageNumbering();");
             _writer.WriteLine(objectName + ".Style = style" + _gc.Styles[pn.Style] + ";");
             if(pn.Template != "{0}") {
-                _writer.WriteLine(objectName + ".Template = " + FormatValue(pn.Template) + ";");
+                _writer.WriteLine(objectName + ".Template = " + FormatValue(EscapeString(pn.Template)) + ";");
             }
 
             if(pn.Format != PageNumberFormat.Arabic) {
@@ -969,7 +969,7 @@ namespace Obmevel.Report.IO.CS {
             string parentObjectName = parentSymbol.FullName();
             string objectName = symbol.FullName();
             _writer.WriteLine();
-            _writer.WriteLine("Obmevel.Report.QuickText.IQuickText " + objectName + " = " + parentObjectName + ".AddQuickText(" + FormatValue(text.Content) + ");");
+            _writer.WriteLine("Obmevel.Report.QuickText.IQuickText " + objectName + " = " + parentObjectName + ".AddQuickText(" + FormatValue(EscapeString(text.Content)) + ");");
             if(text.Indent != 0) {
                 _writer.WriteLine(objectName + ".Indent = " + FormatValue(text.Indent) + ";");
             }
@@ -996,7 +996,7 @@ namespace Obmevel.Report.IO.CS {
             _writer.WriteLine();
             _writer.WriteLine("Obmevel.Report.IQuickImage " + objectName + " = " + parentObjectName + ".AddQuickImage(image" + _gc.Images[image.Value] + ");");
             if(image.TransparentColor != null) {
-                _writer.WriteLine(objectName + ".TransparentColor = " + FormatColor(image.TransparentColor) + ";");
+                _writer.WriteLine(objectName + ".TransparentColor = new Obmevel.Graphics.Color(" + FormatColor(image.TransparentColor) + ");");
             }
 
             if(image.Alpha != 1.0F) {
@@ -1045,7 +1045,7 @@ namespace Obmevel.Report.IO.CS {
             symbol.Id++;
             string parentObjectName = _symbols.Peek().FullName();
             string objectName = _symbols.Peek().FullName() + "_" + symbol.FullName();
-            _writer.WriteLine("Obmevel.Report.QuickList.IItem " + objectName + " = " + parentObjectName + ".AddItem(" + FormatValue(item.Content) + ");");
+            _writer.WriteLine("Obmevel.Report.QuickList.IItem " + objectName + " = " + parentObjectName + ".AddItem(" + FormatValue(EscapeString(item.Content)) + ");");
             if(item.KeepSolid) {
                 _writer.WriteLine(objectName + ".KeepSolid = " + FormatValue(true) + ";");
             }
@@ -1258,7 +1258,7 @@ namespace Obmevel.Report.IO.CS {
             }
 
             if(cell.TransparentColor != null) {
-                _writer.WriteLine(objectName + ".TransparentColor = " + FormatColor(cell.TransparentColor) + ";");
+                _writer.WriteLine(objectName + ".TransparentColor = new Obmevel.Graphics.Color(" + FormatColor(cell.TransparentColor) + ");");
             }
 
             if(cell.Alpha != 1.0F) {
@@ -1667,7 +1667,7 @@ namespace Obmevel.Report.IO.CS {
             }
 
             if(image.TransparentColor != null) {
-                _writer.WriteLine(objectName + ".TransparentColor = " + FormatColor(image.TransparentColor) + ";");
+                _writer.WriteLine(objectName + ".TransparentColor = new Obmevel.Graphics.Color(" + FormatColor(image.TransparentColor) + ");");
             }
 
             if(image.Alpha != 1.0F) {
@@ -3036,7 +3036,7 @@ namespace Obmevel.Report.IO.CS {
                         _writer.WriteLine(objectName + ".HyperlinkArea(" + FormatValue(animationReader.ReadFloat()) + ", " + FormatValue(animationReader.ReadFloat()) + ", " + FormatValue(animationReader.ReadFloat()) + ", " + FormatValue(animationReader.ReadFloat()) + ");");
                         break;
                     case 21:
-                        _writer.WriteLine(objectName + ".DrawString(" + FormatValue(animationReader.ReadFloat()) + ", " + FormatValue(animationReader.ReadFloat()) + ", " + FormatValue(animationReader.ReadString()) + ");");
+                        _writer.WriteLine(objectName + ".DrawString(" + FormatValue(animationReader.ReadFloat()) + ", " + FormatValue(animationReader.ReadFloat()) + ", " + FormatValue(EscapeString(animationReader.ReadString())) + ");");
                         break;
                     case 22:
                         _writer.WriteLine(objectName + ".DrawSpacing(" + FormatValue(animationReader.ReadFloat()) + ");");
