@@ -455,9 +455,8 @@ namespace Obmevel.Report.IO.HTML {
 
 				try {
 
-					s = _webClient.OpenRead(u);
+					s = new MemoryStream(_webClient.DownloadData(u));
 					image.InternalImage = System.Drawing.Image.FromStream(s);
-					s.Close();
 					_images.Add(u, image.InternalImage);
 
 				} catch {
@@ -646,8 +645,9 @@ namespace Obmevel.Report.IO.HTML {
 
 						string r = Obmevel.HTML.Utils.GetAttribute(startTag, "size", null);
 
-						if (r != null) {
+						if (r != null && r.Length > 0) {
 
+							try {
 							switch (r[0]) {
 								case '+': {
 									if (r.Length > 1) {
@@ -667,6 +667,9 @@ namespace Obmevel.Report.IO.HTML {
 									_fontSize = System.Convert.ToInt32(r);
 									break;
 								}
+							}
+							} catch (FormatException) {
+							} catch (OverflowException) {
 							}
 
 						}
