@@ -1938,7 +1938,7 @@ namespace Obmevel.Report.IO.Lang
 							{
 								imageName, _provider.FormatValue(imageAtom.Width),
 								_provider.FormatValue(imageAtom.Height), alignment,
-								"hyperlink"
+								hyperlinkName != null ? hyperlinkName : _provider.FormatNull()
 							})));
 						break;
 				}
@@ -2233,6 +2233,7 @@ namespace Obmevel.Report.IO.Lang
 					"Obmevel.Report.IGroup", objectName), _provider.FormatNull());
 			}
 			_provider.WriteStatement(objectName, _provider.FormatMethod(factoryName, "AddGroup"));
+			_provider.WriteStatement(_provider.FormatMethod("stack", "Push", objectName));
 			SaveBlock(group, objectName);
 			SaveLayout(objectName, group.Layout);
 			SaveHorizontalAlignment(objectName, group.HorizontalAlignment);
@@ -2246,9 +2247,9 @@ namespace Obmevel.Report.IO.Lang
 			if (group.Background != null)
 				SaveBackground(objectName, "Background", group.Background, false);
 			// The factory type lets the block collection restore "group" from the stack after
-			// nested containers. Group itself never pushes, though, so the value it restores
-			// belongs to the enclosing container.
+			// nested containers.
 			SaveBlockCollection(group.Content, objectName, "Obmevel.Report.IGroup");
+			_provider.WriteStatement(_provider.FormatMethod("stack", "Pop"));
 		}
 
 		/// <summary>
