@@ -24,25 +24,25 @@ namespace Obmevel.Report.IO.VB
 			IInfo info = _report.Info;
 			_writer.WriteLine();
 			if (!String.IsNullOrEmpty(info.Title))
-				_writer.WriteLine("report.Info.Title = " + FormatValue(info.Title));
+				_writer.WriteLine("report.Info.Title = " + FormatValue(EscapeString(info.Title)));
 			if (!String.IsNullOrEmpty(info.Subject))
-				_writer.WriteLine("report.Info.Subject = " + FormatValue(info.Subject));
+				_writer.WriteLine("report.Info.Subject = " + FormatValue(EscapeString(info.Subject)));
 			if (!String.IsNullOrEmpty(info.Author))
-				_writer.WriteLine("report.Info.Author = " + FormatValue(info.Author));
+				_writer.WriteLine("report.Info.Author = " + FormatValue(EscapeString(info.Author)));
 			if (!String.IsNullOrEmpty(info.Manager))
-				_writer.WriteLine("report.Info.Manager = " + FormatValue(info.Manager));
+				_writer.WriteLine("report.Info.Manager = " + FormatValue(EscapeString(info.Manager)));
 			if (!String.IsNullOrEmpty(info.Company))
-				_writer.WriteLine("report.Info.Company = " + FormatValue(info.Company));
+				_writer.WriteLine("report.Info.Company = " + FormatValue(EscapeString(info.Company)));
 			if (!String.IsNullOrEmpty(info.Creator))
-				_writer.WriteLine("report.Info.Creator = " + FormatValue(info.Creator));
+				_writer.WriteLine("report.Info.Creator = " + FormatValue(EscapeString(info.Creator)));
 			if (!String.IsNullOrEmpty(info.Copyright))
-				_writer.WriteLine("report.Info.Copyright = " + FormatValue(info.Copyright));
+				_writer.WriteLine("report.Info.Copyright = " + FormatValue(EscapeString(info.Copyright)));
 			if (!String.IsNullOrEmpty(info.Category))
-				_writer.WriteLine("report.Info.Category = " + FormatValue(info.Category));
+				_writer.WriteLine("report.Info.Category = " + FormatValue(EscapeString(info.Category)));
 			if (!String.IsNullOrEmpty(info.Keywords))
-				_writer.WriteLine("report.Info.Keywords = " + FormatValue(info.Keywords));
+				_writer.WriteLine("report.Info.Keywords = " + FormatValue(EscapeString(info.Keywords)));
 			if (!String.IsNullOrEmpty(info.Comments))
-				_writer.WriteLine("report.Info.Comments = " + FormatValue(info.Comments));
+				_writer.WriteLine("report.Info.Comments = " + FormatValue(EscapeString(info.Comments)));
 			// Created is always written. Modified is written only when it differs from Created.
 			_writer.WriteLine("report.Info.Created = " + FormatValue(info.Created));
 			if (!info.Modified.Equals(info.Created))
@@ -57,7 +57,7 @@ namespace Obmevel.Report.IO.VB
 
 		private void SaveInfoProperty(KeyValuePair<string, string> property)
 		{
-			_writer.WriteLine("report.Info.AddProperty(" + FormatValue(property.Key) + ", " + FormatValue(property.Value) + ")");
+			_writer.WriteLine("report.Info.AddProperty(" + FormatValue(EscapeString(property.Key)) + ", " + FormatValue(EscapeString(property.Value)) + ")");
 		}
 
 		private void SavePreferences()
@@ -106,9 +106,9 @@ namespace Obmevel.Report.IO.VB
 		private void SavePassword(Obmevel.Report.Preferences.PDF.IPassword password)
 		{
 			if (password.Owner != null)
-				_writer.WriteLine("report.Preferences.PDF.Encryptor.Password.Owner = " + FormatValue(password.Owner));
+				_writer.WriteLine("report.Preferences.PDF.Encryptor.Password.Owner = " + FormatValue(EscapeString(password.Owner)));
 			if (password.User != null)
-				_writer.WriteLine("report.Preferences.PDF.Encryptor.Password.User = " + FormatValue(password.User));
+				_writer.WriteLine("report.Preferences.PDF.Encryptor.Password.User = " + FormatValue(EscapeString(password.User)));
 		}
 
 		private void SavePermissions(Obmevel.Report.Preferences.PDF.IPermissions permissions)
@@ -155,11 +155,11 @@ namespace Obmevel.Report.IO.VB
 				String s = _report.AttachmentSaver.Save(attachment.Content, attachment.Name, attachment.MimeType, attachment.Description);
 				if (s != null)
 				{
-					_writer.WriteLine("report.AttachFile(" + FormatValue(s) + ", " + FormatValue(attachment.Name) + ", " + FormatValue(attachment.MimeType) + ", " + FormatValue(attachment.Description) + ")");
+					_writer.WriteLine("report.AttachFile(" + FormatValue(EscapeString(s)) + ", " + FormatValue(EscapeString(attachment.Name)) + ", " + FormatValue(EscapeString(attachment.MimeType)) + ", " + FormatValue(EscapeString(attachment.Description)) + ")");
 					return;
 				}
 			}
-			_writer.WriteLine("report.AttachFile(" + FormatValue("../Attachments/attachment") + ", " + FormatValue(attachment.Name) + ", " + FormatValue(attachment.MimeType) + ", " + FormatValue(attachment.Description) + ")");
+			_writer.WriteLine("report.AttachFile(" + FormatValue("../Attachments/attachment") + ", " + FormatValue(EscapeString(attachment.Name)) + ", " + FormatValue(EscapeString(attachment.MimeType)) + ", " + FormatValue(EscapeString(attachment.Description)) + ")");
 		}
 
 		private void SaveResources()
@@ -219,11 +219,11 @@ namespace Obmevel.Report.IO.VB
 				String s = _report.ImageSaver.Save(image);
 				if (s != null)
 				{
-					_writer.WriteLine("Dim image" + id + " As Obmevel.Graphics.Image = New Obmevel.Graphics.Image(" + FormatValue(s) + ")");
+					_writer.WriteLine("Dim image" + id + " As Obmevel.Graphics.Image = New Obmevel.Graphics.Image(" + FormatValue(EscapeString(s)) + ")");
 					return;
 				}
 			}
-			_writer.WriteLine("Dim image" + id + " As Obmevel.Graphics.Image = New Obmevel.Graphics.Image(" + FormatValue("../Images/image") + ")");
+			_writer.WriteLine("Dim image" + id + " As Obmevel.Graphics.Image = New Obmevel.Graphics.Image(" + FormatValue("../Images/image" + id) + ")");
 		}
 
 		private void SaveMetafile(Obmevel.Graphics.Metafile metafile, int id)
@@ -233,11 +233,11 @@ namespace Obmevel.Report.IO.VB
 				String s = _report.MetafileSaver.Save(metafile);
 				if (s != null)
 				{
-					_writer.WriteLine("Dim metafile" + id + " As Obmevel.Graphics.Metafile = New Obmevel.Graphics.Metafile(" + FormatValue(s) + ")");
+					_writer.WriteLine("Dim metafile" + id + " As Obmevel.Graphics.Metafile = New Obmevel.Graphics.Metafile(" + FormatValue(EscapeString(s)) + ")");
 					return;
 				}
 			}
-			_writer.WriteLine("Dim metafile" + id + " As Obmevel.Graphics.Metafile = New Obmevel.Graphics.Metafile(" + FormatValue("../Metafiles/metafile") + ")");
+			_writer.WriteLine("Dim metafile" + id + " As Obmevel.Graphics.Metafile = New Obmevel.Graphics.Metafile(" + FormatValue("../Metafiles/metafile" + id) + ")");
 		}
 
 		private void SavePen(Obmevel.Graphics.Pen pen, int id)
@@ -448,7 +448,7 @@ namespace Obmevel.Report.IO.VB
 				String s = _report.FontSaver.Save(font);
 				if (s != null)
 				{
-					_writer.WriteLine("Dim font" + id + " As Obmevel.Graphics.Font = New Obmevel.Graphics.Font(" + FormatFont(font) + ", " + FormatValue(s) + ")");
+					_writer.WriteLine("Dim font" + id + " As Obmevel.Graphics.Font = New Obmevel.Graphics.Font(" + FormatFont(font) + ", " + FormatValue(EscapeString(s)) + ")");
 					return;
 				}
 			}
@@ -555,7 +555,7 @@ namespace Obmevel.Report.IO.VB
 			// The defaults are template "{0}", Decimal format and first number 1. Only differences
 			// are written, but Continue and SkipFirst are always written.
 			if (pn.Template != "{0}")
-				_writer.WriteLine(objectName + ".Template = " + FormatValue(pn.Template));
+				_writer.WriteLine(objectName + ".Template = " + FormatValue(EscapeString(pn.Template)));
 			if (pn.Format != PageNumberFormat.Decimal)
 				_writer.WriteLine(objectName + ".Format = Obmevel.Report.PageNumberFormat." + pn.Format);
 			SavePageNumberAlignment(objectName + ".Alignment", pn.Alignment);
@@ -814,7 +814,7 @@ namespace Obmevel.Report.IO.VB
 			string containerName = peek.FullName();
 			string quickTextName = symbol.FullName();
 			_writer.WriteLine();
-			_writer.WriteLine("Dim " + quickTextName + " As Obmevel.Report.QuickText.IQuickText = " + containerName + ".AddQuickText(" + FormatValue(text.Content) + ")");
+			_writer.WriteLine("Dim " + quickTextName + " As Obmevel.Report.QuickText.IQuickText = " + containerName + ".AddQuickText(" + FormatValue(EscapeString(text.Content)) + ")");
 			if (text.Indent != 0)
 				_writer.WriteLine(quickTextName + ".Indent = " + FormatValue(text.Indent));
 			if (text.Interval != 0)
@@ -879,7 +879,7 @@ namespace Obmevel.Report.IO.VB
 			// Items are named after the list, for example quicklist1_item2. Nothing is pushed,
 			// because items hold only text.
 			string itemName = containerName + "_" + symbol.FullName();
-			_writer.WriteLine("Dim " + itemName + " As Obmevel.Report.QuickList.IItem = " + containerName + ".AddItem(" + FormatValue(item.Content) + ")");
+			_writer.WriteLine("Dim " + itemName + " As Obmevel.Report.QuickList.IItem = " + containerName + ".AddItem(" + FormatValue(EscapeString(item.Content)) + ")");
 			if (item.KeepSolid)
 				_writer.WriteLine(itemName + ".KeepSolid = " + FormatValue(true));
 			if (item.KeepWithNext)
@@ -2609,7 +2609,7 @@ namespace Obmevel.Report.IO.VB
 						_writer.WriteLine(canvasName + ".HyperlinkArea(" + FormatValue(reader.ReadFloat()) + ", " + FormatValue(reader.ReadFloat()) + ", " + FormatValue(reader.ReadFloat()) + ", " + FormatValue(reader.ReadFloat()) + ")");
 						break;
 					case 21:
-						_writer.WriteLine(canvasName + ".DrawString(" + FormatValue(reader.ReadFloat()) + ", " + FormatValue(reader.ReadFloat()) + ", " + FormatValue(reader.ReadString()) + ")");
+						_writer.WriteLine(canvasName + ".DrawString(" + FormatValue(reader.ReadFloat()) + ", " + FormatValue(reader.ReadFloat()) + ", " + FormatValue(EscapeString(reader.ReadString())) + ")");
 						break;
 					case 22:
 						_writer.WriteLine(canvasName + ".DrawSpacing(" + FormatValue(reader.ReadFloat()) + ")");
