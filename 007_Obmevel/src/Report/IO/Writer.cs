@@ -2942,6 +2942,11 @@ namespace Obmevel.Report.IO
 				ProcessBrush(group.GetBackground().Brush);
 				}
 
+			public override void Process(Section.Section section)
+				{
+				ProcessBrush(section.GetBackground().Brush);
+				}
+
 			public override void Process(Obmevel.Report.Grid.Grid grid)
 				{
 				ProcessBrush(grid.GetBackground().Brush);
