@@ -592,6 +592,8 @@ namespace Obmevel.Report.Printing
             if (_indirectBrush != null)
             {
                 brush = BoundIndirectBrush(new Rectangle(x, y, stringWidth, _fontHeight));
+                if (brush == null)
+                    return;
             }
             // A TextBlock cannot add extra space between letters. With char spacing set, each
             // character is placed in its own block, and the next one is advanced by CharWidth,
