@@ -10,10 +10,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class ArcArea : Area
     {
-        private Arc _arc;
+        private Obmevel.Report.Shapes.Arc _arc;
 
 
-        public ArcArea(Arc arc)
+        public ArcArea(Obmevel.Report.Shapes.Arc arc)
         {
             _arc = arc;
         }
