@@ -10,10 +10,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class EllipseArea : Area
     {
-        private Ellipse _ellipse;
+        private Obmevel.Report.Shapes.Ellipse _ellipse;
 
 
-        public EllipseArea(Ellipse ellipse)
+        public EllipseArea(Obmevel.Report.Shapes.Ellipse ellipse)
         {
             _ellipse = ellipse;
         }
