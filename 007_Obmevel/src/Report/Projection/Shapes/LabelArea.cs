@@ -11,10 +11,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class LabelArea : Area
     {
-        private Label _label;
+        private global::Obmevel.Report.Shapes.Label _label;
 
 
-        public LabelArea(Label label)
+        public LabelArea(global::Obmevel.Report.Shapes.Label label)
         {
             _label = label;
         }
