@@ -12,10 +12,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class PathArea : Area
     {
-        private Path _path;
+        private global::Obmevel.Report.Shapes.Path _path;
 
 
-        public PathArea(Path path)
+        public PathArea(global::Obmevel.Report.Shapes.Path path)
         {
             _path = path;
         }
