@@ -10,10 +10,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class PieArea : Area
     {
-        private Pie _pie;
+        private Obmevel.Report.Shapes.Pie _pie;
 
 
-        public PieArea(Pie pie)
+        public PieArea(Obmevel.Report.Shapes.Pie pie)
         {
             _pie = pie;
         }
