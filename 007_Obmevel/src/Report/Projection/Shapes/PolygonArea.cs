@@ -10,10 +10,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class PolygonArea : Area
     {
-        private Polygon _polygon;
+        private Obmevel.Report.Shapes.Polygon _polygon;
 
 
-        public PolygonArea(Polygon polygon)
+        public PolygonArea(Obmevel.Report.Shapes.Polygon polygon)
         {
             _polygon = polygon;
         }
