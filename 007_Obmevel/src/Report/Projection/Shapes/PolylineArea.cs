@@ -10,10 +10,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class PolylineArea : Area
     {
-        private Polyline _polyline;
+        private Obmevel.Report.Shapes.Polyline _polyline;
 
 
-        public PolylineArea(Polyline polyline)
+        public PolylineArea(Obmevel.Report.Shapes.Polyline polyline)
         {
             _polyline = polyline;
         }
