@@ -10,7 +10,7 @@ namespace Obmevel.Report.Projection.Tree
     /// </summary>
     class NodeComposition : Composition
     {
-        private Node _node;
+        private Obmevel.Report.Tree.Node _node;
         private Point _pointA;
         private Point _pointB;
         private bool _drawLineA;
@@ -18,7 +18,7 @@ namespace Obmevel.Report.Projection.Tree
         private bool _drawLineC;
 
 
-        public NodeComposition(Node node)
+        public NodeComposition(Obmevel.Report.Tree.Node node)
         {
             _node = node;
             _pointA = new Point();
@@ -91,12 +91,12 @@ namespace Obmevel.Report.Projection.Tree
                     yc = ya + comp.Top + comp.PointB.Y;
                     if (comp.DrawLineB)
                     {
-                        if (_node.Lines.Pen != null)
+                        if (_node.GetTree().GetLines().Pen != null)
                         {
-                            graphics.Pen = _node.Lines.Pen;
+                            graphics.Pen = _node.GetTree().GetLines().Pen;
                             // Starting half a pen width left of the trunk makes the branch overlap
                             // the trunk fully, with no gap at the corner.
-                            graphics.DrawLine(xb - _node.Lines.Pen.Width/2, yc, xc, yc);
+                            graphics.DrawLine(xb - _node.GetTree().GetLines().Pen.Width/2, yc, xc, yc);
                         }
                         // Without line C the trunk stops at the last child whose branch was drawn.
                         ly = yc;
@@ -113,9 +113,9 @@ namespace Obmevel.Report.Projection.Tree
 
             if (_drawLineA)
             {
-                if (_node.Lines.Pen != null)
+                if (_node.GetTree().GetLines().Pen != null)
                 {
-                    graphics.Pen = _node.Lines.Pen;
+                    graphics.Pen = _node.GetTree().GetLines().Pen;
                     // The trunk is drawn last, from PointA down to the lowest point reached, over
                     // whatever the children drew.
                     graphics.DrawLine(xb, yb, xb, ly);
