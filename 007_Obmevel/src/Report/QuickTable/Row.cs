@@ -326,6 +326,9 @@ namespace Obmevel.Report.QuickTable
 						_state = MeasureState.FreshBreak;
 						return MeasureResult.BreakBefore;
 					}
+					composition.SaveScene();
+					composition.Scene.Top += composition.ActiveHeight;
+					composition.Scene.Height = composition.ResidualHeight;
 					_state = MeasureState.Flush;
 				}
 				else{
