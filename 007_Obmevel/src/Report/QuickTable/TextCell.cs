@@ -235,6 +235,7 @@ namespace Obmevel.Report.QuickTable
 							{
 								//бросим все строки, будем рисовать то что есть
 								area.Lines.Clear();
+								marker = _marker;
 								QuickText.QuickText.ComposeBody(area, graphics, _units, _indent, _interval, ref marker, true);
 							}
 							else
