@@ -436,12 +436,13 @@ namespace Obmevel.Report.Repeater {
         }
 
         public override void Reset() {
-            // A template held over from a split record is reset, and layout restarts from the
-            // first record.
+            // A template held over from a split record is reset and released, and layout restarts
+            // from the first record.
             if (_binding != null && _template != null) {
                 _template.Reset();
             }
 
+            _template = null;
             _marker = 0;
             base.Reset();
         }
