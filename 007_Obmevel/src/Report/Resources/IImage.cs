@@ -15,6 +15,6 @@ namespace Obmevel.Report.Resources
 
   Stream Stream { get; set; }
 
-  Image Value { get; set; }
+  System.Drawing.Image Value { get; set; }
  }
 }
