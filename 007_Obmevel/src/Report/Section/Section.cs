@@ -722,7 +722,7 @@ namespace Obmevel.Report.Section
 					{
 						// The run is moved to the next page when the element that overflowed is
 						// itself chained or placed nothing.
-						if((element is IChain&&((IChain)element).KeepWithNext)||status==MeasureResult.None)
+						if(keep!=start&&((element is IChain&&((IChain)element).KeepWithNext)||status==MeasureResult.None))
 						{
 							//Reset measured elements in keep section.
 							for(int e=keep;e<=i;_content[e++].Reset());
@@ -737,6 +737,7 @@ namespace Obmevel.Report.Section
 							keep=-1;
 							Projection.Composition.Rollback(composition,keepMark);
 						}
+						keep=-1;
 					}
 
 					//Align composition.
