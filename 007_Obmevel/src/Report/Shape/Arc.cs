@@ -56,6 +56,7 @@ public class Arc : Element, IArc
 								_height = height;
 								_startAngle = startAngle;
 								_endAngle = endAngle;
+								_type = ElementType.Arc;
 				}
 #endregion
 
