@@ -40,6 +40,7 @@ namespace Obmevel.Report.Shape
 			_height = height;
 			_startAngle = startAngle;
 			_endAngle = endAngle;
+			_type = ElementType.Chord;
 		}
 
 		/// <summary>
