@@ -134,7 +134,7 @@ public class CommandCollection : ICommandCollection
         // With a growth step of 0 the capacity doubles (10 becomes 20); otherwise the step is
         // added (10 with a step of 5 becomes 15).
         if (_growCapacity == 0) {
-            _capacity += _capacity;
+            _capacity += (_capacity > 0) ? _capacity : 1;
         }
         else {
             _capacity += _growCapacity;
