@@ -32,6 +32,7 @@ namespace Obmevel.Report.Shape
 			_x = x;
 			_y = y;
 			_source = source;
+			_type = ElementType.Figure;
 		}
 
 		/// <summary>
