@@ -39,6 +39,7 @@ namespace Obmevel.Report.Shape
 			_y1 = y1;
 			_x2 = x2;
 			_y2 = y2;
+			_type = ElementType.Line;
 		}
 
 		/// <summary>
