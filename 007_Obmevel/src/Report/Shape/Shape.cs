@@ -163,8 +163,8 @@ namespace Obmevel.Report.Shape
 						break;
 
 					// Reached on the call after a BreakBefore. On a flush the shape is created
-					// without checking the room again. Otherwise the room is checked again on the
-					// new area.
+					// without checking the room again. Otherwise the shape is placed on the new
+					// area even if it does not fit there.
 					case Obmevel.Report.Measuring.State.FreshBreak:
 						_freshBreak   = true;
 						_measureState = Obmevel.Report.Measuring.State.CheckOffset;
@@ -181,7 +181,7 @@ namespace Obmevel.Report.Shape
 						if (null != _spacings)
 							hei += _spacings.Top + _spacings.Bottom;
 
-						if (composition.ResidualHeight < hei)
+						if (!_freshBreak && composition.ResidualHeight < hei)
 						{
 							_measureState = Obmevel.Report.Measuring.State.FreshBreak;
 							// Returning here leaves _measured unchanged and keeps the state at
