@@ -319,6 +319,12 @@ namespace Obmevel.Report.Table
 									_state = MeasureState.FreshBreak;
 									return MeasureResult.BreakBefore;
 								}
+								composition.SaveScene();
+								composition.Scene.Top += composition.ActiveHeight
+									+ _spacings.Top;
+								composition.Scene.Height = composition
+									.ResidualHeight - _spacings.Top
+									- _spacings.Bottom;
 								_state = MeasureState.Flush;
 							}
 							else
