@@ -71,10 +71,10 @@ namespace Obmevel.Report.Target
 
 		private void Grow()
 		{
-			// With no grow step set, the capacity doubles, for example 10 to 20. Otherwise it
-			// grows by the step.
+			// With no grow step set, the capacity doubles, for example 10 to 20, or becomes 1 from
+			// 0. Otherwise it grows by the step.
 			if ( _growCapacity == 0 )
-				_capacity += _capacity;
+				_capacity += ( _capacity > 0 ) ? _capacity : 1;
 			else
 				_capacity += _growCapacity;
 
