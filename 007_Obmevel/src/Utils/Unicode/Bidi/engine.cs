@@ -673,9 +673,9 @@ namespace Obmevel.Utils.Unicode.Bidi
 
 		void Grow()
 		{
-			// Doubling the capacity; a zero capacity would stay zero, so Grow assumes a non-empty
-			// starting buffer.
-			_capacity <<= 1;
+			// Doubling the capacity; a zero capacity grows to one so an empty buffer can still
+			// take an insert.
+			_capacity = Math.Max(1, _capacity << 1);
 
 			T[] buf = new T[_capacity];
 
