@@ -7,7 +7,7 @@ namespace Obmevel.Wrappers.GDIPlus
 	{
 		private WeakReference _pen;
 
-		public Pen(System.Drawing.Pen pen) : base(new Color(pen.Color), pen.Width, GetDashStyle(pen.DashStyle), pen.DashPattern, GetLineCap(pen.StartCap), GetLineJoin(pen.LineJoin), pen.MiterLimit)
+		public Pen(System.Drawing.Pen pen) : base(new Color(pen.Color), pen.Width, GetDashStyle(pen.DashStyle), pen.DashStyle == System.Drawing.Drawing2D.DashStyle.Solid ? null : pen.DashPattern, GetLineCap(pen.StartCap), GetLineJoin(pen.LineJoin), pen.MiterLimit)
 		{
 			_pen = new WeakReference(pen);
 		}
