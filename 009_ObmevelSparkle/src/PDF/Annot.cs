@@ -3,6 +3,7 @@ using System.Collections.Generic;
 
 using Obmevel.Sparkle.Graphics;
 using Obmevel.Sparkle.PDF.Atoms;
+using Rectangle = Obmevel.Sparkle.Graphics.Rectangle;
 
 namespace Obmevel.Sparkle.PDF
 {
