@@ -13,8 +13,8 @@ namespace Obmevel.Sparkle.PDF
         public CIDSet()
             : base()
         {
-            // 4096 bytes cover 32768 codes; codes at 32768 or above, or negative, overflow the
-            // array.
+            // 4096 bytes cover 32768 codes; SetFlag grows the array for higher codes, and
+            // negative codes overflow it.
             _map = new byte[4096];
         }
 
@@ -26,6 +26,7 @@ namespace Obmevel.Sparkle.PDF
             int b = code / 8;
             int m = code % 8;
             int bf = 128 >> m;
+            if (b >= _map.Length) System.Array.Resize(ref _map, b + 1);
             _map[b] = (byte)(_map[b] | bf);
         }
 
