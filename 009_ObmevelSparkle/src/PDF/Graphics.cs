@@ -813,9 +813,10 @@ namespace Obmevel.Sparkle.PDF
             }
             else
             {
-                // With no colour or pattern, the cached fill colour is cleared. Callers then skip
-                // the Fill flag.
+                // With no colour or pattern, the cached fill colour and pattern are cleared.
+                // Callers then skip the Fill flag.
                 _fillColor = null;
+                _fillPattern = null;
                 _applyFillColor = false;
                 return;
             }
