@@ -98,6 +98,7 @@ namespace Obmevel.Sparkle.PDF
                 {
                     // Decoding and the pixel loop stay inside the lock because SetSource reads the
                     // shared stream.
+                    stream.Position = 0;
                     bitmapImage.SetSource(stream);
                     System.Windows.Media.Imaging.WriteableBitmap writeableBitmap = new System.Windows.Media.Imaging.WriteableBitmap(bitmapImage);
                     int w = writeableBitmap.PixelWidth;
@@ -126,6 +127,7 @@ namespace Obmevel.Sparkle.PDF
                     byte[] maskBuffer = new byte[w * h];
                     bool hasMask = false;
                     bool hasMaskColor = false;
+                    int maskIndex = 0;
                     System.Windows.Media.Color maskColor = System.Windows.Media.Colors.Transparent;
 
                     int bufferPosition = 0;
@@ -197,6 +199,11 @@ namespace Obmevel.Sparkle.PDF
                                 {
                                     hasMask = true;
                                     maskColor = pixel;
+                                    maskIndex = index;
+                                    if (pixel.A != 0)
+                                    {
+                                        hasMaskColor = true;
+                                    }
                                 }
                                 else
                                 {
@@ -211,6 +218,25 @@ namespace Obmevel.Sparkle.PDF
                             // mask needs a complete grayscale plane.
                             maskBuffer[maskPosition++] = pixel.A;
                             index++;
+                        }
+                    }
+
+                    // An opaque pixel with the same converted colour as the key would be hidden by
+                    // the key, so a soft mask is used instead.
+                    if (hasMask && !hasMaskColor)
+                    {
+                        int size = buffer.Length / (w * h);
+                        for (int i = 0; i < w * h && !hasMaskColor; i++)
+                        {
+                            if (maskBuffer[i] == 255)
+                            {
+                                int same = 0;
+                                while (same < size && buffer[i * size + same] == buffer[maskIndex * size + same])
+                                {
+                                    same++;
+                                }
+                                hasMaskColor = same == size;
+                            }
                         }
                     }
 
@@ -239,7 +265,7 @@ namespace Obmevel.Sparkle.PDF
 
                     dictionary.Add(new Obmevel.Sparkle.PDF.Atoms.Name("BitsPerComponent"), new Obmevel.Sparkle.PDF.Atoms.Integer(8));
 
-                    // A soft mask is written when transparent pixels differ; the mask content
+                    // A soft mask is written when a single colour key cannot describe the transparency; the mask content
                     // holds the raw alpha plane.
                     if (hasMaskColor)
                     {
