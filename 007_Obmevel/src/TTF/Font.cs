@@ -463,7 +463,7 @@ namespace Obmevel.TTF
                 Reader reader = new Reader(_stream);
                 _stream.Position = tagGlyf;
 
-                for (int i = 0, l = glyphs.Count; i < l; i++)
+                for (int i = 0; i < glyphs.Count; i++)
                 {
                     ushort id = glyphs[i];
 
