@@ -64,10 +64,10 @@ namespace Obmevel.Sparkle.TTF
 						reader.Stream.Position = dirs[Defs.TagName].Offset;
 						Name name = new Name();
 						name.Load(reader);
-						// Name ID 6 is the face's name; empty names are skipped and never match.
-						if (name.Names[6].Length > 0)
+						// Name ID 1 is the face's family name; empty names are skipped and never match.
+						if (name.Names[1].Length > 0)
 						{
-							string str = name.Names[6];
+							string str = name.Names[1];
 							if (font.Name == str)
 							{
 								stream = new MemoryStream();
