@@ -63,7 +63,7 @@ namespace Obmevel.TTF
     {
       // Each call returns a new buffer, zero-filled before the read.
       byte[] buffer = new byte[size];
-      _stream.Read(buffer, 0, size);
+      ReadBlock(buffer, 0, size);
       return buffer;
     }
 
@@ -94,7 +94,14 @@ namespace Obmevel.TTF
     /// <param name="size">size of data block</param>
     public void ReadBlock(byte[] buffer, int offset, int size)
     {
-      _stream.Read(buffer, offset, size);
+      while (size > 0)
+      {
+        int read = _stream.Read(buffer, offset, size);
+        if (read <= 0)
+          break;
+        offset += read;
+        size -= read;
+      }
     }
 
     #endregion
