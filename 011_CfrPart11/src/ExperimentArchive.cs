@@ -89,6 +89,7 @@ namespace CfrPart11
             // zip experiment as long as not an exception occurs
             // prompt user to close file if an IOException occurs
             bool keepTrying = false;
+            long entryStart = zipStream.Position;
             while (keepTrying == false)
             {
                 try
@@ -102,8 +103,12 @@ namespace CfrPart11
                 }
                 catch (IOException ioEx)
                 {
-                    MessageBox.Show(ioEx.Message, Resources.ProgramName, MessageBoxButtons.OK, MessageBoxIcon.Error,
-                        MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly);
+                    if (zipStream.Position != entryStart ||
+                        MessageBox.Show(ioEx.Message, Resources.ProgramName, MessageBoxButtons.RetryCancel, MessageBoxIcon.Error,
+                        MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly) != DialogResult.Retry)
+                    {
+                        throw;
+                    }
                 }
             }
         }
