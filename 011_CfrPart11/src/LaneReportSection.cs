@@ -307,6 +307,7 @@ namespace CfrPart11
             int channelIndex = 1;
             bool laneQuantityAdded = false;
             string strQuantLaneCnt = string.Empty;
+            bool inComponent = false;
             bool find = false;
             // The loop condition tests find only after Read has already advanced, so reaching
             // NumberOfRefLaneChanges ends the lane read one node past it; everything for this lane
@@ -329,11 +330,19 @@ namespace CfrPart11
                                 }
                             }
                             break;
+                        case "Component":
+                            inComponent = true;
+                            break;
+                        case "WidthEdited":
+                            inComponent = false;
+                            break;
                         case "Height":
-                            AddGridRow(summaryGrid, "Height:", GetElementValue(reader));
+                            if (!inComponent)
+                                AddGridRow(summaryGrid, "Height:", GetElementValue(reader));
                             break;
                         case "Width":
-                            AddGridRow(summaryGrid, "Width:", GetElementValue(reader));
+                            if (!inComponent)
+                                AddGridRow(summaryGrid, "Width:", GetElementValue(reader));
                             break;
                         case "LaneCall":
                             {
@@ -475,12 +484,9 @@ namespace CfrPart11
                             AddChannelHeader(bandDetectGrid, channelIndex);
                             channelIndex++;
                             string temp = GetElementValue(reader);
-                            // A minimum slope of 65535 means automatic detection is off; once
-                            // false, autoBand stays false for every later channel of this lane.
-                            if (temp == Convert.ToString(65535, CultureInfo.InvariantCulture))
-                            {
-                                autoBand = false;
-                            }
+                            // A minimum slope of 65535 means automatic detection is off for this
+                            // channel.
+                            autoBand = temp != Convert.ToString(65535, CultureInfo.InvariantCulture);
 
                             if (autoBand)
                             {
