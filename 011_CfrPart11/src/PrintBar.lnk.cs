@@ -245,7 +245,10 @@ namespace CfrPart11
 				}
 
 				double zoom_Value = Convert.ToDouble (zoom_Text, CultureInfo.InvariantCulture) / 100;
-				previewControl.Zoom = zoom_Value;
+				if (zoom_Value > 0)
+				{
+					previewControl.Zoom = zoom_Value;
+				}
 			}
 		}
 
@@ -316,7 +319,11 @@ namespace CfrPart11
 
 		private void tsbNextPage_Click (object sender, EventArgs e)
 		{
-			int i = Convert.ToInt32 (tstxtPageNo.Text, CultureInfo.InvariantCulture);
+			int i;
+			if (!int.TryParse (tstxtPageNo.Text, NumberStyles.Integer, CultureInfo.InvariantCulture, out i))
+			{
+				return;
+			}
 			++i;
 			tstxtPageNo.Text = i.ToString (CultureInfo.CurrentCulture);
 			checkButtons();
@@ -324,7 +331,11 @@ namespace CfrPart11
 
 		private void tsbPrevPage_Click (object sender, EventArgs e)
 		{
-			int i = Convert.ToInt32 (tstxtPageNo.Text, CultureInfo.InvariantCulture);
+			int i;
+			if (!int.TryParse (tstxtPageNo.Text, NumberStyles.Integer, CultureInfo.InvariantCulture, out i))
+			{
+				return;
+			}
 			--i;
 			tstxtPageNo.Text = i.ToString (CultureInfo.InvariantCulture);
 			checkButtons();
