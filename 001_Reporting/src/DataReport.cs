@@ -302,6 +302,10 @@ namespace Reporting
         /// </summary>
         protected static string GetElementValue(XmlTextReader reader)
         {
+            if (reader.IsEmptyElement)
+            {
+                return null;
+            }
             while (reader.Read())
             {
                 if (reader.NodeType == XmlNodeType.Text)
