@@ -248,6 +248,11 @@ namespace CfrPart11
         ///</summary>
         protected static string GetElementValue( XmlTextReader reader )
         {
+            if( reader.IsEmptyElement )
+            {
+                return null;
+            }
+
             while ( reader.Read( ) )
             {
                 if( reader.NodeType == XmlNodeType.Text )
