@@ -33,6 +33,9 @@ namespace Reporting.Tests
                     Assert.Matches("Approval Status: +Unapproved", text);
                     Assert.Equal(3, Regex.Matches(ReportFolder.PdfText(pdf, page, raw: true), "Unapproved").Count);
                 }
+
+                // An empty element, as many writers emit, leaves the next element its own value.
+                Assert.Equal(1, folder.ParsedParameters("<ApprovedVersion/><Approved>1</Approved>").ApprovedValue);
             }
         }
 
