@@ -145,6 +145,7 @@ namespace CfrPart11.Tests
                 form.Show();
                 int pages = 0;
                 string title = null;
+                System.Exception error = null;
                 Ui.Answering(preview =>
                 {
                     var bar = preview.Controls.OfType<PrintBar>().Single();
@@ -155,11 +156,15 @@ namespace CfrPart11.Tests
                         pages = Ui.Get<int>(bar, "noOfPages");
                     }
                     title = preview.Text;
+                    // An emptied page box and a zoom of 0 are passed over.
+                    Ui.Get<ToolStripTextBox>(bar, "tstxtPageNo").Text = string.Empty;
+                    error = Record.Exception(() => { Ui.Call(bar, "tsbNextPage_Click", null, null); bar.Zoom = 0; });
                     preview.Close();
                 }, () => Ui.Call(form, "PrintPreview_Click", null, null));
 
                 Assert.Equal(1, pages);
                 Assert.Equal("History of gel1.tif", title);
+                Assert.Null(error);
             }
         }
     }
