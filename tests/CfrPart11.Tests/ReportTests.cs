@@ -70,6 +70,8 @@ namespace CfrPart11.Tests
             Assert.Contains("Reference Lane Audit Report: gel1.tif - Marker A", text);
             Assert.Contains("Lane Audit Report: gel1.tif - Lane 1", text);
             Assert.Contains("Lane Audit Report: gel1.tif - Lane 2", text);
+            // Lane 2's empty MatchedRefLaneName adds no row; only lane 1 names its reference lane.
+            Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(text, "Matched Reference Lane:").Count);
             Assert.Contains("Page 4 of 4", text);
             Assert.Contains("1 out of 1", text);
             Assert.Contains("Not Approved", text);
