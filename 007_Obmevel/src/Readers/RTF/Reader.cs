@@ -150,8 +150,8 @@ namespace Obmevel.Readers.RTF
             _keywords.Add("ql", new FlagKeyword(76, Target.ParagraphProperties));
             _keywords.Add("qr", new FlagKeyword(77, Target.ParagraphProperties));
             _keywords.Add("qd", new FlagKeyword(78, Target.ParagraphProperties));
-            _keywords.Add("li", new ValueKeyword(80, Target.ParagraphProperties, 0));
-            _keywords.Add("fi", new ValueKeyword(79, Target.ParagraphProperties, 0));
+            _keywords.Add("li", new ValueKeyword(79, Target.ParagraphProperties, 0));
+            _keywords.Add("fi", new ValueKeyword(80, Target.ParagraphProperties, 0));
             _keywords.Add("ri", new ValueKeyword(81, Target.ParagraphProperties, 0));
             _keywords.Add("row", new SymbolKeyword(82, Target.TableProperties));
             _keywords.Add("cell", new SymbolKeyword(83, Target.TableProperties));
