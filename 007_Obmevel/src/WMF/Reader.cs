@@ -42,8 +42,7 @@ namespace Obmevel.WMF
         public byte[] ReadBlock(int size)
         {
             byte[] buffer = new byte[size];
-            // The read count is ignored, so a short stream leaves the tail of the buffer zero.
-            _stream.Read(buffer, 0, size);
+            ReadBlock(buffer, 0, size);
             return buffer;
         }
         public void ReadBlock(byte[] buffer)
@@ -56,7 +55,14 @@ namespace Obmevel.WMF
         }
         public void ReadBlock(byte[] buffer, int offset, int size)
         {
-            _stream.Read(buffer, offset, size);
+            while (size > 0)
+            {
+                int read = _stream.Read(buffer, offset, size);
+                if (read <= 0)
+                    break;
+                offset += read;
+                size -= read;
+            }
         }
 
         public ushort ReadUShort()
