@@ -46,6 +46,10 @@ namespace Obmevel.Tests
             string info = Poppler("pdfinfo", "-upw reader \"" + file + "\"", out exitCode);
             Assert.Contains("Sealed title \u00e9", info);
             Assert.Contains("algorithm:RC4", info);
+            // With no owner password the user password stands for it, as the standard says.
+            report.Preferences.PDF.Encryptor.Password.Owner = null;
+            report.Publish(file, FileFormat.PDF);
+            Assert.Contains("Sealed content", Poppler("pdftotext", "-opw reader \"" + file + "\" -", out exitCode));
             File.Delete(file);
         }
 

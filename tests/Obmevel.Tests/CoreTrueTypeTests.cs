@@ -33,6 +33,8 @@ namespace Obmevel.Tests
             // its components along.
             active.Add(font.GlyphId('H'));
             active.Add(font.GlyphId('\u00C4'));
+            // Ѐ is made of È, itself a composite of E and the grave.
+            active.Add(font.GlyphId('\u0400'));
             // With the name, OS/2 and post tables kept, as LEAF embeds it, the subset reads back as
             // a font; PDF leaves those tables out.
             var subset = font.Subset(active, true, true);
@@ -44,6 +46,7 @@ namespace Obmevel.Tests
             Assert.NotNull(small.GlyphBox('H'));
             Assert.NotNull(small.GlyphBox('\u00C4'));
             Assert.NotNull(small.GlyphBox('A'));
+            Assert.NotNull(small.GlyphBox('E'));
             Assert.Null(small.GlyphBox('Z'));
             Assert.True(active.Contains(font.GlyphId('A')));
             Assert.True(active.Contains(0));
