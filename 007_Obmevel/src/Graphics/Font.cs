@@ -124,7 +124,7 @@ public class Font
 				length = (int)Stream.Length;
 				memoryFont = new byte[length];
 				Stream.Position = 0;
-				Stream.Read(memoryFont, 0, length);
+				new Obmevel.TTF.Reader(Stream).ReadBlock(memoryFont, 0, length);
 			}
 			IntPtr pMF = System.Runtime.InteropServices.Marshal
 					.AllocHGlobal(System.Runtime.InteropServices.Marshal.SizeOf(typeof(byte)) * length);
