@@ -537,7 +537,6 @@ namespace Obmevel.Readers.RTF
 						{
 							_imageStream.Position = 0;
                             System.Drawing.Image image = System.Drawing.Image.FromStream(_imageStream);
-							_imageStream.Close();
 
                             Obmevel.Graphics.Image obmevelImage;
 
