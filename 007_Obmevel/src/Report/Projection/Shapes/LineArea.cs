@@ -10,10 +10,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class LineArea : Area
     {
-        private Line _line;
+        private Obmevel.Report.Shapes.Line _line;
 
 
-        public LineArea(Line line)
+        public LineArea(Obmevel.Report.Shapes.Line line)
         {
             _line = line;
         }
