@@ -11,10 +11,10 @@ namespace Obmevel.Report.Projection.Shapes
     /// </summary>
     class RectangleArea : Area
     {
-        private Rectangle _rectangle;
+        private Obmevel.Report.Shapes.Rectangle _rectangle;
 
 
-        public RectangleArea(Rectangle rectangle)
+        public RectangleArea(Obmevel.Report.Shapes.Rectangle rectangle)
         {
             _rectangle = rectangle;
         }
