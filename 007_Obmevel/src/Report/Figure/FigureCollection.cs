@@ -28,7 +28,6 @@ namespace Obmevel.Report.Figure {
     public FigureCollection(int capacity) {
       _capacity = capacity;
       // Zero means double the capacity on each Grow; a positive value grows by that fixed amount.
-      // The initial capacity must be above zero.
       _growCapacity = 0; // double
       _buffer = new IFigure[capacity];
       _size = 0;
@@ -64,7 +63,7 @@ namespace Obmevel.Report.Figure {
     private void Grow() {
       // assert growCapacity >= 0
       if (_growCapacity == 0) {
-        _capacity += _capacity;
+        _capacity += _capacity > 0 ? _capacity : 1;
       } else {
         _capacity += _growCapacity;
       }
