@@ -27,7 +27,6 @@ namespace Obmevel.Report.Bookmark {
     public LevelCollection(int capacity) {
       _capacity = capacity;
       // Zero means double the capacity on each Grow; a positive value grows by that fixed amount.
-      // The initial capacity must be above zero for doubling to add room.
       _growCapacity = 0; // double
       _buffer = new ILevel[capacity];
       _size = 0;
@@ -63,7 +62,7 @@ namespace Obmevel.Report.Bookmark {
     private void Grow() {
       // assert growCapacity >= 0
       if (_growCapacity == 0) {
-        _capacity += _capacity;
+        _capacity += _capacity > 0 ? _capacity : 1;
       } else {
         _capacity += _growCapacity;
       }
