@@ -29,7 +29,6 @@ namespace Obmevel.Report.Bookmark {
       _owner = null;
       _capacity = capacity;
       // Zero means double the capacity on each Grow; a positive value grows by that fixed amount.
-      // The initial capacity must be above zero, because doubling zero stays zero.
       _growCapacity = 0; // double
       _buffer = new IBookmark[capacity];
       _size = 0;
@@ -77,7 +76,7 @@ namespace Obmevel.Report.Bookmark {
     private void Grow() {
       // assert growCapacity >= 0
       if (_growCapacity == 0) {
-        _capacity += _capacity;
+        _capacity += _capacity > 0 ? _capacity : 1;
       } else {
         _capacity += _growCapacity;
       }
