@@ -54,7 +54,7 @@ namespace Obmevel.Report.Text.Blocks
 		{
 			if (_growCapacity == 0)
 			{
-				_capacity += _capacity;
+				_capacity += _capacity > 0 ? _capacity : 1;
 			}
 			else
 			{
