@@ -12,6 +12,6 @@ namespace Obmevel.Report.Resources
  {
   string Name { get; set; }
 
-  Color Value { get; set; }
+  System.Drawing.Color Value { get; set; }
  }
 }
