@@ -18,9 +18,9 @@ namespace Obmevel.Report.Resources
   IFont AddFont();
   IFont AddFont(string fileName, string name, FontStyle style);
   IImage AddImage();
-  IImage AddImage(string source, Stream stream, Image value);
+  IImage AddImage(string source, Stream stream, System.Drawing.Image value);
   IColor AddColor();
-  IColor AddColor(string name, Color value);
+  IColor AddColor(string name, System.Drawing.Color value);
 
   IFont GetFont(string name);
   /// <summary>
