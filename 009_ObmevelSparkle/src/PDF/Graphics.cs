@@ -4,6 +4,7 @@ using Obmevel.Sparkle.Graphics;
 using Obmevel.Sparkle.PDF.Atoms;
 using Obmevel.Sparkle.PDF.Operators;
 using Obmevel.Sparkle.Utils;
+using Rectangle = Obmevel.Sparkle.Graphics.Rectangle;
 
 namespace Obmevel.Sparkle.PDF
 {
