@@ -3,6 +3,7 @@ using System.IO;
 using Obmevel.Sparkle.Graphics;
 using Obmevel.Sparkle.PDF.Atoms;
 using Obmevel.Sparkle.PDF.Operators;
+using Rectangle = Obmevel.Sparkle.PDF.Atoms.Rectangle;
 
 namespace Obmevel.Sparkle.PDF
 {
