@@ -225,6 +225,7 @@ namespace Obmevel.Report.QuickList
 						// is composed again in forced mode, so the page makes progress.
 						if(_freshBreak && result == MeasureResult.BreakBefore){
 							paragraph.Lines.Clear();
+							pos = _marker;
 							QuickText.QuickText.ComposeBody(paragraph, graphics, _units, 0, 0, ref pos, true);
 						}
 						else{
