@@ -72,9 +72,9 @@ namespace Obmevel.TTF
 						reader.Stream.Position = dirs[Defs.TagName].Offset;
 						Name name = new Name();
 						name.Load(reader);
-						if (name.Names[6].Length > 0) {
-							string psName = name.Names[6];
-							if (font.Name == psName && TablesInRange(dirs.Values, original.Length)) {
+						if (name.Names[1].Length > 0) {
+							string familyName = name.Names[1];
+							if (font.Name == familyName && TablesInRange(dirs.Values, original.Length)) {
 								stream = new MemoryStream();
 								Writer writer = new Writer(stream);
 
