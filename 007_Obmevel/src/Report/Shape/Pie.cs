@@ -39,6 +39,7 @@ namespace Obmevel.Report.Shape
 			_height = height;
 			_startAngle = startAngle;
 			_endAngle = endAngle;
+			_type = ElementType.Pie;
 		}
 		
 		/// <summary>
