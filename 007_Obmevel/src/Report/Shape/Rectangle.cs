@@ -40,6 +40,7 @@ namespace Obmevel.Report.Shape
 			_y = y;
 			_width = width;
 			_height = height;
+			_type = ElementType.Rectangle;
 		}
 		
 		/// <summary>
