@@ -39,6 +39,7 @@ namespace Obmevel.Report.Shape
 			_height = height;
 			_ew = ew;
 			_eh = eh;
+			_type = ElementType.RoundRect;
 		}
 		
 		/// <summary>
