@@ -914,6 +914,7 @@ namespace Obmevel.Express
 						{
 							this._writer.WriteEndElement();
 							blockOpened = false;
+							linkState = true;
 						}
 						this._writer.WriteStartElement("Link");
 						this.SetAttribute("Reference", hyperlink.Reference);
