@@ -72,6 +72,24 @@ namespace Obmevel.Tests
             {
                 File.Delete(file);
             }
+
+            // A linked run in the style of the run before it keeps that style, and a landscape
+            // page published alone comes out wider than high.
+            var report = new Express.Report();
+            var page = report.AddPage();
+            var bold = new Express.Style(new ArialBold(14), Brushes.Black);
+            var linked = page.AddText();
+            linked.AddContent("Bold ", bold);
+            linked.AddContent("link", bold, new Express.Hyperlink("http://example.com"));
+            string link = "<Link Reference=\"http://example.com\"><Block Style=\"Style2\">link</Block></Link>";
+            Assert.Contains(link, Save(report));
+            var exported = new StringWriter();
+            report.Export(exported);
+            Assert.Contains(link, exported.ToString());
+            page.Orientation = Report.Orientation.Landscape;
+            var pdf = new MemoryStream();
+            page.Publish(pdf, FileFormat.PDF);
+            Assert.Contains("/MediaBox [ 0 0 792 612 ]", Encoding.ASCII.GetString(pdf.ToArray()));
         }
 
         [Fact]

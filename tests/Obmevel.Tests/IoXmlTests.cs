@@ -135,6 +135,12 @@ namespace Obmevel.Tests
             Assert.Contains("Canvas words", text);
             Assert.Contains("Child node", text);
             Assert.Contains("Right column", text);
+
+            // A section's texture background is saved with its image.
+            var textured = new Report.Report();
+            var pixel = new Obmevel.Graphics.Image(new MemoryStream(Convert.FromBase64String(RedPixel)));
+            textured.AddSection().Background = new Background(new TextureBrush(pixel));
+            Assert.Contains("Source=\"Image1\"", Save(textured));
         }
 
         [Fact]

@@ -96,6 +96,16 @@ namespace Obmevel.Tests
             Assert.DoesNotContain("Heading", pages[0]);
             Assert.Contains("Heading", pages[1]);
             Assert.Contains("Body", pages[1]);
+
+            // A kept text that starts a page and does not fit on it runs on, and what follows stays.
+            report = NewReport(out section);
+            var kept = section.AddText();
+            kept.KeepWithNext = true;
+            kept.AddContent(string.Join(" ", Enumerable.Range(1, 1500).Select(i => "w" + i)));
+            section.AddText().AddContent("Tail");
+            pages = PublishPages(report);
+            Assert.Contains("w1500", pages[pages.Length - 1]);
+            Assert.Contains("Tail", pages[pages.Length - 1]);
         }
 
         [Fact]
