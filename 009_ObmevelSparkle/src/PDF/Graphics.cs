@@ -4,6 +4,7 @@ using Obmevel.Sparkle.Graphics;
 using Obmevel.Sparkle.PDF.Atoms;
 using Obmevel.Sparkle.PDF.Operators;
 using Obmevel.Sparkle.Utils;
+using Rectangle = Obmevel.Sparkle.Graphics.Rectangle;
 
 namespace Obmevel.Sparkle.PDF
 {
@@ -813,9 +814,10 @@ namespace Obmevel.Sparkle.PDF
             }
             else
             {
-                // With no colour or pattern, the cached fill colour is cleared. Callers then skip
-                // the Fill flag.
+                // With no colour or pattern, the cached fill colour and pattern are cleared.
+                // Callers then skip the Fill flag.
                 _fillColor = null;
+                _fillPattern = null;
                 _applyFillColor = false;
                 return;
             }
