@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 12, job 1: the configuration dialog and its pages.
+''' The configuration dialog and its pages.
 ''' </summary>
 Public Class FormsConfigTests
 

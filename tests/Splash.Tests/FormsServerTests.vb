@@ -1,7 +1,7 @@
 Imports System.Xml.Serialization
 
 ''' <summary>
-''' Issue 13, jobs 4 and 5: resource packages downloaded from the resource service, and speech.
+''' Resource packages downloaded from the resource service, and speech.
 ''' </summary>
 Public Class FormsServerTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 12, jobs 2 to 4: the accessibility wizard, the worksheet wizard and page backgrounds from a
+''' The accessibility wizard, the worksheet wizard and page backgrounds from a
 ''' file, walked through in the wizard window.
 ''' </summary>
 Public Class FormsWizardTests

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Issue 13: the tools of the support menu — licence creation, package creation, resource review
-''' and (issue 11) the error screenshot viewer.
+''' The tools of the support menu — licence creation, package creation, resource review
+''' and the error screenshot viewer.
 ''' </summary>
 Public Class PackageTests
 
@@ -58,7 +58,7 @@ Public Class PackageTests
     End Sub
 
     ''' <summary>
-    ''' Issue 18: the package dialog, filled in and Create clicked, writes the package for the
+    ''' The package dialog, filled in and Create clicked, writes the package for the
     ''' licence chosen (the message telling of it is closed as the user would).
     ''' </summary>
     <Fact>

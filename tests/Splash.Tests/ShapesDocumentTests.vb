@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 11, job 3: worksheets saved and opened again, with the shapes of the files on them.
+''' Worksheets saved and opened again, with the shapes of the files on them.
 ''' </summary>
 Public Class ShapesDocumentTests
 

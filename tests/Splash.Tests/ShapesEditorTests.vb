@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 11, job 2: the editor — shapes made with a tool, selected, moved and undone through
+''' The editor — shapes made with a tool, selected, moved and undone through
 ''' frmMain's view and verbs — and the rules it rests on (hit testing, snapping, intersections).
 ''' </summary>
 Public Class ShapesEditorTests
@@ -78,7 +78,7 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 34: with a folder chosen on the Saving page (Save_To), a new worksheet is saved
+    ''' With a folder chosen on the Saving page (Save_To), a new worksheet is saved
     ''' there, named after it, without the file dialog.
     ''' </summary>
     <Fact>
@@ -96,7 +96,7 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 34: with "discard" chosen for closing (Save_Discard), the editor closed with changes
+    ''' With "discard" chosen for closing (Save_Discard), the editor closed with changes
     ''' goes back to the menu without asking, and nothing is saved.
     ''' </summary>
     <Fact>
@@ -113,7 +113,7 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 34: a learner who keeps copies (Save_ShadowWorksheet) saves a worksheet of the menu's
+    ''' A learner who keeps copies (Save_ShadowWorksheet) saves a worksheet of the menu's
     ''' resources, without a dialog, as their own copy, which its menu button opens the next time.
     ''' </summary>
     <Fact>
@@ -686,7 +686,7 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 37: at the editor's own size (here after a smaller one) every toolbar button offered
+    ''' At the editor's own size (here after a smaller one) every toolbar button offered
     ''' lies within the bar and over no other, or in the overflow drop-down.
     ''' </summary>
     <Fact>
@@ -707,7 +707,7 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 37: the number pad and the keyboard leave the whole page in view above them: a click
+    ''' The number pad and the keyboard leave the whole page in view above them: a click
     ''' near the page's foot reaches the view and places a point.
     ''' </summary>
     <Fact>
@@ -729,7 +729,7 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 37: the toolbar's snap buttons (while Show_ToolbarSnap is on) set the view's snap
+    ''' The toolbar's snap buttons (while Show_ToolbarSnap is on) set the view's snap
     ''' mode, the current one checked.
     ''' </summary>
     <Fact>
@@ -845,7 +845,7 @@ Public Class ShapesEditorTests
     End Sub
 
     ''' <summary>
-    ''' Issue 37: with angle snapping, a rotation turns in steps of 15 degrees.
+    ''' With angle snapping, a rotation turns in steps of 15 degrees.
     ''' </summary>
     <Fact>
     Public Sub Rotate_WithAngleSnapping_TurnsInSteps()

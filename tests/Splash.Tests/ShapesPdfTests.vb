@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 13, job 6: a page exported as PDF through Obmevel.
+''' A page exported as PDF through Obmevel.
 ''' </summary>
 Public Class ShapesPdfTests
 
@@ -27,7 +27,7 @@ Public Class ShapesPdfTests
     End Sub
 
     ''' <summary>
-    ''' Issue 18: Export PDF on a worksheet never saved offers "document.pdf", and the name the
+    ''' Export PDF on a worksheet never saved offers "document.pdf", and the name the
     ''' user gives gets the page.
     ''' </summary>
     <Fact>

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 11, job 1: the start menu's pages of buttons, as each user's settings hold them.
+''' The start menu's pages of buttons, as each user's settings hold them.
 ''' </summary>
 Public Class StartMenuTests
 
@@ -135,7 +135,7 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
-    ''' Issue 18: a button clicked while its hover animation still runs completes its selection
+    ''' A button clicked while its hover animation still runs completes its selection
     ''' once.
     ''' </summary>
     <Fact>

@@ -2,7 +2,7 @@ Imports System.Security.Cryptography
 Imports System.Text
 
 ''' <summary>
-''' Issue 10: the program starts, and the licence check at start stays in force.
+''' The program starts, and the licence check at start stays in force.
 ''' </summary>
 Public Class StartTests
 
@@ -105,7 +105,7 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' Issue 30: on a new shared folder the teacher's settings, read as the start reads them (from
+    ''' On a new shared folder the teacher's settings, read as the start reads them (from
     ''' the install folder's default), changed and saved as the settings dialog's OK saves them, are
     ''' read at the next start.
     ''' </summary>
@@ -119,7 +119,7 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' Issue 30: a learner added from the menu with a picture, then another learner chosen, is
+    ''' A learner added from the menu with a picture, then another learner chosen, is
     ''' listed at the next start with its picture.
     ''' </summary>
     <Fact>
