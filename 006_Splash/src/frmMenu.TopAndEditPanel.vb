@@ -175,11 +175,11 @@ Partial Public Class frmMenu
         ' The close button sits 16 pixels above the panel bottom and the toggle 4 pixels above
         ' that. For example, Height 400 and Left 500 give close at (468, 352) and toggle at (468,
         ' 316).
-        Dim yy As Integer = pnlEdit.Height - 16
-        Dim xx As Integer = pnlEdit.Left - 16
-        m_rctEditCloseButton = New Rectangle(xx - 16, yy - 32, 32, 32)
-        yy -= 36
-        m_rctEditToggleButton = New Rectangle(xx - 16, yy - 32, 32, 32)
+        Dim intY As Integer = pnlEdit.Height - 16
+        Dim intX As Integer = pnlEdit.Left - 16
+        m_rctEditCloseButton = New Rectangle(intX - 16, intY - 32, 32, 32)
+        intY -= 36
+        m_rctEditToggleButton = New Rectangle(intX - 16, intY - 32, 32, 32)
     End Sub
 
     Private Sub pnlTop_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pnlTop.MouseLeave
@@ -194,14 +194,14 @@ Partial Public Class frmMenu
     End Sub
     Private Sub pnlTop_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pnlTop.MouseMove
         If NoEditPanel Then Exit Sub
-        Dim bol As Boolean = m_rctEditToggleButton.Contains(e.Location)
-        If bol <> m_bolToggleEditHover Then
-            m_bolToggleEditHover = bol
+        Dim bolHover As Boolean = m_rctEditToggleButton.Contains(e.Location)
+        If bolHover <> m_bolToggleEditHover Then
+            m_bolToggleEditHover = bolHover
             pnlTop.Invalidate(m_rctEditToggleButton)
         End If
-        bol = m_rctEditCloseButton.Contains(e.Location)
-        If bol <> m_bolCloseEditHover Then
-            m_bolCloseEditHover = bol
+        bolHover = m_rctEditCloseButton.Contains(e.Location)
+        If bolHover <> m_bolCloseEditHover Then
+            m_bolCloseEditHover = bolHover
             pnlTop.Invalidate(m_rctEditCloseButton)
         End If
     End Sub
