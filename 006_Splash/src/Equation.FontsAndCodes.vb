@@ -50,7 +50,7 @@ Partial Public Class Equation
   ''' Returns a font owned by the m_colFonts cache. Callers must not dispose it, because ReleaseDraw
   ''' does.
   ''' </summary>
-  Private Function GetFont2(ByVal intLevel As Integer, ByVal eType As GlyphTypes, ByVal sngSizeReduce As Single) As Font
+  Private Function GetCachedFont(ByVal intLevel As Integer, ByVal eType As GlyphTypes, ByVal sngSizeReduce As Single) As Font
     ' The key is the type times 100 plus the level, so each type has its own block of keys. The
     ' reduce factor is not part of the key, so the first call for a level and type fixes that
     ' font's size until ReleaseDraw clears the cache.
@@ -147,7 +147,7 @@ Partial Public Class Equation
   Protected Overrides Sub ReleaseDraw()
     MyBase.ReleaseDraw()
 
-    ' GetFont2 recreates these fonts on the next request.
+    ' GetCachedFont recreates these fonts on the next request.
     For Each objFont As Font In m_colFonts.Values
       objFont.Dispose()
     Next
@@ -433,8 +433,8 @@ Partial Public Class Equation
 
   Private Sub UpdateCodes(ByVal objFromView As EditableView)
     Dim strSearch As String = g_strCodeTyped.ToLower
-    ' This font comes from the GetFont2 cache and is not disposed here.
-    Dim fntHash As Font = GetFont2(CaretEquationFragment.TextLevel, GlyphTypes.Standard, -1)
+    ' This font comes from the GetCachedFont cache and is not disposed here.
+    Dim fntHash As Font = GetCachedFont(CaretEquationFragment.TextLevel, GlyphTypes.Standard, -1)
     Dim gr As NetCanvas = NetCanvas.MeasurementInstance
     Dim szHash As SizeF = gr.MeasureString("#" & g_strCodeTyped, fntHash, 100000, Nothing)
     g_rctHashBox = New RectangleF(g_ptHashLocation, szHash)
@@ -510,7 +510,7 @@ Partial Public Class Equation
   End Sub
 
   Private Sub DrawCodes(ByVal gr As Canvas, ByVal objResources As DrawResources)
-    Dim hdrFont As Font = GetFont2(CaretEquationFragment.TextLevel, GlyphTypes.Standard, -1)
+    Dim hdrFont As Font = GetCachedFont(CaretEquationFragment.TextLevel, GlyphTypes.Standard, -1)
     Using HashBrush As Fill = gr.CreateFill(Color.Blue)
       gr.Rectangle(g_rctHashBox, Nothing, gr.WhiteBrush)
       gr.DrawString("#" + g_strCodeTyped, hdrFont, HashBrush, g_rctHashBox, GUIUtilities.StringFormatCentreLeftNoWrap)
@@ -568,7 +568,7 @@ Partial Public Class Equation
 
   Private Function GetHashBoxFont() As Font
     Dim sngSize As Single = Me.TextStyle.Size
-    ' Unlike GetFont2, this does not clamp the level. The size is capped at 22 before the DPI
+    ' Unlike GetCachedFont, this does not clamp the level. The size is capped at 22 before the DPI
     ' divisor and is then divided by FONTRATIO. Size 10 at level 0 and 96 DPI gives 10 / 3.78 /
     ' 1.3, about 2.04.
     sngSize = CSng(sngSize * Math.Pow(1.3F, CaretEquationFragment.TextLevel))

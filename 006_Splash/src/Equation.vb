@@ -914,13 +914,13 @@ Partial Public Class Equation
     intSize = DirectCast(objFragment, EquationFragment).TextLevel
     Select Case DirectCast(objFragment, EquationFragment).FragmentType
       Case EquationFragment.Types.LinearSymbol
-        Return GetFont2(intSize, GlyphTypes.SymbolFont, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.SymbolFont, sngSizeReduce)
       Case EquationFragment.Types.LinearTimesItalic
-        Return GetFont2(intSize, GlyphTypes.TimesItalic, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.TimesItalic, sngSizeReduce)
       Case EquationFragment.Types.LinearGlyph
-        Return GetFont2(intSize, GlyphTypes.Other, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.Other, sngSizeReduce)
       Case Else
-        Return GetFont2(intSize, GlyphTypes.Standard, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.Standard, sngSizeReduce)
     End Select
 
   End Function
