@@ -220,10 +220,10 @@ Partial Public Class Equation
 
   Public Overrides Function TextType(ByVal strText As String) As VerbResult
     LoseCode()
-    Return EquationTextType2(strText, GlyphTypes.Standard)
+    Return TextTypeAs(strText, GlyphTypes.Standard)
   End Function
 
-  Private Function EquationTextType2(ByVal strText As String, eGlyphType As GlyphTypes) As VerbResult
+  Private Function TextTypeAs(ByVal strText As String, eGlyphType As GlyphTypes) As VerbResult
     ' General stuff for typing into any equation...
     ' Must always keep selections in their linear block, so the add occurs into the current caret linear fragment.
     Dim bolWasSelection As Boolean
