@@ -75,13 +75,13 @@ Partial Public Class frmMenu
 #End Region
 
     Private Sub InitialiseEditInserts()
-        ' The edit panel sits 100 pixels below the top panel, and pnlTop_Resize2 keeps that gap
+        ' The edit panel sits 100 pixels below the top panel, and pnlTop_ResizeEditButtons keeps that gap
         ' when the top panel changes size.
         pnlEditButtons.Top = pnlTop.Height + 100
         pnlEditButtons.BringToFront()
     End Sub
 
-    Private Sub pnlTop_Resize2(ByVal sender As Object, ByVal e As System.EventArgs) Handles pnlTop.Resize
+    Private Sub pnlTop_ResizeEditButtons(ByVal sender As Object, ByVal e As System.EventArgs) Handles pnlTop.Resize
         ' This guard is needed because Resize can arrive while pnlEditButtons is still Nothing.
         If pnlEditButtons IsNot Nothing Then pnlEditButtons.Top = pnlTop.Height + 100
     End Sub
