@@ -601,9 +601,9 @@ Public Class LegacyReader
             Dim intY As Integer = objFile.ReadInt16()
 
             If objFile.SoftwareMajor < 4 Then
-                intY -= CInt(200)
+                intY -= 200
             ElseIf objFile.SoftwareMajor = 4 Then
-                intX = CInt((intX + 0) * 2.5)
+                intX = CInt(intX * 2.5)
                 intY = CInt((intY + 0) * 2.5)
             End If
 
@@ -735,7 +735,7 @@ Public Class LegacyReader
             InterpretBounds = New RectangleF(nBndRctLeft, nBndRctTop, CShort(nBndRctRgt - nBndRctLeft), CShort(nBndRctTop - nBndRctBtm))
 
             If objFile.SoftwareMajor < 4 Then
-                InterpretBounds.Y -= CInt(200)
+                InterpretBounds.Y -= 200
 
             ElseIf objFile.SoftwareMajor = 4 Then
                 InterpretBounds = New RectangleF(CSng(InterpretBounds.X * 2.5), CSng(InterpretBounds.Y * 2.5), CSng(InterpretBounds.Width * 2.5), CSng(InterpretBounds.Height * 2.5))
