@@ -64,7 +64,7 @@ Partial Public Class Equation
       Dim sngSize As Single = Me.TextStyle.Size
       ' Each level scales the size by 1.3. For size 10 at level -1 and 96 DPI: 10 / 1.3 = 7.69,
       ' divided by 96 / 25.4 = 3.78, gives about 2.03.
-      If intLevel <> 0 Then sngSize = CSng(sngSize * Math.Pow(1.3F, intLevel))
+      If intLevel <> 0 Then sngSize = CSng(sngSize * Math.Pow(FONTRATIO, intLevel))
 
       ' Zero or a negative value selects the default divisor of DPI / 25.4.
       If sngSizeReduce <= 0 Then sngSizeReduce = 1.0F * GUIUtilities.SystemDPI / 25.4F
@@ -571,7 +571,7 @@ Partial Public Class Equation
     ' Unlike GetCachedFont, this does not clamp the level. The size is capped at 22 before the DPI
     ' divisor and is then divided by FONTRATIO. Size 10 at level 0 and 96 DPI gives 10 / 3.78 /
     ' 1.3, about 2.04.
-    sngSize = CSng(sngSize * Math.Pow(1.3F, CaretEquationFragment.TextLevel))
+    sngSize = CSng(sngSize * Math.Pow(FONTRATIO, CaretEquationFragment.TextLevel))
     sngSize = CSng(Math.Min(sngSize, 22))
     Dim sngSizeReduce As Single = 1.0F * GUIUtilities.SystemDPI / 25.4F
     sngSize /= sngSizeReduce
