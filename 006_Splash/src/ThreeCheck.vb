@@ -233,7 +233,7 @@ Imports System.ComponentModel
                     scrTextSize = g.MeasureString(Text, Font, Me.Width - Me.Padding.Left - Me.Padding.Right - ImageWidth - 2 - 1)
                 End If
                 ' Height is at least the 24 pixel image plus vertical padding.
-                Size = New Drawing.Size(Width, CInt(Math.Max(24, scrTextSize.Height) + Me.Padding.Vertical))
+                Size = New Drawing.Size(Width, CInt(Math.Max(IMAGEHEIGHT, scrTextSize.Height) + Me.Padding.Vertical))
             Else
                 If Text <> "" Then
                     'We don't know our width, and we need to know how big the text is...
@@ -243,7 +243,7 @@ Imports System.ComponentModel
                 ' E.g. ImageWidth 72, text 100 wide, gap 2, horizontal padding 6 and 4 spare give
                 ' a width of 184.
                 Size = New Drawing.Size(CInt(ImageWidth + scrTextSize.Width + 2 + Padding.Horizontal + 4), _
-                                        CInt(Math.Max(24, scrTextSize.Height) + Me.Padding.Vertical))
+                                        CInt(Math.Max(IMAGEHEIGHT, scrTextSize.Height) + Me.Padding.Vertical))
             End If
         End Using
 
