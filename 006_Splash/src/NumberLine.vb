@@ -164,7 +164,7 @@ Public Class NumberLine
 	Private Sub ChangeValueTo(ByVal intValue As Integer)
 		m_intValue = intValue
 		If NoScrolling Then m_intValue = Math.Min(Math.Max(m_intValue, 0), HighestDisplayed)
-		m_intValue = Math.Min(Math.Max(m_intValue, If(NoNegative, 0, -999)), 999)
+		m_intValue = Math.Min(Math.Max(m_intValue, If(NoNegative, 0, -MAXIMUM)), MAXIMUM)
 		ScrollIntoView(m_intValue)
 		EnsureTailProxy.AnimateTo(m_intValue)
 		m_intTypedNumber = 0
