@@ -27,7 +27,7 @@ Public Class NumberGrid
 #Region "Constants and Types"
 
     Private Const MAXVALUE As Integer = 999
-    Private Const MINVALUE As Integer = -999 'NB there's an invariant that this is the negative of MAXVALUE
+    Private Const MINVALUE As Integer = -MAXVALUE 'NB there's an invariant that this is the negative of MAXVALUE
     Private Const MAXLEVELS = 3  'max number of terms that are crossed out
 
 
