@@ -843,7 +843,7 @@ Public Class NumberArcLine
         If AM.CurrentConfig.AccessMethod = Config.AccessMethods.Keyboard Then
             ' For keyboard access the end is floated 10 units on at once, matching the minimum
             ' span. This is skipped when that point would fall outside the line.
-            Dim sngX As Single = ptView.X + 10.0! * If(Backwards, -1, 1).ToSng
+            Dim sngX As Single = ptView.X + NumberArc.MINIMUMARC * If(Backwards, -1, 1).ToSng
             If sngX < Vertices(0).X Then Return
             If sngX >= Vertices(1).X Then Return
             ptView.X = sngX
