@@ -220,10 +220,10 @@ Partial Public Class Equation
 
   Public Overrides Function TextType(ByVal strText As String) As VerbResult
     LoseCode()
-    Return EquationTextType2(strText, GlyphTypes.Standard)
+    Return TextTypeAs(strText, GlyphTypes.Standard)
   End Function
 
-  Private Function EquationTextType2(ByVal strText As String, eGlyphType As GlyphTypes) As VerbResult
+  Private Function TextTypeAs(ByVal strText As String, eGlyphType As GlyphTypes) As VerbResult
     ' General stuff for typing into any equation...
     ' Must always keep selections in their linear block, so the add occurs into the current caret linear fragment.
     Dim bolWasSelection As Boolean
@@ -914,13 +914,13 @@ Partial Public Class Equation
     intSize = DirectCast(objFragment, EquationFragment).TextLevel
     Select Case DirectCast(objFragment, EquationFragment).FragmentType
       Case EquationFragment.Types.LinearSymbol
-        Return GetFont2(intSize, GlyphTypes.SymbolFont, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.SymbolFont, sngSizeReduce)
       Case EquationFragment.Types.LinearTimesItalic
-        Return GetFont2(intSize, GlyphTypes.TimesItalic, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.TimesItalic, sngSizeReduce)
       Case EquationFragment.Types.LinearGlyph
-        Return GetFont2(intSize, GlyphTypes.Other, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.Other, sngSizeReduce)
       Case Else
-        Return GetFont2(intSize, GlyphTypes.Standard, sngSizeReduce)
+        Return GetCachedFont(intSize, GlyphTypes.Standard, sngSizeReduce)
     End Select
 
   End Function
