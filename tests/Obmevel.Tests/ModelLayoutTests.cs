@@ -9,7 +9,7 @@ using Xunit;
 namespace Obmevel.Tests
 {
     /// <summary>
-    /// The layout rules the PDF job rests on: text broken into lines and pages, elements kept with
+    /// The layout rules PDF output rests on: text broken into lines and pages, elements kept with
     /// the next one, bound grids and trees laid out to the end.
     /// </summary>
     public class ModelLayoutTests
