@@ -97,16 +97,16 @@ namespace Obmevel.Report.Projection.Text
           graphics.Pen = sc.Strikeout;
           // Strikeout sits a quarter of the font height above the baseline, e.g. ascent 10, height
           // 12 gives baseline offset 10 - 3 = 7.
-          var sj = sy + graphics.FontMetrics.Ascent - (graphics.FontMetrics.Height / 4);
-          graphics.DrawLine(sx, sj, sx + sw, sj);
+          var strikeoutY = sy + graphics.FontMetrics.Ascent - (graphics.FontMetrics.Height / 4);
+          graphics.DrawLine(sx, strikeoutY, sx + sw, strikeoutY);
         }
         if (sc.Underline != null)
         {
           graphics.Pen = sc.Underline;
           // Underline sits a tenth of the font height below the baseline plus half the pen width,
           // so a thick pen does not rise into the glyphs.
-          var sk = sy + graphics.FontMetrics.Ascent + (graphics.FontMetrics.Height / 10) + (sc.Underline.Width / 2);
-          graphics.DrawLine(sx, sk, sx + sw, sk);
+          var underlineY = sy + graphics.FontMetrics.Ascent + (graphics.FontMetrics.Height / 10) + (sc.Underline.Width / 2);
+          graphics.DrawLine(sx, underlineY, sx + sw, underlineY);
         }
         #endregion
       }
