@@ -105,33 +105,33 @@ namespace Obmevel.Report.Projection.PageReference
 			{
 				Page p = dests[d].Page;
 
-				string nt = null;
-				int ap = p.AbsoluteIndex + 1;
-				int sp = p.RelativeIndex + 1;
+				string numberText = null;
+				int absolutePage = p.AbsoluteIndex + 1;
+				int sectionPage = p.RelativeIndex + 1;
 				switch (_pr.Format)
 				{
 					case NumberFormat.Decimal:
-						nt = string.Format(_pr.Template, ap.ToString(), sp.ToString());
+						numberText = string.Format(_pr.Template, absolutePage.ToString(), sectionPage.ToString());
 						break;
 
 					case NumberFormat.SmallLetters:
-						nt = string.Format(_pr.Template, Converter.ToLetterNumber(ap), Converter.ToLetterNumber(sp));
+						numberText = string.Format(_pr.Template, Converter.ToLetterNumber(absolutePage), Converter.ToLetterNumber(sectionPage));
 						break;
 
 					case NumberFormat.BigLetters:
-						nt = string.Format(_pr.Template, Converter.ToLetterNumber(ap).ToUpper(), Converter.ToLetterNumber(sp).ToUpper());
+						numberText = string.Format(_pr.Template, Converter.ToLetterNumber(absolutePage).ToUpper(), Converter.ToLetterNumber(sectionPage).ToUpper());
 						break;
 
 					case NumberFormat.SmallRoman:
-						nt = string.Format(_pr.Template, Converter.ToRomanNumber(ap), Converter.ToRomanNumber(sp));
+						numberText = string.Format(_pr.Template, Converter.ToRomanNumber(absolutePage), Converter.ToRomanNumber(sectionPage));
 						break;
 
 					case NumberFormat.BigRoman:
-						nt = string.Format(_pr.Template, Converter.ToRomanNumber(ap).ToUpper(), Converter.ToRomanNumber(sp).ToUpper());
+						numberText = string.Format(_pr.Template, Converter.ToRomanNumber(absolutePage).ToUpper(), Converter.ToRomanNumber(sectionPage).ToUpper());
 						break;
 				}
 				
-				str += nt;
+				str += numberText;
 				if (d < dests.Count - 1)
 				{
 					str += di;
@@ -184,37 +184,37 @@ namespace Obmevel.Report.Projection.PageReference
 				Destination dest = dests[d];
 				Page page = dest.Page;
 
-				string nt = null;
-				int ap = page.AbsoluteIndex + 1;
-				int sp = page.RelativeIndex + 1;
+				string numberText = null;
+				int absolutePage = page.AbsoluteIndex + 1;
+				int sectionPage = page.RelativeIndex + 1;
 				switch (_pr.Format)
 				{
 					case NumberFormat.Decimal:
-						nt = string.Format(_pr.Template, ap.ToString(), sp.ToString());
+						numberText = string.Format(_pr.Template, absolutePage.ToString(), sectionPage.ToString());
 						break;
 
 					case NumberFormat.SmallLetters:
-						nt = string.Format(_pr.Template, Converter.ToLetterNumber(ap), Converter.ToLetterNumber(sp));
+						numberText = string.Format(_pr.Template, Converter.ToLetterNumber(absolutePage), Converter.ToLetterNumber(sectionPage));
 						break;
 
 					case NumberFormat.BigLetters:
-						nt = string.Format(_pr.Template, Converter.ToLetterNumber(ap).ToUpper(), Converter.ToLetterNumber(sp).ToUpper());
+						numberText = string.Format(_pr.Template, Converter.ToLetterNumber(absolutePage).ToUpper(), Converter.ToLetterNumber(sectionPage).ToUpper());
 						break;
 
 					case NumberFormat.SmallRoman:
-						nt = string.Format(_pr.Template, Converter.ToRomanNumber(ap), Converter.ToRomanNumber(sp));
+						numberText = string.Format(_pr.Template, Converter.ToRomanNumber(absolutePage), Converter.ToRomanNumber(sectionPage));
 						break;
 
 					case NumberFormat.BigRoman:
-						nt = string.Format(_pr.Template, Converter.ToRomanNumber(ap).ToUpper(), Converter.ToRomanNumber(sp).ToUpper());
+						numberText = string.Format(_pr.Template, Converter.ToRomanNumber(absolutePage).ToUpper(), Converter.ToRomanNumber(sectionPage).ToUpper());
 						break;
 				}
 
 				graphics.StartHyperlink(page.AbsoluteIndex, dest.X, dest.Y);
-				graphics.DrawString(xs, ys, nt);
+				graphics.DrawString(xs, ys, numberText);
 				graphics.EndHyperlink();
 
-				xs += graphics.StringWidth(nt);
+				xs += graphics.StringWidth(numberText);
 				if (d < dests.Count - 1)
 				{
 					graphics.DrawString(xs, ys, di);
