@@ -602,9 +602,9 @@ namespace Obmevel.Report.Text
 						break;
 					case BlockType.Metafile:
 						var metafile = (Blocks.Metafile)block;
-						var mps = metafile.GetSpacings();
+						var spacings = metafile.GetSpacings();
 						builder.AddObject(new P.Metafile(metafile, block.Hyperlink),
-							metafile.GetWidth() + mps.Left + mps.Right, metafile.GetHeight() + mps.Top + mps.Bottom);
+							metafile.GetWidth() + spacings.Left + spacings.Right, metafile.GetHeight() + spacings.Top + spacings.Bottom);
 						break;
 					case BlockType.Plot:
 						var plot = (Plot)block;
