@@ -681,13 +681,13 @@ namespace Obmevel.Report.Table
 					case MeasureState.Flush:
 
 						// Flush places all remaining rows regardless of space.
-						int index_1 = _marker;
+						int rowIndex = _marker;
 						int count = _rows.Count;
-						while (index_1 < count)
+						while (rowIndex < count)
 						{
-							Row row = _rows[index_1];
+							Row row = _rows[rowIndex];
 							row.Measure(bodyComposition, graphics, MeasureMode.MasterFlush);
-							++index_1;
+							++rowIndex;
 						}
 
 						composition.Content.Add(contentComposition);
@@ -737,7 +737,7 @@ namespace Obmevel.Report.Table
 							contentComposition.Height + _spacings.Top + _spacings.Bottom;
 
 						// All rows are now placed.
-						_marker = index_1;
+						_marker = rowIndex;
 						_state = MeasureState.End;
 						break;
 
