@@ -36,7 +36,7 @@ public abstract class DirectBrush: Brush
 	internal object GetNativeBrush(Native.Platform platform)
 	{
 		if (_nativeBrushes != null)
-			return _nativeBrushes[(int)((byte)platform)];
+			return _nativeBrushes[(int)platform];
 
 		_nativeBrushes = new object[Native.PlatformCount];
 		return null;
@@ -47,7 +47,7 @@ public abstract class DirectBrush: Brush
 	/// </summary>
 	internal void SetNativeBrush(Native.Platform platform, object brush)
 	{
-		_nativeBrushes[(int)((byte)platform)] = brush;
+		_nativeBrushes[(int)platform] = brush;
 	}
 }//DirectBrush class
 

@@ -103,7 +103,7 @@ public class Font
 		object native = null;
 
 		if (_nativeFonts != null)
-			native = _nativeFonts[(int)((byte)platform)];
+			native = _nativeFonts[(int)platform];
 		else
 			_nativeFonts = new object[Native.PlatformCount];
 
@@ -156,7 +156,7 @@ public class Font
 			return null;
 		}
 		
-		_nativeFonts[(int)((byte)platform)] = native;
+		_nativeFonts[(int)platform] = native;
 		return native;
 	}
 } //Font class

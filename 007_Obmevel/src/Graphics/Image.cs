@@ -110,7 +110,7 @@ public class Image
 		object native = null;
 
 		if (_nativeImages != null)
-			native = _nativeImages[(int)((byte)platform)];
+			native = _nativeImages[(int)platform];
 		else
 			_nativeImages = new object[Native.PlatformCount];
 
@@ -138,7 +138,7 @@ public class Image
 			return null;
 		}
 		
-		_nativeImages[(int)((byte)platform)] = native;
+		_nativeImages[(int)platform] = native;
 		return native;
 	}
 } //Image class

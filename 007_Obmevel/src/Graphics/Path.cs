@@ -420,7 +420,7 @@ internal virtual object ToNative(Native.Platform platform)
 	object native = null;
 
 	if (_nativePaths != null)
-		native = _nativePaths[(int)((byte)platform)];
+		native = _nativePaths[(int)platform];
 	else
 		_nativePaths = new object[Native.PlatformCount];
 
@@ -509,7 +509,7 @@ internal virtual object ToNative(Native.Platform platform)
 		return null;
 	}
 
-	_nativePaths[(int)((byte)platform)] = native;
+	_nativePaths[(int)platform] = native;
 	return native;
 }
 
