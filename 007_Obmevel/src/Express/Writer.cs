@@ -514,7 +514,7 @@ namespace Obmevel.Express
 
             SetAttribute("Color", pen.Color.ToString());
 
-            if (pen.Width != (float)1.0)
+            if (pen.Width != 1f)
                 SetAttribute("Width", Converter.ToString(pen.Width, 3));
 
             if (pen.Style != DashStyle.Solid)
@@ -526,7 +526,7 @@ namespace Obmevel.Express
             if (pen.Join != LineJoin.Miter)
                 SetAttribute("Join", pen.Join.ToString());
 
-            if (pen.MiterLimit != (float)10.0)
+            if (pen.MiterLimit != 10f)
                 SetAttribute("MiterLimit", Converter.ToString(pen.MiterLimit, 3));
         }
 
