@@ -1,229 +1,277 @@
+using System;
+using Obmevel.Utils;
+
 namespace Obmevel.Report
 {
-    using System;
-    using Obmevel.Utils;
+	/// <summary>
+	/// Задает набор отступов
+	/// </summary>
+	public class Spacings
+	{
+		/// <summary>
+		/// All four fields start at zero, so the parameterless constructor gives a set with no
+		/// spacing, which ToString reports as null.
+		/// </summary>
+		private float _left;
+		private float _right;
+		private float _top;
+		private float _bottom;
 
-    /// <summary>
-    /// Top and bottom spacing are always non-negative. The constructors and every setter reject
-    /// values below 0, and the parameterless constructor leaves both at 0.
-    /// </summary>
-    public class VerticalSpacings
-    {
-        private float _top;
-        private float _bottom;
+		#region Конструкторы класса
 
-        public VerticalSpacings()
-        {
-        }
+		/// <summary>
+		/// Создает новый набор отступов
+		/// </summary>
+		public Spacings()
+		{
+		}
 
-        /// <summary>
-        /// value &gt;= 0
-        /// </summary>
-        public VerticalSpacings(float value)
-        {
-            if (value < 0)
-                throw new ArgumentOutOfRangeException("value", "[0.0, ...]");
-            _top = value;
-            _bottom = value;
-        }
+		/// <summary>
+		/// Создает новый набор отступов одного размера
+		/// </summary>
+		/// <param name="value">все отступы</param>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public Spacings(float value)
+		{
+			// Negative spacing is rejected here and in every setter, so all four fields stay at
+			// zero or above.
+			if (value < 0) throw new ArgumentOutOfRangeException("value", "[0.0, ...]");
 
-        /// <summary>
-        /// top &gt;= 0, bottom &gt;= 0
-        /// </summary>
-        public VerticalSpacings(float top, float bottom)
-        {
-            if (top < 0)
-                throw new ArgumentOutOfRangeException("top", "[0.0, ...]");
-            if (bottom < 0)
-                throw new ArgumentOutOfRangeException("bottom", "[0.0, ...]");
-            _top = top;
-            _bottom = bottom;
-        }
+			_left = value;
+			_right = value;
+			_top = value;
+			_bottom = value;
+		}
 
-        /// <summary>
-        /// value &gt;= 0
-        /// </summary>
-        public float All
-        {
-            // All is write-only. It sets top and bottom together, and there is no getter for
-            // reading them back.
-            set
-            {
-                if (value < 0)
-                    throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
-                _top = value;
-                _bottom = value;
-            }
-        }
+		/// <summary>
+		/// Создает новый набор отступов
+		/// </summary>
+		/// <param name="h">горизонтальные отступы</param>
+		/// <param name="v">вертикальные отступы</param>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public Spacings(float h, float v)
+		{
+			// Both values are checked before any field is assigned, so a bad vertical value leaves
+			// nothing half set.
+			if (h < 0) throw new ArgumentOutOfRangeException("h", "[0.0, ...]");
+			if (v < 0) throw new ArgumentOutOfRangeException("v", "[0.0, ...]");
 
-        /// <summary>
-        /// value &gt;= 0
-        /// </summary>
-        public float Top
-        {
-            get { return _top; }
-            set
-            {
-                if (value < 0)
-                    throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
-                _top = value;
-            }
-        }
+			_left = h;
+			_right = h;
+			_top = v;
+			_bottom = v;
+		}
 
-        /// <summary>
-        /// value &gt;= 0
-        /// </summary>
-        public float Bottom
-        {
-            get { return _bottom; }
-            set
-            {
-                if (value < 0)
-                    throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
-                _bottom = value;
-            }
-        }
+		/// <summary>
+		/// Создает новый набор отступов
+		/// </summary>
+		/// <param name="left">левый отступ</param>
+		/// <param name="right">правый отступ</param>
+		/// <param name="top">верхний отступ</param>
+		/// <param name="bottom">нижний отступ</param>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public Spacings(float left, float right, float top, float bottom)
+		{
+			if (left < 0) throw new ArgumentOutOfRangeException("left", "[0.0, ...]");
+			if (right < 0) throw new ArgumentOutOfRangeException("right", "[0.0, ...]");
+			if (top < 0) throw new ArgumentOutOfRangeException("top", "[0.0, ...]");
+			if (bottom < 0) throw new ArgumentOutOfRangeException("bottom", "[0.0, ...]");
 
-        public override string ToString()
-        {
-            // Both zero gives null rather than "0". A single value is written when top equals
-            // bottom, for example 5 and 5 give one number, while 5 and 10 give two numbers
-            // separated by a comma.
-            if (_top == 0 && _bottom == 0)
-                return null;
-            else if (_top == _bottom)
-                return Converter.ToString(_top, 3);
-            else
-                return Converter.ToString(_top, 3) + ", " + Converter.ToString(_bottom, 3);
-        }
-        /// <summary>
-        /// Parse mirrors ToString: one part sets both sides, and two parts set top and then bottom.
-        /// Null or empty input throws ArgumentException.
-        /// </summary>
-        public static VerticalSpacings Parse(string s)
-        {
-            if (string.IsNullOrEmpty(s))
-                throw new ArgumentException("s");
-            string[] parts = Converter.Split(s);
-            switch (parts.Length)
-            {
-                case 1:
-                    // Each part is converted with Converter.ToPoints. A negative result makes the
-                    // constructor throw ArgumentOutOfRangeException.
-                    return new VerticalSpacings(Converter.ToPoints(parts[0]));
-                case 2:
-                    return new VerticalSpacings(Converter.ToPoints(parts[0]), Converter.ToPoints(parts[1]));
-                // Three or more parts are not rejected. They give zero spacings, the same as the
-                // parameterless constructor.
-                default:
-                    return new VerticalSpacings();
-            }
-        }
-    }
+			_left = left;
+			_right = right;
+			_top = top;
+			_bottom = bottom;
+		}
 
-    /// <summary>
-    /// Same rules as VerticalSpacings for left and right: values are never negative, and both
-    /// default to 0.
-    /// </summary>
-    public class HorizontalSpacings
-    {
-        private float _left;
-        private float _right;
+		#endregion
 
-        public HorizontalSpacings()
-        {
-        }
+		#region Свойства класса
 
-        /// <summary>
-        /// value &gt;= 0
-        /// </summary>
-        public HorizontalSpacings(float value)
-        {
-            if (value < 0)
-                throw new ArgumentOutOfRangeException("value", "[0.0, ...]");
-            _left = value;
-            _right = value;
-        }
+		/// <summary>
+		/// Задает величину всех отступов
+		/// </summary>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public float All
+		{
+			// This property can only be set; reading back needs the individual sides.
+			set
+			{
+				if (value < 0) throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
 
-        /// <summary>
-        /// left &gt;= 0, right &gt;= 0
-        /// </summary>
-        public HorizontalSpacings(float left, float right)
-        {
-            if (left < 0)
-                throw new ArgumentOutOfRangeException("left", "[0.0, ...]");
-            if (right < 0)
-                throw new ArgumentOutOfRangeException("right", "[0.0, ...]");
-            _left = left;
-            _right = right;
-        }
+				_left = value;
+				_right = value;
+				_top = value;
+				_bottom = value;
+			}
+		}
 
-        /// <summary>
-        /// Write-only. It sets left and right together.
-        /// </summary>
-        public float All
-        {
-            set
-            {
-                if (value < 0)
-                    throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
-                _left = value;
-                _right = value;
-            }
-        }
+		/// <summary>
+		/// Задает величину горизонтальных отступов
+		/// </summary>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public float Horizontal
+		{
+			set
+			{
+				if (value < 0) throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
 
-        public float Left
-        {
-            get { return _left; }
-            set 
-            {
-                if (value < 0)
-                    throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
-                _left = value; 
-            }
-        }
+				_left = value;
+				_right = value;
+			}
+		}
 
-        public float Right
-        {
-            get { return _right; }
-            set 
-            {
-                if (value < 0)
-                    throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
-                _right = value;
-            }
-        }
+		/// <summary>
+		/// Задает величину вертикальных отступов
+		/// </summary>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public float Vertical
+		{
+			set
+			{
+				if (value < 0) throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
 
-        public override string ToString()
-        {
-            // Both zero gives null. Equal sides are written once, and unequal sides are written as
-            // "left, right".
-            if (_left == 0 && _right == 0)
-                return null;
-            else if (_left == _right)
-                return Converter.ToString(_left, 3);
-            else
-                return Converter.ToString(_left, 3) + ", " + Converter.ToString(_right, 3);
-        }
+				_top = value;
+				_bottom = value;
+			}
+		}
 
-        /// <summary>
-        /// One part sets both sides, and two parts set left and then right. Any other count gives
-        /// zero spacings, and null or empty input throws.
-        /// </summary>
-        public static HorizontalSpacings Parse(string s)
-        {
-            if (string.IsNullOrEmpty(s))
-                throw new ArgumentException("s");
-            string[] parts = Converter.Split(s);
-            switch (parts.Length)
-            {
-                case 1:
-                    return new HorizontalSpacings(Converter.ToPoints(parts[0]));
-                case 2:
-                    return new HorizontalSpacings(Converter.ToPoints(parts[0]), Converter.ToPoints(parts[1]));
-                default:
-                    return new HorizontalSpacings();
-            }
-        }
-    }
+		/// <summary>
+		/// Объявляет величину левого отступа
+		/// </summary>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public float Left
+		{
+			get
+			{
+				return _left;
+			}
+			set
+			{
+				if (value < 0) throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
+
+				_left = value;
+			}
+		}
+
+		/// <summary>
+		/// Объявляет величину правого отступа
+		/// </summary>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public float Right
+		{
+			get
+			{
+				return _right;
+			}
+			set
+			{
+				if (value < 0) throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
+
+				_right = value;
+			}
+		}
+
+		/// <summary>
+		/// Объявляет величину верхнего отступа
+		/// </summary>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public float Top
+		{
+			get
+			{
+				return _top;
+			}
+			set
+			{
+				if (value < 0) throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
+
+				_top = value;
+			}
+		}
+
+		/// <summary>
+		/// Объявляет величину нижнего отступа
+		/// </summary>
+		/// <exception cref="ArgumentOutOfRangeException"></exception>
+		public float Bottom
+		{
+			get
+			{
+				return _bottom;
+			}
+			set
+			{
+				if (value < 0) throw new ArgumentOutOfRangeException(null, "[0.0, ...]");
+
+				_bottom = value;
+			}
+		}
+
+		#endregion
+
+		#region public Methods
+
+		/// <summary>
+		/// Возвращает строку, описывающую объект. 
+		/// </summary>
+		/// <returns>Строка, описывающая объект</returns>
+		public override string ToString()
+		{
+			// An all-zero set returns null rather than text, so callers can omit the attribute;
+			// Parse does not accept null back.
+			if (_left == 0 && _right == 0 && _top == 0 && _bottom == 0) return null;
+
+			string s;
+			// The shortest form that Parse can read back is chosen: one value when all sides
+			// match, two when left equals right and top equals bottom, otherwise four.
+			if (_left == _right && _top == _bottom)
+			{
+				if (_left == _top)
+				{
+					s = Converter.ToString(_left, 3);
+				}
+				else
+				{
+					// Example: left = right = 5 and top = bottom = 10 gives "5, 10", the
+					// horizontal value first, matching the two-argument constructor.
+					s = Converter.ToString(_left, 3) + ", " + Converter.ToString(_top, 3);
+				}
+			}
+			else
+			{
+				// The four-value order is left, right, top, bottom, the same order Parse passes to
+				// the four-argument constructor.
+				s = Converter.ToString(_left, 3) + ", " + Converter.ToString(_right, 3) + ", " + Converter.ToString(_top, 3) + ", " + Converter.ToString(_bottom, 3);
+			}
+
+			return s;
+		}
+
+		/// <summary>
+		/// Анализирует текстовое описание и создает объект
+		/// </summary>
+		/// <param name="s">Текстовое описание расположения</param>
+		/// <returns>Набор отступов</returns>
+		public static Spacings Parse(string s)
+		{
+			// Null or empty text throws instead of giving a zero set; a zero set has no text form
+			// of its own.
+			if (string.IsNullOrEmpty(s)) throw new ArgumentException("s");
+
+			string[] ss = Converter.Split(s);
+			switch (ss.Length)
+			{
+				// The number of parts chooses the constructor: one for all sides, two for
+				// horizontal then vertical, four for each side.
+				case 1: return new Spacings(Converter.ToPoints(ss[0]));
+				case 2: return new Spacings(Converter.ToPoints(ss[0]), Converter.ToPoints(ss[1]));
+				case 4: return new Spacings(Converter.ToPoints(ss[0]), Converter.ToPoints(ss[1]), Converter.ToPoints(ss[2]), Converter.ToPoints(ss[3]));
+			}
+
+			// A count of three, or more than four, falls through to a zero set without any error.
+			return new Spacings();
+		}
+
+		#endregion
+	}
 }
