@@ -38,8 +38,8 @@ namespace Reporting
 		public static Process LaunchRelativePath(string exe, string arguments)
 		{
 			string directoryName = Path.GetDirectoryName(Assembly.GetEntryAssembly().Location);
-			string str = Path.Combine(directoryName, exe);
-			return ExeLauncher.LaunchAbsolutePath(str, arguments);
+			string absolutePath = Path.Combine(directoryName, exe);
+			return ExeLauncher.LaunchAbsolutePath(absolutePath, arguments);
 		}
 
 		private static string ToLink(string exe)
@@ -54,10 +54,10 @@ namespace Reporting
 
 		public static void LaunchIfNotRunning(string exe, string arguments)
 		{
-			bool flag = false;
+			bool done = false;
 			// Loops so that Retry checks the process list again; only Cancel or a successful
 			// launch ends it.
-			while (!flag)
+			while (!done)
 			{
 				// Matching is by process name without extension, so any running program with that
 				// name blocks the launch.
@@ -67,13 +67,13 @@ namespace Reporting
 					DialogResult dialogResult = MessageBox.Show(Properties.Resources.ProgramRunning, Properties.Resources.ProgramName, MessageBoxButtons.RetryCancel, MessageBoxIcon.Asterisk, MessageBoxDefaultButton.Button2);
 					if (dialogResult == DialogResult.Cancel)
 					{
-						flag = true;
+						done = true;
 					}
 				}
 				else
 				{
 					ExeLauncher.LaunchRelativePath(exe, arguments);
-					flag = true;
+					done = true;
 				}
 			}
 		}
