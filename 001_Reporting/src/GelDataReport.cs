@@ -174,7 +174,7 @@ namespace Reporting
 				{
 					xmlTextReader.WhitespaceHandling = WhitespaceHandling.None;
 					// Only the first ReportNotes element is shown; later ones are skipped.
-					bool flag = true;
+					bool firstNotes = true;
 					while (xmlTextReader.Read())
 					{
 						if (xmlTextReader.NodeType == XmlNodeType.Element)
@@ -191,11 +191,11 @@ namespace Reporting
 										if (name == "ReportNotes")
 										{
 											string elementValue = DataReport.GetElementValue(xmlTextReader);
-											if (flag && elementValue != null)
+											if (firstNotes && elementValue != null)
 											{
 												DataReport.AddGridRow(this.summaryGrid, "General Notes:", elementValue);
 											}
-											flag = false;
+											firstNotes = false;
 										}
 									}
 									else if (this.numberChannels < 2)
@@ -228,7 +228,7 @@ namespace Reporting
 
 		public bool ReadLaneData()
 		{
-			bool flag = false;
+			bool afterReferenceLane = false;
 			bool result;
 			try
 			{
@@ -249,9 +249,9 @@ namespace Reporting
 								{
 									if (name == "Lane")
 									{
-										if (flag)
+										if (afterReferenceLane)
 										{
-											flag = false;
+											afterReferenceLane = false;
 											continue;
 										}
 									}
@@ -262,7 +262,7 @@ namespace Reporting
 								}
 								else
 								{
-									flag = true;
+									afterReferenceLane = true;
 									continue;
 								}
 								this.ReadLane(xmlTextReader);
@@ -295,12 +295,12 @@ namespace Reporting
             string value = string.Empty;
 			double num2 = 0.0;
 			int num3 = 0;
-			bool flag = false;
+			bool done = false;
 			int num4 = 0;
 			IRow iRow = this.laneTableGrid1.AddRow();
 			// Stops at MatchedRefLaneName, which is taken to end the lane; the lane name and total
 			// lane volume carry over to every channel row.
-			while (reader.Read() && !flag)
+			while (reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -317,7 +317,7 @@ namespace Reporting
 									{
 										if (name == "MatchedRefLaneName")
 										{
-											flag = true;
+											done = true;
 										}
 									}
 									else
@@ -386,8 +386,8 @@ namespace Reporting
 		private static double ReadBand(XmlTextReader reader)
 		{
 			double result = 0.0;
-			bool flag = false;
-			while (reader.Read() && !flag)
+			bool done = false;
+			while (reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -398,7 +398,7 @@ namespace Reporting
 						{
 							if (name == "MatchEdited")
 							{
-								flag = true;
+								done = true;
 							}
 						}
 						else
