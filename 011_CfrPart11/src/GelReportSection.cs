@@ -395,14 +395,14 @@ namespace CfrPart11
 			{}
 		}
 		/// <summary>
-		/// Reads the children of one RfLine until ValueEdited. Because Read() runs before the flag
+		/// Reads the children of one RfLine until ValueEdited. Because Read() runs before done
 		/// is tested, one extra node after ValueEdited is consumed before the loop returns.
 		/// </summary>
 		private void ReadRfLine(XmlTextReader reader)
 		{
 			string pathOfCoords = String.Empty;
-			bool flag = false;
-			while(reader.Read() && !flag)
+			bool done = false;
+			while(reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -431,7 +431,7 @@ namespace CfrPart11
 						}
 						case "ValueEdited":
 						{							
-							flag = true;
+							done = true;
 							break;
 						}
 					}
@@ -446,8 +446,8 @@ namespace CfrPart11
 		/// </summary>
 		private void ReadIntensityCalibration(XmlTextReader reader)
 		{
-			bool flag = false;
-			while(reader.Read() && !flag)
+			bool done = false;
+			while(reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -461,7 +461,7 @@ namespace CfrPart11
 						}
 						case "Annotations":
 						{							
-							flag = true;
+							done = true;
 							break;
 						}
 					}
@@ -475,9 +475,9 @@ namespace CfrPart11
 		private void CalibrationCurveFit(XmlTextReader reader)
 		{
 			string enabled = String.Empty;
-			bool flag = false;
+			bool done = false;
 			parameter currentParam = parameter.a;
-			while(reader.Read() && !flag)
+			while(reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -530,7 +530,7 @@ namespace CfrPart11
 						}
 						case "RSquared":
 						{							
-							flag = true;
+							done = true;
 							break;
 						}
 					}
@@ -543,8 +543,8 @@ namespace CfrPart11
 		/// </summary>
 		private void ReadLattice(XmlTextReader reader)
 		{
-			bool flag = false;
-			while(reader.Read() && !flag)
+			bool done = false;
+			while(reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -569,7 +569,7 @@ namespace CfrPart11
 						case "BottomLeft":
 						{
 							AddGridRow(laneGrid, "\tBottom Left:", GetCoordinateValues(reader, false));
-							flag = true;
+							done = true;
 							break;
 						}
 					}
@@ -585,10 +585,10 @@ namespace CfrPart11
 		{
 			string pathOfCoords = String.Empty, coords = String.Empty, edited = String.Empty, name = "No Lane Boxes";
 			lineIndex currentLine = lineIndex.Top;
-			bool flag = false;
+			bool done = false;
 			string detection = String.Empty;
 			string boxType = String.Empty;
-			while(reader.Read() && !flag)
+			while(reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -683,7 +683,7 @@ namespace CfrPart11
 
 						case "BoxLanes":
 						{
-							flag = true;
+							done = true;
 							break;
 						}
 					}
@@ -701,8 +701,8 @@ namespace CfrPart11
 			string normaliseType = String.Empty, normaliseValue = String.Empty;
 			int curveNumber = 1;
 			bool normalise = false;
-			bool flag = false;
-			while(reader.Read() && !flag)
+			bool done = false;
+			while(reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -802,7 +802,7 @@ namespace CfrPart11
 						}
 						case "PickingBands":
 						{							
-							flag = true;
+							done = true;
 							break;
 						}
 					}
@@ -833,10 +833,10 @@ namespace CfrPart11
 		{
 			string lanesQuant = String.Empty, bands = String.Empty; 
 			bool useCurve = false;
-			bool flag = false;
-			// The flag is tested before Read(), so unlike the other readers this loop stops on the
+			bool done = false;
+			// done is tested before Read(), so unlike the other readers this loop stops on the
 			// terminator without consuming the following node.
-			while(!flag && reader.Read())
+			while(!done && reader.Read())
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -864,7 +864,7 @@ namespace CfrPart11
 						}
 						case "QuantityCalibrationCurve":
 						{							
-							flag = true;
+							done = true;
 							break;
 						}
 					}
@@ -875,9 +875,9 @@ namespace CfrPart11
 		}
 		private void QuantityCalibrationCurveFit(XmlTextReader reader)
 		{
-			bool flag = false;
+			bool done = false;
 			parameter i = parameter.a;
-			while(reader.Read() && !flag)
+			while(reader.Read() && !done)
 			{
 				if (reader.NodeType == XmlNodeType.Element)
 				{
@@ -897,7 +897,7 @@ namespace CfrPart11
 						}
 						case "RSquared":
 						{							
-							flag = true;
+							done = true;
 							break;
 						}
 					}
