@@ -308,11 +308,11 @@ namespace CfrPart11
             bool laneQuantityAdded = false;
             string strQuantLaneCnt = string.Empty;
             bool inComponent = false;
-            bool find = false;
-            // The loop condition tests find only after Read has already advanced, so reaching
+            bool done = false;
+            // The loop condition tests done only after Read has already advanced, so reaching
             // NumberOfRefLaneChanges ends the lane read one node past it; everything for this lane
             // must appear before that element.
-            while (reader.Read() && find == false)
+            while (reader.Read() && done == false)
             {
                 if (reader.NodeType == XmlNodeType.Element)
                 {
@@ -603,7 +603,7 @@ namespace CfrPart11
                             }
                             break;
                         case "NumberOfRefLaneChanges":
-                            find = true;
+                            done = true;
                             break;
                         default:
                             break; //default
@@ -722,10 +722,10 @@ namespace CfrPart11
             int componentIndex = 1;
             int channelIndex = 0;
             bool firstBand = true;
-            bool find = false;
+            bool done = false;
             // Like ReadLaneOnly, this stops one node after MatchedRefLaneName, which must follow
             // all bands and components of the lane.
-            while (reader.Read() && find == false)
+            while (reader.Read() && done == false)
             {
                 if (reader.NodeType == XmlNodeType.Element)
                 {
@@ -750,7 +750,7 @@ namespace CfrPart11
                             componentIndex++;
                             break;
                         case "MatchedRefLaneName":
-                            find = true;
+                            done = true;
                             break;
                         default:
                             break; //default
@@ -773,8 +773,8 @@ namespace CfrPart11
             string height = string.Empty;
             string center = string.Empty;
             string width = string.Empty;
-            bool find = false;
-            while (reader.Read() && find == false)
+            bool done = false;
+            while (reader.Read() && done == false)
             {
                 if (reader.NodeType == XmlNodeType.Element)
                 {
@@ -806,7 +806,7 @@ namespace CfrPart11
                             AddValue(actualRow, width, Convert.ToBoolean(GetElementValue(reader),
                                 CultureInfo.InvariantCulture));
                             // WidthEdited is the last field of a component and ends its read.
-                            find = true;
+                            done = true;
                             break;
                         default:
                             break; //default
@@ -844,8 +844,8 @@ namespace CfrPart11
             int matchedBand = 0;
             bool molecularSizeEdited = false;
             bool matchEdited = false;
-            bool find = false;
-            while (reader.Read() && find == false)
+            bool done = false;
+            while (reader.Read() && done == false)
             {
                 if (reader.NodeType == XmlNodeType.Element)
                 {
@@ -916,7 +916,7 @@ namespace CfrPart11
                         case "MatchEdited":
                             matchEdited = Convert.ToBoolean(GetElementValue(reader), CultureInfo.InvariantCulture);
                             // MatchEdited is the last field of a band and ends its read.
-                            find = true;
+                            done = true;
                             break;
                         default:
                             break; //default
