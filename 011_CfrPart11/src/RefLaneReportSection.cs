@@ -120,9 +120,9 @@ namespace CfrPart11
 
         private void ReadLaneOnly(XmlTextReader reader)
         {
-            bool wibbleFound = false;
+            bool done = false;
 
-            while (reader.Read() && !wibbleFound)
+            while (reader.Read() && !done)
             {
                 if (reader.NodeType == XmlNodeType.Element)
                 {
@@ -138,7 +138,7 @@ namespace CfrPart11
                             bands = true;
                             break;
                         case "NumberOfRefLaneChanges":
-                            wibbleFound = true;
+                            done = true;
                             break;
                     }
                 }
@@ -197,7 +197,7 @@ namespace CfrPart11
         {
             var row = bandTableGrid.AddRow();
             string position = String.Empty;
-            var mol = String.Empty;
+            var molecularSize = String.Empty;
             var rf = String.Empty;
             var ended = false;
             while (reader.Read() && !ended)
@@ -228,7 +228,7 @@ namespace CfrPart11
                             break;
                         case "MolecularSize":
                             var value = GetElementValue(reader);
-                            mol = value == "-1" 
+                            molecularSize = value == "-1" 
                                 ? "N/A" 
                                 : Convert.ToDouble(value, CultureInfo.InvariantCulture).ToString("#,#0.000", CultureInfo.CurrentCulture);
                             break;
@@ -245,7 +245,7 @@ namespace CfrPart11
                 }
             }
             AddValue(row, rf,false);
-            AddValue(row, mol, false);
+            AddValue(row, molecularSize, false);
         }
     }
 }
