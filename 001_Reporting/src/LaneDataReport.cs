@@ -559,11 +559,11 @@ namespace Reporting
             string manualPick = string.Empty;
             string backgroundType = string.Empty;
             int currentChannel = 1;
-            bool refLaneWarningMessage = false;                     
+            bool done = false;                     
             
             // Reading stops at NumberOfRefLaneChanges, leaving the reader there for the outer scan
             // in AddLaneSummary.
-            while (reader.Read() && !refLaneWarningMessage) 
+            while (reader.Read() && !done) 
             {
                 if (reader.NodeType != XmlNodeType.Element)
                     continue;
@@ -724,7 +724,7 @@ namespace Reporting
                         break;                       
 
                     case "NumberOfRefLaneChanges":
-                        refLaneWarningMessage = true;
+                        done = true;
                         break;
                 }
             }
@@ -741,9 +741,9 @@ namespace Reporting
             int numberColumns = 0;
             bool headersAndData = false;
 
-            bool loop = false;
+            bool done = false;
 
-            while (!loop && reader.Read())
+            while (!done && reader.Read())
             {
                 if (reader.NodeType != XmlNodeType.Element)
                     continue;
@@ -768,7 +768,7 @@ namespace Reporting
 
                     case "ChannelLane":
                         // ChannelLane marks the end of the additional data block.
-                        loop = true;
+                        done = true;
                         break;
                 }
             }
@@ -887,9 +887,9 @@ namespace Reporting
             int currentChannel = 0;
             bool firstBand = true;
 
-            bool refLaneWarningMessage = false;
+            bool done = false;
 
-            while (reader.Read() && !refLaneWarningMessage) 
+            while (reader.Read() && !done) 
             {
                 if (reader.NodeType != XmlNodeType.Element)
                     continue;
@@ -911,7 +911,7 @@ namespace Reporting
 						
  					// MatchedRefLaneName marks the end of the lane's band data.
  					case "MatchedRefLaneName":
-						refLaneWarningMessage = true;
+						done = true;
                         break;
 				}
             }
@@ -957,11 +957,11 @@ namespace Reporting
             int leftEdge = 0;
             int rightEdge = 0;
 
-            bool loop = false;
+            bool done = false;
 
 			// Reading stops at MatchEdited, which is treated as the last element of a band. Fields
 			// absent before it keep their defaults: empty strings or 0.
-			while (reader.Read() && !loop) // Read XML Lane Data file.
+			while (reader.Read() && !done) // Read XML Lane Data file.
             {
                 if (reader.NodeType != XmlNodeType.Element)
                     continue;
@@ -988,19 +988,19 @@ namespace Reporting
                         // Values are stored in invariant culture and shown in the user's culture.
                         // A value of -1 or less shows as "-". For example, -1 becomes "-" and
                         // 3.456 becomes "3.46".
-                        double tempMM = Convert.ToDouble(GetElementValue(reader), CultureInfo.InvariantCulture);
-                        if (tempMM > -1)
+                        double millimetres = Convert.ToDouble(GetElementValue(reader), CultureInfo.InvariantCulture);
+                        if (millimetres > -1)
                             bandPosMm =
-                                tempMM.ToString("#0.00", CultureInfo.CurrentCulture);
+                                millimetres.ToString("#0.00", CultureInfo.CurrentCulture);
                         else
                             bandPosMm = "-";
                         break;
 
                     case "PixelPositionInch":                        
-                        double tempInch = Convert.ToDouble(GetElementValue(reader), CultureInfo.InvariantCulture);
-                        if (tempInch > -1)
+                        double inches = Convert.ToDouble(GetElementValue(reader), CultureInfo.InvariantCulture);
+                        if (inches > -1)
                             bandPosInch =
-                                tempInch.ToString("#0.00", CultureInfo.CurrentCulture);
+                                inches.ToString("#0.00", CultureInfo.CurrentCulture);
                         else
                             bandPosInch = "-";
                         break;
@@ -1119,7 +1119,7 @@ namespace Reporting
                         break;
 
                     case "MatchEdited":
-                        loop = true;
+                        done = true;
                         break;
                 }
             }
@@ -1413,7 +1413,7 @@ namespace Reporting
             string name = string.Empty;
             double laneVolume = 0;
             int currentChannel = 0;
-            bool refLaneWarningMessage = false;
+            bool done = false;
 
             int numberBands = 0;            
 
@@ -1421,7 +1421,7 @@ namespace Reporting
             // the previous channel's totals and moves to that channel's grid.
             IRow currentRow = laneTableGrid1.AddRow();
 
-            while (reader.Read() && !refLaneWarningMessage) 
+            while (reader.Read() && !done) 
             {
                 if (reader.NodeType != XmlNodeType.Element)
                     continue;
@@ -1471,7 +1471,7 @@ namespace Reporting
                         break;
 
 					case "MatchedRefLaneName":
-						refLaneWarningMessage = true;
+						done = true;
                         break;
 				}
             }
@@ -1498,8 +1498,8 @@ namespace Reporting
         {  
             double volume = 0;
 
-            bool loop = false;
-            while (reader.Read() && !loop) // Read XML Lane Data file.
+            bool done = false;
+            while (reader.Read() && !done) // Read XML Lane Data file.
             {
                 if (reader.NodeType != XmlNodeType.Element)
                     continue;
@@ -1511,7 +1511,7 @@ namespace Reporting
                         break;
 
                     case "MatchEdited":
-                        loop = true;
+                        done = true;
                         break;
                 }
             } 
