@@ -88,18 +88,18 @@ namespace CfrPart11
         {
             // zip experiment as long as not an exception occurs
             // prompt user to close file if an IOException occurs
-            bool keepTrying = false;
+            bool done = false;
             long entryStart = zipStream.Position;
-            while (keepTrying == false)
+            while (done == false)
             {
                 try
                 {
                     AttemptZipFileIntoStream(file, zipStream);
-                    keepTrying = true;
+                    done = true;
                 }
                 catch (FileNotFoundException)
                 {
-                    keepTrying = true;
+                    done = true;
                 }
                 catch (IOException ioEx)
                 {
