@@ -204,7 +204,7 @@ namespace Obmevel.Report.Projection.Text {
 			// Read once for both passes; when attached, each GetLines call reads the whole buffer.
 			LineCollection lines = GetLines();
 			int iCounter = 0;
-			int iCounter2 = lines.Count - 1;
+			int lastLine = lines.Count - 1;
 			// The first pass paints every highlight before any text is drawn, so a unit's
 			// highlight cannot cover text already drawn next to it.
 			foreach (Line line in lines) {
@@ -218,36 +218,36 @@ namespace Obmevel.Report.Projection.Text {
 						case UnitType.Word: {
 							Word word = (Word)unit;
 								if (word.Style.Highlight != null) {
-									float xxPos = xPos;
+									float wordX = xPos;
 									// yPos plus the line ascent is the baseline. Each unit is
 									// placed at the baseline minus its own ascent, so mixed sizes
 									// share a baseline. With line ascent 12 and word ascent 9, the
 									// top is 3 below yPos.
-									float yyPos = yPos + ascent;
+									float wordY = yPos + ascent;
 
 									graphics.Brush = word.Style.Highlight;
 									// The width includes ExtraWidth so the highlight also covers
 									// the justification gap after the word.
-									graphics.FillRectangle(xxPos, yyPos - word.Ascent, word.Width + word.ExtraWidth, word.Height);
+									graphics.FillRectangle(wordX, wordY - word.Ascent, word.Width + word.ExtraWidth, word.Height);
 								}
 								break;
 							}
 						case UnitType.MixedWord: {
 								MixedWord mixedWord = (MixedWord)unit;
-								float xxPos = xPos;
-								float yyPos = yPos + ascent;
-								int iCounter3 = mixedWord.Bricks.Count;
+								float wordX = xPos;
+								float wordY = yPos + ascent;
+								int bricksLeft = mixedWord.Bricks.Count;
 								foreach (MixedWord.Brick brick in mixedWord.Bricks) {
-									iCounter3--;
+									bricksLeft--;
 									if (brick.Style.Highlight != null) {
 										graphics.Brush = brick.Style.Highlight;
 										// Only the last brick carries the word's ExtraWidth.
-										if (iCounter3 == 0)
-											graphics.FillRectangle(xxPos, yyPos - mixedWord.Ascent, brick.Width + mixedWord.ExtraWidth, mixedWord.Height);
+										if (bricksLeft == 0)
+											graphics.FillRectangle(wordX, wordY - mixedWord.Ascent, brick.Width + mixedWord.ExtraWidth, mixedWord.Height);
 										else
-											graphics.FillRectangle(xxPos, yyPos - mixedWord.Ascent, brick.Width, mixedWord.Height);
+											graphics.FillRectangle(wordX, wordY - mixedWord.Ascent, brick.Width, mixedWord.Height);
 									}
-									xxPos += brick.Width;
+									wordX += brick.Width;
 								}
 								break;
 							}
@@ -257,11 +257,11 @@ namespace Obmevel.Report.Projection.Text {
 								// drawn; only their width still moves xPos.
 								if (count < line.ActiveCount) {
 									if (separator.Style.Highlight != null) {
-										float xxPos = xPos;
-										float yyPos = yPos + ascent - separator.Ascent;
+										float wordX = xPos;
+										float wordY = yPos + ascent - separator.Ascent;
 
 										graphics.Brush = separator.Style.Highlight;
-										graphics.FillRectangle(xxPos, yyPos, separator.Width + separator.ExtraWidth, separator.Height);
+										graphics.FillRectangle(wordX, wordY, separator.Width + separator.ExtraWidth, separator.Height);
 									}
 								}
 								break;
@@ -270,11 +270,11 @@ namespace Obmevel.Report.Projection.Text {
 								Leader leader = (Leader)unit;
 								if (leader.Width > 0) {
 									if (leader.Style.Highlight != null) {
-										float xxPos = xPos;
-										float yyPos = yPos + ascent - leader.Ascent;
+										float wordX = xPos;
+										float wordY = yPos + ascent - leader.Ascent;
 
 										graphics.Brush = leader.Style.Highlight;
-										graphics.FillRectangle(xxPos, yyPos, leader.Width, leader.Height);
+										graphics.FillRectangle(wordX, wordY, leader.Width, leader.Height);
 									}
 								}
 								break;
@@ -288,7 +288,7 @@ namespace Obmevel.Report.Projection.Text {
 				xPos = absX1 + _scene.Left;
 				yPos += line.Height;
 				// The interval goes between lines, not after the last one.
-				if (iCounter < iCounter2)
+				if (iCounter < lastLine)
 					yPos += _text.Interval;
 
 				iCounter++;
@@ -327,18 +327,18 @@ namespace Obmevel.Report.Projection.Text {
 
 					// Drawn left of the text area: the left padding is subtracted, and
 					// numbering.OffsetX is added.
-					float xxPos = xPos + numbering.OffsetX - _paddings.Left;
-					float yyPos = yPos + ascent - graphics.FontMetrics.Ascent + numbering.OffsetY;
+					float wordX = xPos + numbering.OffsetX - _paddings.Left;
+					float wordY = yPos + ascent - graphics.FontMetrics.Ascent + numbering.OffsetY;
 
 					// The border stroke is centred on the edge, so half the pen width is moved
 					// further left.
 					if (_borders.Left.Pen != null)
-						xxPos -= _borders.Left.Pen.Width / 2;
+						wordX -= _borders.Left.Pen.Width / 2;
 
 					// With First 1, _firstLineIndex 10 and the third line here (iCounter 2), the
 					// number is 13.
 					int number = numbering.First + iCounter + _firstLineIndex;
-					graphics.DrawString(xxPos, yyPos, number.ToString());
+					graphics.DrawString(wordX, wordY, number.ToString());
 
 					// The font is set back to GetFont() because demoStyle stays on the numbering
 					// style, so a following unit with that style would not set it again.
@@ -407,35 +407,35 @@ namespace Obmevel.Report.Projection.Text {
 					switch (unit.Type) {
 						case UnitType.Word: {
 								Word word = (Word)unit;
-								float xxPos = xPos;
-								float yyPos = yPos + ascent;
+								float wordX = xPos;
+								float wordY = yPos + ascent;
 
-								graphics.DrawString(xxPos, yyPos - word.Ascent, word.Text.ToString());
+								graphics.DrawString(wordX, wordY - word.Ascent, word.Text.ToString());
 
 								// The justification gap is drawn as spacing, and the link area is
 								// widened over it only within the active units.
 								if (word.ExtraWidth > 0.0F) {
 									// Вывод пробелов между юнитами.
-									xxPos += word.Width;
-									yyPos -= word.Ascent;
-									graphics.TextPosition = new Point(xxPos, yyPos);
+									wordX += word.Width;
+									wordY -= word.Ascent;
+									graphics.TextPosition = new Point(wordX, wordY);
 									graphics.DrawSpacing(word.ExtraWidth);
 
 									// Feed a new Hyperlink area if it is continued.
 									if (graphics.HyperlinkStarted) {
 										if (ii < line.ActiveCount)
-											graphics.HyperlinkArea(xxPos, yyPos, word.ExtraWidth, word.Height);
+											graphics.HyperlinkArea(wordX, wordY, word.ExtraWidth, word.Height);
 									}
 								}
 								break;
 							}
 						case UnitType.MixedWord: {
 								MixedWord mixedWord = (MixedWord)unit;
-								float xxPos = xPos;
-								float yyPos = yPos + ascent;
-								int iCounter3 = mixedWord.Bricks.Count;
+								float wordX = xPos;
+								float wordY = yPos + ascent;
+								int bricksLeft = mixedWord.Bricks.Count;
 								foreach (MixedWord.Brick brick in mixedWord.Bricks) {
-									iCounter3--;
+									bricksLeft--;
 									if (hyperlink != brick.Hyperlink) {
 										hyperlink = brick.Hyperlink;
 										if (graphics.HyperlinkStarted) graphics.EndHyperlink();
@@ -486,21 +486,21 @@ namespace Obmevel.Report.Projection.Text {
 										graphics.CharSpacing = demoStyle.CharSpacing;
 									}
 
-									graphics.DrawString(xxPos, yyPos - brick.Ascent, brick.Text.ToString());
+									graphics.DrawString(wordX, wordY - brick.Ascent, brick.Text.ToString());
 
-									xxPos += brick.Width;
+									wordX += brick.Width;
 
 									// The word's ExtraWidth is drawn once, after the last brick.
-									if (iCounter3 == 0 && mixedWord.ExtraWidth > 0.0F) {
+									if (bricksLeft == 0 && mixedWord.ExtraWidth > 0.0F) {
 										// Вывод пробелов между юнитами.
-										yyPos -= brick.Ascent;
-										graphics.TextPosition = new Point(xxPos, yyPos);
+										wordY -= brick.Ascent;
+										graphics.TextPosition = new Point(wordX, wordY);
 										graphics.DrawSpacing(mixedWord.ExtraWidth);
 
 										// Feed a new Hyperlink area if it is continued.
 										if (graphics.HyperlinkStarted) {
 											if (ii < line.ActiveCount)
-												graphics.HyperlinkArea(xxPos, yyPos, mixedWord.ExtraWidth, brick.Height);
+												graphics.HyperlinkArea(wordX, wordY, mixedWord.ExtraWidth, brick.Height);
 										}
 									}
 								}
@@ -538,9 +538,9 @@ namespace Obmevel.Report.Projection.Text {
 											buf.Add(fillChar);
 											iWidth += charWidth;
 										}
-										float xxPos = xPos;
-										float yyPos = yPos + ascent - tabSeparator.Ascent;
-										graphics.TextPosition = new Point(xxPos, yyPos);
+										float wordX = xPos;
+										float wordY = yPos + ascent - tabSeparator.Ascent;
+										graphics.TextPosition = new Point(wordX, wordY);
 										// The leftover (20 - 21 + 3 = 2 in that example) goes
 										// before the fill, so the fill ends exactly at the tab
 										// stop.
@@ -550,14 +550,14 @@ namespace Obmevel.Report.Projection.Text {
 								} else {
 									// В составе SpaceSeparator, EOLSeparator - Разделитель (Пробел).
 									if (ii < line.ActiveCount) {
-										float xxPos = xPos;
-										float yyPos = yPos + ascent - separator.Ascent;
-										graphics.TextPosition = new Point(xxPos, yyPos);
+										float wordX = xPos;
+										float wordY = yPos + ascent - separator.Ascent;
+										graphics.TextPosition = new Point(wordX, wordY);
 										graphics.DrawSpacing(separator.Width + separator.ExtraWidth);
 
 										// Feed a new Hyperlink area if it is continued.
 										if (graphics.HyperlinkStarted)
-											graphics.HyperlinkArea(xxPos, yyPos, separator.Width + separator.ExtraWidth, separator.Height);
+											graphics.HyperlinkArea(wordX, wordY, separator.Width + separator.ExtraWidth, separator.Height);
 									}
 								}
 								break;
@@ -590,9 +590,9 @@ namespace Obmevel.Report.Projection.Text {
 										buf.Add(fillChar);
 										iWidth += charWidth;
 									}
-									float xxPos = xPos;
-									float yyPos = yPos + ascent - leader.Ascent;
-									graphics.DrawString(xxPos, yyPos, buf.ToString());
+									float wordX = xPos;
+									float wordY = yPos + ascent - leader.Ascent;
+									graphics.DrawString(wordX, wordY, buf.ToString());
 								}
 								break;
 							}
@@ -605,7 +605,7 @@ namespace Obmevel.Report.Projection.Text {
 				}
 				xPos = absX1 + _scene.Left;
 				yPos += line.Height;
-				if (iCounter < iCounter2)
+				if (iCounter < lastLine)
 					yPos += _text.Interval;
 
 				iCounter++;
