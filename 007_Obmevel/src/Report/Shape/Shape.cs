@@ -177,11 +177,11 @@ namespace Obmevel.Report.Shape
 
 						// The room needed includes the top and bottom spacings. For example,
 						// height 50 with spacings 5 and 5 needs 60.
-						float hei = _height;
+						float height = _height;
 						if (null != _spacings)
-							hei += _spacings.Top + _spacings.Bottom;
+							height += _spacings.Top + _spacings.Bottom;
 
-						if (!_freshBreak && composition.ResidualHeight < hei)
+						if (!_freshBreak && composition.ResidualHeight < height)
 						{
 							_measureState = Obmevel.Report.Measuring.State.FreshBreak;
 							// Returning here leaves _measured unchanged and keeps the state at
