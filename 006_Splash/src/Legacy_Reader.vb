@@ -604,7 +604,7 @@ Public Class LegacyReader
                 intY -= 200
             ElseIf objFile.SoftwareMajor = 4 Then
                 intX = CInt(intX * 2.5)
-                intY = CInt((intY + 0) * 2.5)
+                intY = CInt(intY * 2.5)
             End If
 
             ' File units are tenths and Y is negated, so (150, 300) becomes (15, -30).
