@@ -729,12 +729,7 @@ namespace Obmevel.Report.Section
 							// Restart measuring at the start of the keep run on the new page.
 							i=keep;
 
-							//Ignore if we on the same index.
-							if(i==start)
-								break;
-
 							//Rollback.
-							keep=-1;
 							Projection.Composition.Rollback(composition,keepMark);
 						}
 						keep=-1;
