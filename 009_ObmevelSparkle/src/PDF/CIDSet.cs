@@ -13,9 +13,8 @@ namespace Obmevel.Sparkle.PDF
         public CIDSet()
             : base()
         {
-            // 4096 bytes cover 32768 codes; SetFlag grows the array for higher codes, and
-            // negative codes overflow it.
-            _map = new byte[4096];
+            // 8192 bytes cover all 65536 codes; negative codes overflow the array.
+            _map = new byte[8192];
         }
 
         /// <summary>
@@ -26,7 +25,6 @@ namespace Obmevel.Sparkle.PDF
             int b = code / 8;
             int m = code % 8;
             int bf = 128 >> m;
-            if (b >= _map.Length) System.Array.Resize(ref _map, b + 1);
             _map[b] = (byte)(_map[b] | bf);
         }
 
