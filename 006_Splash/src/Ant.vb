@@ -188,7 +188,9 @@ Public Class Ant
     End Sub
 
     Protected Overrides Function CalculateBounds() As System.Drawing.RectangleF
-        Return New RectangleF(0, -1000, 1000, 1000) ' parallel to the X-axis, starting from the origin
+        ' The base line from the start point to its end, widened to cover the 8x8 tool icon.
+        Dim ptEnd As PointF = If(m_ptLineEnd.IsEmpty, m_ptStart, m_ptLineEnd)
+        Return New RectangleF(m_ptStart.X - 4, m_ptStart.Y - 4, ptEnd.X - m_ptStart.X + 8, 8)
     End Function
 
     ''' <summary>
@@ -420,7 +422,7 @@ Public Class Ant
                 m_objBestContinuation = Nothing
 
                 If m_bolRequireContainment Then
-                    Dim pthShape As GraphicsPath = Segment.CreatePathFromSegments(m_colSegments)
+                    Using pthShape As GraphicsPath = Segment.CreatePathFromSegments(m_colSegments)
                     ' IsOutlineVisible with a 1-wide pen also accepts a start point lying on the
                     ' boundary, not only strictly inside it.
                     If Not pthShape.IsVisible(m_ptStart) AndAlso Not pthShape.IsOutlineVisible(m_ptStart, Pens.Black) Then
@@ -429,6 +431,7 @@ Public Class Ant
                         m_bolSuccess = False
                         TryNextIntersection()
                     End If
+                    End Using
                 End If
             End If
 
