@@ -39,11 +39,13 @@ Public Class AppCustomization
         If regFox IsNot Nothing Then
             Try
                 ' Registry values are added after the XML ones. A name already taken by
-                ' customize.xml throws, and the remaining registry values are skipped. Non-string
+                ' customize.xml keeps its XML value. Non-string
                 ' values are stored via ToString.
                 For Each strHKey As String In regFox.GetValueNames()
                     Dim strValue As String = regFox.GetValue(strHKey).ToString
-                    Values.Add(strHKey, strValue)
+                    If Not Values.ContainsKey(strHKey) Then
+                        Values.Add(strHKey, strValue)
+                    End If
                 Next
             Catch ex As Exception
                 ' fail
