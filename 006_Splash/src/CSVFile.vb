@@ -28,7 +28,12 @@ Public Class CSVFile
 
     Public Sub OpenFile(ByVal strFileName As String, Optional ByVal bolDoHeaderLine As Boolean = True)
         Dim strem As New StreamReader(New FileStream(strFileName, FileMode.Open, FileAccess.Read), System.Text.Encoding.Default)
-        AttachFile(strem, bolDoHeaderLine)
+        Try
+            AttachFile(strem, bolDoHeaderLine)
+        Catch
+            strem.Close()
+            Throw
+        End Try
     End Sub
 
     Public Sub AttachFile(ByVal str As StreamReader, Optional ByVal bolDoHeaderLine As Boolean = True)
@@ -74,6 +79,7 @@ Public Class CSVFile
 
     Public Sub CloseFile()
         m_bolOpen = False
+        If m_file IsNot Nothing Then m_file.Close()
         Me.Finalize()
     End Sub
 
