@@ -88,5 +88,7 @@ Friend Class Change
         objNewCurrent.CopyFrom(Current, Datum.CopyDepth.Undo, Nothing)
         Current.CopyFrom(Previous, Datum.CopyDepth.Undo, Nothing)
         Previous = objNewCurrent
+
+        If TypeOf (Current) Is IShapeContainer Then CType(Current, IShapeContainer).FinishedModifyingContents(Nothing, Nothing)
     End Sub
 End Class
