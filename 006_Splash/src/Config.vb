@@ -663,7 +663,7 @@ Public Class Config
         ' Licences are read after the values because files older than 63 kept the licence among
         ' them.
         LoadLicenses(reader)
-        If reader.Version >= 72 Then
+        If reader.Version >= 70 Then
             Dim intPalettePosition As Integer = reader.ReadInt32
             If intPalettePosition > 0 Then
                 PalettePositions = New Dictionary(Of String, PalettePosition)
@@ -1712,6 +1712,7 @@ Public Class Config
                     End If
                 Case Parameters.Action_PaletteShape
                     Dim objShape As PaletteShape = Misc.AM.CurrentConfig.FindPaletteShape(New Guid(TextValue))
+                    If objShape Is Nothing Then Return Nothing
                     Return New w.Prompt(w.ShapeVerbs.Info, Strings.Translate(objShape.Name), objShape.Thumbnail64.GetImage, "")
             End Select
             Return Nothing
