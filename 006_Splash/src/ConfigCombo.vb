@@ -118,7 +118,7 @@ Imports System.ComponentModel
         ' A value that is not in the list is shown as "?".
         If intIndex < 0 Then
             Return "?"
-        ElseIf intIndex = 0 Then
+        ElseIf intIndex = 0 AndAlso m_bolAllowDefault Then
             Return Strings.Item("Config_Default", False)
         Else
             Return CType(m_cmb.Items(intIndex), String)
