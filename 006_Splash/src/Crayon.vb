@@ -244,7 +244,7 @@ Public Class CrayonTip
 
     Private Shared Function CreateCrayon(ByVal intRadius As Integer, ByVal col As Color) As Bitmap
         Dim dblFine(intRadius * intRadius * 4 \ 4 - 1) As Double
-        Dim dblCoarse(intRadius * intRadius * 4 \ 9 - 1) As Double
+        Dim dblCoarse(((intRadius * 2 + 2) \ 3) * ((intRadius * 2 + 2) \ 3) - 1) As Double
         For i As Integer = 0 To UBound(dblFine)
             dblFine(i) = ImageTip.Random.NextDouble()
         Next
@@ -271,7 +271,7 @@ Public Class CrayonTip
 
                     ' The pattern mixes per-pixel noise, 2-pixel cells and 3-pixel cells,
                     ' weighted 0.3, 0.4 and 0.3.
-                    Dim dblPattern As Double = ImageTip.Random.NextDouble() * 0.3 + dblFine(x \ 2 + (y \ 2) * (intRadius \ 2)) * 0.4 + dblCoarse(x \ 3 + (y \ 3) * (intRadius \ 3)) * 0.3
+                    Dim dblPattern As Double = ImageTip.Random.NextDouble() * 0.3 + dblFine(x \ 2 + (y \ 2) * intRadius) * 0.4 + dblCoarse(x \ 3 + (y \ 3) * ((intRadius * 2 + 2) \ 3)) * 0.3
                     ' This stretches the contrast: values below 0.25 become 0, and values
                     ' above 0.75 become 1.
                     dblPattern = Math.Min(1, Math.Max(0, dblPattern * 2 - 0.5))
@@ -294,7 +294,7 @@ Public Class CrayonTip
         Get
             ' The interval is a quarter of the diameter, so a radius 20 tip spaces dabs 10
             ' pixels apart. The Double result is rounded to Integer.
-            Return m_bmpTip(0).Width / 4
+            Return Math.Max(1, CInt(m_bmpTip(0).Width / 4))
         End Get
     End Property
 
@@ -310,7 +310,7 @@ Public Class AcrylicTip
 
     Private Shared Function CreateAcrylic(ByVal intRadius As Integer, ByVal col As Color) As Bitmap
         Dim dblFine(intRadius * intRadius * 4 \ 4 - 1) As Double
-        Dim dblCoarse(intRadius * intRadius * 4 \ 9 - 1) As Double
+        Dim dblCoarse(((intRadius * 2 + 2) \ 3) * ((intRadius * 2 + 2) \ 3) - 1) As Double
         For i As Integer = 0 To UBound(dblFine)
             dblFine(i) = ImageTip.Random.NextDouble()
         Next
@@ -335,9 +335,9 @@ Public Class AcrylicTip
                     Dim dblAlphaSolid As Double = Math.Min(1, 0.5 + dblScale * 4)
                     Const dblAlphaSoft As Integer = 0
 
-                    Dim dblPattern As Double = ImageTip.Random.NextDouble() * 0.1 + dblFine(x \ 2 + (y \ 2) * (intRadius \ 2)) * 0.4 + dblCoarse(x \ 3 + (y \ 3) * (intRadius \ 3)) * 0.5
+                    Dim dblPattern As Double = ImageTip.Random.NextDouble() * 0.1 + dblFine(x \ 2 + (y \ 2) * intRadius) * 0.4 + dblCoarse(x \ 3 + (y \ 3) * ((intRadius * 2 + 2) \ 3)) * 0.5
                     dblPattern = Math.Min(1, Math.Max(0, dblPattern * 2 - 0.5))
-                    Dim dblAlpha As Double = dblPattern * (dblAlphaSolid - dblAlphaSoft) + dblAlphaSoft * Math.Max(col.A, 25) / 255
+                    Dim dblAlpha As Double = (dblPattern * (dblAlphaSolid - dblAlphaSoft) + dblAlphaSoft) * Math.Max(col.A, 25) / 255
 
                     If (dblAlpha > 0.01) Then
                         bmp.SetPixel(x, y, Color.FromArgb(dblAlpha * intMaxAlpha, col))
@@ -425,7 +425,7 @@ Public Class ChalkTip
             Dim abytData(intLength - 1) As Byte
             For x As Integer = intLeft To intRight
                 For y As Integer = intTop To intBottom
-                    Dim intOffset As Integer = bd.Stride * (y - intTop) + (x - intLeft) * 4
+                    Dim intOffset As Integer = bd.Stride * (y - ptInto.Y + m_intRadius) + (x - ptInto.X + m_intRadius) * 4
                     '  Determine if pixel is within the brush circle
                     If ((x - pt.X) * (x - pt.X) + (y - pt.Y) * (y - pt.Y) <= intRadiusSquared) Then
                         ' Hashing the absolute page pixel index pins the chalk grain to the
@@ -447,7 +447,7 @@ Public Class ChalkTip
             Next
             Marshal.Copy(abytData, 0, bd.Scan0, intLength)
             bmp.UnlockBits(bd)
-            gr.DrawImageUnscaled(bmp, pt.X - bmp.Width \ 2, pt.Y - bmp.Height \ 2)
+            gr.DrawImageUnscaled(bmp, ptInto.X - m_intRadius, ptInto.Y - m_intRadius)
         End Using
     End Sub
 
