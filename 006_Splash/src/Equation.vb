@@ -350,7 +350,8 @@ Partial Public Class Equation
     End If
 
     ' No caret location found in the continuing fragment, so try the end of the fragment itself...
-    intIndex = objFragment.CaretCharacterFromX(objFragment.Bounds.Width)
+    intIndex = -1
+    If objFragment IsNot Nothing Then intIndex = objFragment.CaretCharacterFromX(objFragment.Bounds.Width)
     If intIndex >= 0 Then
 
       SetCaret(objFragment, intIndex, True)
