@@ -539,7 +539,7 @@ Partial Public Class Equation
                 ' and otherwise the generic sans serif is used.
                 If bolMathFont Then
                     EnsureGlyphSupport
-                    Family = m_objGlyph
+                    objFamily = m_objGlyph
                 ElseIf Family Is nothing
                     Dim objArial As FontFamily = Nothing
                     For Each objFont As FontFamily In FontFamily.Families
@@ -558,7 +558,7 @@ Partial Public Class Equation
                         End If
                     End If
                 End If
-                objFamily = Family
+                If Not bolMathFont Then objFamily = Family
                 ' The outline is built at size 10 and then shifted so its bounds start at 0,0.
                 ' Source keeps its size so GetDrawPath can stretch it to any rectangle.
                 gp.AddString(strText, objFamily, CInt(FontStyle.Regular), 10, New PointF(0, 0), StringFormatTopLeft)
