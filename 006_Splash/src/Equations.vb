@@ -86,6 +86,10 @@ Partial Public Class Equation
       ElseIf intIndex <> 0 AndAlso eDirection = Direction.Right Then
         Return Navigate(Direction.Right, objLocation, bolWantTextStep)
       ElseIf eDirection = Direction.Left Then
+        If intIndex = 1 OrElse intIndex = 2 Then
+          Equation.SetLocationIndex(Me, Text.Length - If(bolWantTextStep AndAlso Text.Length > 0 AndAlso Not Me(True, True), 1, 0), objLocation)
+          Return VerbResult.Unchanged
+        End If
         Return NavigateIn(Direction.Left, objLocation, bolWantTextStep)
       ElseIf Parent Is Nothing Then
         Return VerbResult.Unexpected
@@ -437,7 +441,7 @@ Partial Public Class Equation
     Public Overrides Function NavigateIn(ByVal eDirection As Direction, ByVal objLocation As TextLocation, Optional ByVal bolWantTextStep As Boolean = False) As VerbResult
 
       If eDirection = Direction.Left And Not bolWantTextStep Then
-        Equation.SetLocationIndex(Me, CONTENTS, Caret)
+        Equation.SetLocationIndex(Me, CONTENTS, objLocation)
         Return VerbResult.Unchanged
       Else
         Return Children(CONTENTS).NavigateIn(eDirection, objLocation)
