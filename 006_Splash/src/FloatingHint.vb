@@ -23,6 +23,7 @@ Public Class FloatingHint
             ' This stops early events from discarding hints that have not appeared yet.
             If m_colHints.Count = 0 Or Not m_bolWasActivated OrElse m_tmrHints.Enabled Then Return
             For Each objForm As FloatingHint In m_colHints
+                RemoveHandler Me.MouseDown, AddressOf objForm.Dismiss_Event
                 objForm.Dispose()
             Next objForm
             m_colHints.Clear()
@@ -117,7 +118,7 @@ Public Class FloatingHint
         m_ptTarget = m_fnLocation.Invoke
         Me.Top = m_ptTarget.Y - 40
         Me.Width = Math.Max(100, m_frmContainer.Width * m_sngFractionalWidth)
-        Me.Height = MeasureTextHeight() + 6
+        Me.Height = Math.Max(MeasureTextHeight() + 6, ARROWSIZE + 20 + 40)
 
         '-- upper bounds for x are set implicitly by the arrow being non-overlapping
 
