@@ -246,7 +246,8 @@ Public Class HundredGrid : Inherits w
     ' colours it too.
     If AM.CurrentConfig.Pointer_User AndAlso objPosition.Source = EditableView.ClickPosition.Sources.Pointer Then
 
-      ClickExisting(objPosition)
+      Dim eResult As VerbResult = ClickExisting(objPosition)
+      If ClickColours And AM.User = Users.User Then Return eResult
       Return Choose(objPosition)
 
     Else
@@ -495,14 +496,14 @@ Public Class HundredGrid : Inherits w
 
     End If
 
-    ' Set up the numbers.
-
-    SetNumbers()
-
-    ' And update the rest.
+    ' Update the limits.
 
     m_intColumns = intColumns
     m_intRows = intRows
+
+    ' Set up the numbers, and update the rest.
+
+    SetNumbers()
     m_rctBounds = FullBounds()
 
   End Sub
@@ -775,7 +776,7 @@ Public Class HundredGrid : Inherits w
 
         If objFont IsNot m_colFonts(m_colFonts.Count - 1) Then objFont.Dispose()
         m_sngFontSize -= sngSizeDecrement
-        objFont = New Font(FontFamily.GenericSansSerif, m_sngFontSize, FontStyle.Regular, GraphicsUnit.Millimeter)
+        objFont = New Font(FontFamily.GenericSansSerif, m_sngFontSize, FontStyle.Regular)
         szDraw = objResources.Graphics.MeasureString(strDigits, objFont, 1000, Nothing)
 
       Loop
@@ -814,6 +815,7 @@ Public Class HundredGrid : Inherits w
         brsText = New SolidBrush(Color.Black)
 
       End If
+      Dim fillText As Fill = gr.CreateFill(brsText.Color)
 
       For intIndex As Integer = Minimum To Maximum
 
@@ -849,7 +851,7 @@ Public Class HundredGrid : Inherits w
             If m_cells(intIndex).Number >= 0 Then
 
               If m_cells(intIndex).Coloured AndAlso _
-                 TextStyleC.DefaultTextColourOn(FillStyle.Colour).B = 255 Then
+                 TextStyleC.DefaultTextColourOn(clrCell).B = 255 Then
 
                 gr.DrawString(strNumber, m_colFonts(strNumber.Length), _
                               gr.WhiteBrush, rctCell, GUIUtilities.StringFormatCentreRight)
@@ -857,7 +859,7 @@ Public Class HundredGrid : Inherits w
               Else
 
                 gr.DrawString(strNumber, m_colFonts(strNumber.Length), _
-                              gr.BlackBrush, rctCell, GUIUtilities.StringFormatCentreRight)
+                              fillText, rctCell, GUIUtilities.StringFormatCentreRight)
 
               End If
 
@@ -885,6 +887,7 @@ Public Class HundredGrid : Inherits w
       Next
 
       brsText.Dispose()
+      fillText.Dispose()
 
     End If
 
@@ -1191,10 +1194,8 @@ Public Class HundredGrid : Inherits w
 
     MyBase.ApplyTransformation(objTransformation)
     objTransformation.TransformPoint(m_ptOrigin)
-    Dim szSize As New SizeF(m_sngSizeX, m_sngSizeY)
+    objTransformation.TransformScalar(m_sngSizeX)
     objTransformation.TransformScalar(m_sngSizeY)
-    m_sngSizeX = szSize.Width
-    m_sngSizeY = szSize.Height
 
   End Sub
 
