@@ -134,17 +134,22 @@ Public Class JumpTarget
 
         EnsureFont()
 
-        Dim fmt As New StringFormat
-        fmt.FormatFlags = StringFormatFlags.MeasureTrailingSpaces Or StringFormatFlags.NoWrap
-        fmt.LineAlignment = StringAlignment.Near
-        fmt.Alignment = StringAlignment.Center
-        fmt.SetMeasurableCharacterRanges(New CharacterRange() {New CharacterRange(0, m_strKey.Length)})
+        Using fmt As New StringFormat
+            fmt.FormatFlags = StringFormatFlags.MeasureTrailingSpaces Or StringFormatFlags.NoWrap
+            fmt.LineAlignment = StringAlignment.Near
+            fmt.Alignment = StringAlignment.Center
+            fmt.SetMeasurableCharacterRanges(New CharacterRange() {New CharacterRange(0, m_strKey.Length)})
 
-        ' MeasureCharacterRanges gives tighter bounds than MeasureString. The large layout box
-        ' keeps the unwrapped text from being clipped.
-        m_szText = gr.MeasureCharacterRanges(m_strKey, JumpTarget.g_Font,
-                                             New RectangleF(0, 0, 1000, 1000),
-                                             fmt)(0).GetBounds(gr).Size
+            ' MeasureCharacterRanges gives tighter bounds than MeasureString. The large layout box
+            ' keeps the unwrapped text from being clipped.
+            Dim rgns As Region() = gr.MeasureCharacterRanges(m_strKey, JumpTarget.g_Font,
+                                                             New RectangleF(0, 0, 1000, 1000),
+                                                             fmt)
+            m_szText = rgns(0).GetBounds(gr).Size
+            For Each rgn As Region In rgns
+                rgn.Dispose()
+            Next
+        End Using
 
         m_szText.Width += 2.0F / m_sngScale     ' Add some margin
     End Sub
