@@ -590,7 +590,7 @@ Public Class LegacyReader
 
             ' The two Int32 lock flags are read only when this version test passes. Bitmaps pass
             ' bolNeverLocked and never read them.
-            If objFile.SoftwareMajor >= 5 And objFile.SoftwareMinor >= 2 And bolNeverLocked = False Then
+            If (objFile.SoftwareMajor > 5 Or (objFile.SoftwareMajor = 5 And objFile.SoftwareMinor >= 2)) And bolNeverLocked = False Then
                 bLocked = objFile.ReadInt32() <> 0
                 bWorksheetLocked = objFile.ReadInt32() <> 0
             End If
@@ -640,7 +640,7 @@ Public Class LegacyReader
 
             ' If the version test fails, parity and arc style stay 0 and the point data follows
             ' the brush directly.
-            If objFile.SoftwareMajor >= 5 And objFile.SoftwareMinor >= 1 Then
+            If objFile.SoftwareMajor > 5 Or (objFile.SoftwareMajor = 5 And objFile.SoftwareMinor >= 1) Then
                 nParity = objFile.ReadInt16()   ' For ellipse etc, if parity is set flip the minor axis
                 wArcStyle = objFile.ReadUInt16()
             End If
