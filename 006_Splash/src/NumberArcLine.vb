@@ -199,7 +199,7 @@ Public Class NumberArcLine
                     ' arc becomes valid. FormatText(1) is enough because the start fragment does
                     ' not move.
                     If EndValid(Vertices(1).X + sngDelta * Sign) AndAlso m_bolValid Then
-                        Vertices(1) += New SizeF(sngDelta.ToSng, 0)
+                        Vertices(1) += New SizeF((sngDelta * Sign).ToSng, 0)
                         FormatText(1)
                     Else
                         Vertices(1).X = Vertices(0).X + ARCHEIGHT * Sign
@@ -210,7 +210,7 @@ Public Class NumberArcLine
                     Return VerbResult.Continuing
                 Case frmMain.Verbs.Decrement
                     If EndValid(Vertices(1).X - sngDelta * Sign) And m_bolValid Then
-                        Vertices(1) -= New SizeF(sngDelta.ToSng, 0)
+                        Vertices(1) -= New SizeF((sngDelta * Sign).ToSng, 0)
                         FormatText(1)
                     Else
                         Vertices(1).X = Vertices(0).X + ARCHEIGHT * Sign
@@ -845,7 +845,7 @@ Public Class NumberArcLine
             ' span. This is skipped when that point would fall outside the line.
             Dim sngX As Single = ptView.X + NumberArc.MINIMUMARC * If(Backwards, -1, 1).ToSng
             If sngX < Vertices(0).X Then Return
-            If sngX >= Vertices(1).X Then Return
+            If sngX > Vertices(1).X Then Return
             ptView.X = sngX
             objClick.Exact = ptView
             objClick.Snapped = ptView
@@ -1097,7 +1097,7 @@ Public Class NumberArcLine
         End Select
     End Function
     Public Overrides Function GetGrabSpots(sngScale As Single) As List(Of GrabSpot)
-        If g_shpCaret IsNot Nothing AndAlso TypeOf g_shpCaret Is Arc AndAlso Arcs.Contains(g_shpCaret) Then Return Nothing
+        If g_shpCaret IsNot Nothing AndAlso TypeOf g_shpCaret Is NumberArc AndAlso Arcs.Contains(g_shpCaret) Then Return Nothing
         Return New List(Of GrabSpot) From {New GrabSpot(Me, GrabTypes.SingleVertex, Vertices(0), 0), New GrabSpot(Me, GrabTypes.SingleVertex, Vertices(1), 1)}
     End Function
     Protected Overrides Sub DoGrabMove(objMove As GrabMovement)
@@ -1108,13 +1108,13 @@ Public Class NumberArcLine
             Select Case objMove.ShapeIndex
                 Case 0
                     ' The line must stay longer than 20 units. Its left end cannot pass any arc's
-                    ' start point and its right end cannot pass any arc's end point.
+                    ' left extent and its right end cannot pass any arc's right extent.
                     If Vertices(1).X - (10.0! * 2) <= sngX Then Exit Sub
-                    If Arcs.Count > 0 AndAlso sngX > Arcs.Min(Function(a) a.Vertices(0).X) Then Exit Sub
+                    If Arcs.Count > 0 AndAlso sngX > Arcs.Min(Function(a) a.Left) Then Exit Sub
                     Vertices(0) = New PointF(sngX, Vertices(0).Y)
                 Case 1
                     If Vertices(0).X + (10.0! * 2) >= sngX Then Exit Sub
-                    If Arcs.Count > 0 AndAlso sngX < Arcs.Max(Function(a) a.Vertices(1).X) Then Exit Sub
+                    If Arcs.Count > 0 AndAlso sngX < Arcs.Max(Function(a) a.Right) Then Exit Sub
                     Vertices(1) = New PointF(sngX, Vertices(1).Y)
             End Select
             m_rctBounds = RectangleF.Empty
