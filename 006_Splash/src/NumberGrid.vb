@@ -123,7 +123,7 @@ Public Class NumberGrid
         Get
             Dim flg As GeneralFlags = GeneralFlags.ContinuousRefreshDuringCreation Or GeneralFlags.DisallowResetToolAfterCreation Or GeneralFlags.PromptExistingAsNew Or GeneralFlags.ProtectBounds
             ' Here += works as Or only because DeleteOnKillFocus is not among the flags above.
-            If Me.HasContent Then flg += GeneralFlags.DeleteOnKillFocus
+            If Not Me.HasContent Then flg += GeneralFlags.DeleteOnKillFocus
             Return flg
         End Get
     End Property
@@ -501,7 +501,7 @@ Public Class NumberGrid
                         ' its sign.
                         If Misc.AM.CurrentConfig.ReadBoolean("NumberGrid_Single", False) Then
                             Me.Values(0) = Val(ch) * intSign
-                        ElseIf Me.Values(0) * 10 + 9 <= MAXVALUE Then
+                        ElseIf Math.Abs(Me.Values(0)) * 10 + 9 <= MAXVALUE Then
                             Me.Values(0) = (Me.Values(0) * 10) + (Val(ch) * intSign)
                         End If
 
