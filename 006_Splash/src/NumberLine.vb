@@ -141,11 +141,11 @@ Public Class NumberLine
 	End Function
 	Public Overrides Sub DoDoubleClick(ByVal objView As EditableView, ByVal eSource As EditableView.ClickPosition.Sources)
 		If AM.User = Users.Teacher Then
-			Reset()
-			Parent.NotifyIndirectChange(Me, IShapeParent.ChangeAffects.RepaintNeeded)
 			' Store current transaction
 			Dim objTrans As New Transaction
 			objTrans.Edit(Me)
+			Reset()
+			Parent.NotifyIndirectChange(Me, IShapeParent.ChangeAffects.RepaintNeeded)
 			' Show dialog
 			If frmNumberLine.Display(Me, objView) = Windows.Forms.DialogResult.OK Then
 				Status = StatusValues.Moved
@@ -259,8 +259,8 @@ Public Class NumberLine
 				Return VerbResult.Continuing
 			Case Keys.D0 To Keys.D9 ' Typing direct
 				' Digits build a decimal number, e.g. 1 then 2 gives 12. Once the typed number
-				' exceeds 100, further digits are ignored.
-				If m_intTypedNumber > 100 Then
+				' reaches 100, further digits are ignored.
+				If m_intTypedNumber >= 100 Then
 					Return VerbResult.Unchanged
 				Else
 					' Asc(ch) - 48 turns the digit character into its value.
@@ -403,7 +403,7 @@ Public Class NumberLine
 				Dim rctBounds As New Rectangle(CInt(sngX - m_sngIntervalWidth * IterateStep), Vertices(0).Y - m_sngIntervalWidth * 1.1, CInt(m_sngIntervalWidth * IterateStep), CInt(m_sngIntervalWidth))
 				' Draw circle if it coincides with stored value (since last movement)
 				If i Mod IterateStep = m_intStored Mod IterateStep Then
-					If m_intDirection > 0 And i > m_intStored Then
+					If m_intDirection > 0 And i >= m_intStored Then
 						If i <= m_intStored Then
 							' Normal
 							gr.Ellipse(rctTick, Nothing, objResources.CustomBrush)
@@ -414,9 +414,9 @@ Public Class NumberLine
 						End If
 					ElseIf m_intDirection < 0 And i < m_intStored AndAlso Not i < m_intValue Then
 						If i <= m_intStored And i >= m_intValue Then
-							' The marker is shrunk only when intervals are wider than 2, so it
+							' The marker is shrunk only when intervals are wider than 4, so it
 							' never collapses.
-							If m_sngIntervalWidth > 2 Then rctTick.Inflate(-1, -1) ' Slightly smaller
+							If m_sngIntervalWidth > 4 Then rctTick.Inflate(-1, -1) ' Slightly smaller
 							gr.Rectangle(rctTick, Nothing, objResources.MainBrush) ' as only arrowed direction counts
 							If m_pnStroke IsNot Nothing AndAlso i < m_sngTailStart + 1 Then gr.DrawArc(rctBounds, 0 - intA, 0 - intSweep, m_pnStroke)
 						End If
@@ -502,10 +502,10 @@ Public Class NumberLine
 		Return m_objTailProxy
 	End Function
 	''' <summary>
-	''' Stops the line's animation and moves the tail start onto the value, so no tail is drawn.
+	''' Stops the tail's animation and moves the tail start onto the value, so no tail is drawn.
 	''' </summary>
 	Private Sub RemoveTail()
-		AnimationController.EnsureNoAnimation(Me, False)
+		AnimationController.EnsureNoAnimation(EnsureTailProxy(), False)
 		m_sngTailStart = m_intValue
 	End Sub
 	Public Overrides Function StyleObjectForParameter(ByVal eParameter As Parameters, Optional ByVal bolApplyingDefault As Boolean = False) As StyleBase
@@ -673,6 +673,7 @@ Public Class NumberLine
 			ShowStart = objLine.ShowStart
 			StartDirection = objLine.StartDirection
 			SpeakDelta = objLine.SpeakDelta
+			Decimals = objLine.Decimals
 			Style.CopyFrom(objLine.Style)
 			m_intValue = objLine.m_intValue
 			m_intDirection = objLine.m_intDirection
