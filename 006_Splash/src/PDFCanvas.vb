@@ -207,9 +207,11 @@ Public Class PDFCanvas
 
         ' The hatch tile is re-encoded as PNG because the texture brush is built from an image
         ' stream.
-        Dim objBitmap As Bitmap = CreateHatchingBitmap(colForeground, colBackground, ePattern), objStream As New MemoryStream()
+        Dim objStream As New MemoryStream()
 
-        objBitmap.Save(objStream, Imaging.ImageFormat.Png)
+        Using objBitmap As Bitmap = CreateHatchingBitmap(colForeground, colBackground, ePattern)
+            objBitmap.Save(objStream, Imaging.ImageFormat.Png)
+        End Using
 
         Return New PDFBrush(New Obmevel.Graphics.TextureBrush(New Obmevel.Graphics.Image(objStream), 0.0F, 0.13804348F))
 
@@ -608,6 +610,7 @@ Public Class PDFCanvas
                                  Optional ByVal objStroke As Stroke = Nothing)
 
         ' objStroke must be a PDFStroke from CreateStroke, because its Pen is read directly.
+        If objStroke Is Nothing Then Return
         m_objCanvas.Pen = CType(objStroke, PDFStroke).Pen
         m_objCanvas.DrawArc(rctBounds.X, rctBounds.Y, rctBounds.Width, rctBounds.Height, sngStartAngle, sngEndAngle, Obmevel.Graphics.PaintMode.Stroke)
 
@@ -743,7 +746,7 @@ Public Class PDFCanvas
 
             Using gPreCrop As Graphics = Graphics.FromImage(bmpPreCropped)
                 gPreCrop.Clear(Color.Transparent)
-                GUIUtilities.DrawImage(gPreCrop, imgNet, CType(Misc.Bounds(imgNet), RectangleF), rctSource, objAttributes)
+                GUIUtilities.DrawImage(gPreCrop, imgNet, rctSource, CType(Misc.Bounds(bmpPreCropped), RectangleF), objAttributes)
             End Using
 
             Dim objStream As New MemoryStream()
@@ -828,9 +831,8 @@ Public Class PDFCanvas
         Dim ptOrigin As PointF = aDestinationPoints(0)
         Dim szWidth As SizeF = Geometry.VectorTo(ptOrigin, aDestinationPoints(1))
         Dim szHeight As SizeF = Geometry.VectorTo(ptOrigin, aDestinationPoints(2))
-        ' The rotation is the angle between the two edge vectors, not the direction of either
-        ' edge.
-        Dim sngRotation As Single = Geometry.Degrees(Geometry.AngleBetween(Geometry.VectorAngle(szWidth), Geometry.VectorAngle(szHeight), False))
+        ' The rotation is taken from the direction of the height edge.
+        Dim sngRotation As Single = Geometry.Degrees(Geometry.VectorAngle(szHeight) + CSng(Math.PI))
 
         m_objCanvas.Rotate(ptOrigin.X, ptOrigin.Y, sngRotation)
         m_objCanvas.DrawImage(objPDFImage, ptOrigin.X, ptOrigin.Y, Geometry.Length(szWidth), Geometry.Length(szHeight))
