@@ -355,7 +355,7 @@ Public Class WizardBackFileState
             PagesInOriginal = ImageFiles.Count
         Catch ex As IO.IOException
             ' Setting ImageFiles to Nothing is how failure reaches tmrCheck_Tick.
-            ImageFiles = Nothing
+            RemoveImageFiles()
             MsgBox(Item("WizardBackFile_IO_Error", False) & ex.Message)
         Catch ex As UserException
             ImageFiles = Nothing
