@@ -97,7 +97,7 @@ Public Class PalettePanel
                 Dim intRows1 As Integer = CInt(Math.Ceiling(intButtons / intCols1))
                 Dim intCols2 As Integer = intCols1 + 1
                 Dim intRows2 As Integer = CInt(Math.Ceiling(intButtons / intCols2))
-                If Math.Abs(intCols1 - intRows1 / floRequested) < Math.Abs(intRows2 - intCols2 * floRequested) Then
+                If Math.Abs(intCols1 - intRows1 / floRequested) < Math.Abs(intCols2 - intRows2 / floRequested) Then
                     sz = New Size(intRows1, intCols1)
                 Else
                     sz = New Size(intRows2, intCols2)
@@ -108,7 +108,7 @@ Public Class PalettePanel
                 Dim intCols1 As Integer = CInt(Math.Ceiling(intButtons / intRows1))
                 Dim intRows2 As Integer = intRows1 + 1
                 Dim intCols2 As Integer = CInt(Math.Ceiling(intButtons / intRows2))
-                If Math.Abs(intRows1 - intCols1 * floRequested) < Math.Abs(intCols2 - intRows2 / floRequested) Then
+                If Math.Abs(intRows1 - intCols1 * floRequested) < Math.Abs(intRows2 - intCols2 * floRequested) Then
                     sz = New Size(intRows1, intCols1)
                 Else
                     sz = New Size(intRows2, intCols2)
