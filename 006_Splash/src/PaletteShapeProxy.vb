@@ -36,7 +36,7 @@ Public Class PaletteShapeProxy
 
   Public Overrides Function GetPrompts() As List(Of Prompt)
     Dim lst As New List(Of Prompt)
-    lst.Add(New Prompt(ShapeVerbs.Complete, Strings.Item("Prompts_Custom_Start", False), m_objOriginal.Thumbnail64.GetImage, ""))
+    lst.Add(New Prompt(ShapeVerbs.Choose, Strings.Item("Prompts_Custom_Start", False), m_objOriginal.Thumbnail64.GetImage, ""))
     lst.Add(New Prompt(ShapeVerbs.Complete, Strings.Item("Prompts_PaletteShape_Complete", False), m_objOriginal.Thumbnail64.GetImage, ""))
     If m_colCreated.Count > 0 Then
       lst.Add(New Prompt(ShapeVerbs.Cancel, "PaletteShape_Cancel2", "CancelAll", ""))
