@@ -299,8 +299,9 @@ Imports Splash.EditableView
     '  Make sure that the clicked angle is within the sector
 
     sngHitAngle = VectorAngle(m_ptOrigin, ptClick)
-    ' Only the half disc from the baseline through PI in m_intDirection counts as a hit.
-    If Not PartCircle.ArcIncludes(m_sngBaseAngle, m_sngBaseAngle + (m_intDirection * Math.PI), m_intDirection, sngHitAngle) Then
+    ' When the full circle is drawn any angle counts; otherwise only the half disc from the
+    ' baseline through PI in m_intDirection counts as a hit.
+    If Not Is360 AndAlso Not PartCircle.ArcIncludes(m_sngBaseAngle, m_sngBaseAngle + (m_intDirection * Math.PI), m_intDirection, sngHitAngle) Then
       Return False
     Else
       Return True
