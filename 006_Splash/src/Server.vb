@@ -154,7 +154,7 @@ Public Class Server
 					' intLoop is never reset, so the whole file gets at most 10 retries in total.
 					' Each retry resumes at intNext, because intNext only advances after a chunk
 					' has been written.
-					If intLoop >= 10 Then Throw
+					If intLoop >= 10 OrElse frm.Cancel Then Throw
 					frm.RetryPause(intLoop)
 					intLoop += 1
 
