@@ -123,6 +123,7 @@ Public Class Splatter
                         If C.MatchesPath(objPath) Then
                             ' Yes
                             FillShape = C
+                            objPath.Dispose()
                             ' Say we want to fill this shape
                             Return VerbResult.Custom
                         End If
@@ -494,7 +495,7 @@ Public Class Splatter
                         ' The span may extend left of X1 while the pixels still match. It is then
                         ' moved right past non-matching pixels to the first fillable one inside
                         ' X1..X2.
-                        Do While pX2 > 0 AndAlso Compatible(abyContext, objDataContext.Stride, colTest, pX2 - 1, objFill.Y)
+                        Do While pX2 > 0 AndAlso Compatible(abyContext, objDataContext.Stride, colTest, pX2, objFill.Y) AndAlso Compatible(abyContext, objDataContext.Stride, colTest, pX2 - 1, objFill.Y)
                             pX2 -= 1
                         Loop
                         Do While pX2 <= objFill.X2 AndAlso Not Compatible(abyContext, objDataContext.Stride, colTest, pX2, objFill.Y)
