@@ -171,7 +171,9 @@ Public Class StartButton
         Else
             AnimationController.EnsureNoAnimation(Me, True)
             m_bolHover = False
+            m_bolFade = False
             m_intAnimationValue = 0
+            Invalidate()
         End If
     End Sub
 
