@@ -511,7 +511,7 @@ Friend Class StartTeacher
     Catch ex As Exception
       LogSubError(ex)
     End Try
-    Return GetDefaultTeacherImage()
+    Return GetDefaultTeacherImage(intSize)
   End Function
   ''' <summary>
   ''' Get the default image for the teacher resizing it if necessary
