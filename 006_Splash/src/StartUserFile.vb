@@ -226,7 +226,9 @@ Public Class StartUserFile
         Try
             ' ExtractAssociatedIcon throws for a missing file. That is caught, and Nothing is
             ' returned.
-            Return Icon.ExtractAssociatedIcon(strFile).ToBitmap
+            Using icoFile As Icon = Icon.ExtractAssociatedIcon(strFile)
+                Return icoFile.ToBitmap
+            End Using
         Catch ex As Exception
             AM.Log.WriteLine("Could not load icon for user file: " & strFile)
             Return Nothing
@@ -234,7 +236,7 @@ Public Class StartUserFile
     End Function
 
     Public Sub ChangeFile(strNew As String)
-        If m_strCustomText <> "" Then m_strCustomText = Text ' Preserve text
+        If m_strCustomText = "" Then m_strCustomText = Text ' Preserve text
         m_strFile = strNew
         ' Force refresh of image
         m_imgCustom = Nothing
