@@ -382,7 +382,9 @@ Imports System.ComponentModel
             'Draw lock
             Dim scrImageLoc As New Rectangle( _
                 ValuePosition(CType(CInt(m_eOverride.Value), TriState)) - 2, 6, 16, 16)
-            GUIUtilities.DrawImage(e.Graphics, My.Resources.AM.lock_24, scrImageLoc, imgAttrib)
+            Using imgLock As Drawing.Bitmap = My.Resources.AM.lock_24
+                GUIUtilities.DrawImage(e.Graphics, imgLock, scrImageLoc, imgAttrib)
+            End Using
         Else
             If Three Then
                 'Draw default notch
@@ -392,7 +394,7 @@ Imports System.ComponentModel
                 ' The default notch sits at the right end of the middle segment if the default is
                 ' on, else at the right end of the off segment.
                 Dim scrImageLoc As Rectangle = New Rectangle( _
-                    CInt(If(m_bolDefault, scrSourceRect(1).Right, scrSourceRect(0).Right) - imgDefault.Width / 2), CInt(scrSourceRect(0).Height / 2 - imgDefault.Height / 2 + 1), imgDefault.Height, imgDefault.Width)
+                    CInt(If(m_bolDefault, scrSourceRect(1).Right, scrSourceRect(0).Right) - imgDefault.Width / 2), CInt(scrSourceRect(0).Height / 2 - imgDefault.Height / 2 + 1), imgDefault.Width, imgDefault.Height)
                 GUIUtilities.DrawImage(e.Graphics, imgDefault, scrImageLoc, imgAttrib)
 
             End If
