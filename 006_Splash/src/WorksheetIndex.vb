@@ -33,21 +33,23 @@ Public Class WorksheetIndex
     Public Shared Function CreateForWorksheet(strFile As String, objList As WorksheetList, strRelativePath As String) As WorksheetIndex
         Dim objIndex As New WorksheetIndex
         Dim objReader As New DataReader(strFile, FileMarkers.E5_WorksheetFile)
-
-        objIndex.m_strRelativePath = strRelativePath
-        objIndex.m_strLeafName = Path.GetFileName(strRelativePath)
-        objIndex.TemporaryDocument = DirectCast(objReader.ReadData(FileMarkers.Document), Document)
-        ' References must be resolved against this same reader, so this has to run before the
-        ' reader is closed below.
-        objIndex.TemporaryDocument.UpdateReferencesObjectsCreated(objIndex.TemporaryDocument, objReader)
-        objIndex.TemporaryDocument.Filename = strFile
-        objIndex.ID = objIndex.TemporaryDocument.ID
-        objIndex.Info = objIndex.TemporaryDocument.Info
-        objIndex.FileVersion = objReader.Version
-        ' The bitmap now belongs to the index; the reader's reference is cleared before the reader
-        ' is closed.
-        objIndex.Preview = DirectCast(objReader.Thumbnail, Bitmap) : objReader.Thumbnail = Nothing
-        objReader.Close()
+        Try
+            objIndex.m_strRelativePath = strRelativePath
+            objIndex.m_strLeafName = Path.GetFileName(strRelativePath)
+            objIndex.TemporaryDocument = DirectCast(objReader.ReadData(FileMarkers.Document), Document)
+            ' References must be resolved against this same reader, so this has to run before the
+            ' reader is closed below.
+            objIndex.TemporaryDocument.UpdateReferencesObjectsCreated(objIndex.TemporaryDocument, objReader)
+            objIndex.TemporaryDocument.Filename = strFile
+            objIndex.ID = objIndex.TemporaryDocument.ID
+            objIndex.Info = objIndex.TemporaryDocument.Info
+            objIndex.FileVersion = objReader.Version
+            ' The bitmap now belongs to the index; the reader's reference is cleared before the reader
+            ' is closed.
+            objIndex.Preview = DirectCast(objReader.Thumbnail, Bitmap) : objReader.Thumbnail = Nothing
+        Finally
+            objReader.Close()
+        End Try
 
         objIndex.FromList = objList
         Return objIndex
