@@ -207,8 +207,7 @@ Public Class WorksheetList : Inherits Datum
             ' An age folder sets the age range for everything below it but adds nothing to the
             ' relative path, so its contents appear under the parent folder.
             If objMatch.Success Then
-                strAgeRange = objMatch.Groups("age").Captures(0).Value
-                ScanFolder(strSubfolder, strRelativePath, output, False, strAgeRange, bolChangeIDOnExternalClash)
+                ScanFolder(strSubfolder, strRelativePath, output, False, objMatch.Groups("age").Captures(0).Value, bolChangeIDOnExternalClash)
 
             Else
                 ' An ordinary subfolder adds its own name to the relative path.
@@ -671,9 +670,12 @@ Public Class WorksheetList : Inherits Datum
             New DataReader(strFile, FileMarkers.WorksheetList)
 
         Dim objIndex As WorksheetList
-        objIndex = op.ReadData(FileMarkers.WorksheetList)
-        objIndex.m_strFile = strFile
-        op.Close()
+        Try
+            objIndex = op.ReadData(FileMarkers.WorksheetList)
+            objIndex.m_strFile = strFile
+        Finally
+            op.Close()
+        End Try
 
         ' This should be fast - and does not need read permission on the main file.
         Dim strPackage As String = System.IO.Path.ChangeExtension(strFile, ".splpack")
@@ -685,15 +687,18 @@ Public Class WorksheetList : Inherits Datum
             If IO.File.Exists(strPackage) Then
 
                 Dim ip As DataReader = New DataReader(strPackage, FileMarkers.ResourcesPackage)
-                If ip.ReadGuid.Equals(objIndex.ID) Then
+                Try
+                    If ip.ReadGuid.Equals(objIndex.ID) Then
 
-                    If ip.ReadGuid.Equals(objIndex.Random) Then
-                        objIndex.m_bolPackagePresent = True  ' We have a legit package file that matches
+                        If ip.ReadGuid.Equals(objIndex.Random) Then
+                            objIndex.m_bolPackagePresent = True  ' We have a legit package file that matches
+                        End If
+
                     End If
 
-                End If
-
-                ip.Close()
+                Finally
+                    ip.Close()
+                End Try
 
             End If
 
