@@ -18,6 +18,11 @@ Public Class cfgFeatures
     ''' is clicked.
     ''' </summary>
     Private m_intPaletteMenuIndex As Integer = -1
+    ''' <summary>
+    ''' The most recent palette choose menu and its bold font; both are disposed when the next menu is built.
+    ''' </summary>
+    Private m_mnuPaletteChoose As ContextMenuStrip
+    Private m_fntPaletteBold As Font
 
     Public Overrides Sub OnLevelChanged()
         MyBase.OnLevelChanged()
@@ -168,7 +173,16 @@ Public Class cfgFeatures
         ' The Tag holds the row index into m_colPalettes. It is kept in a field because the menu
         ' item click handler has no other link back to the row.
         m_intPaletteMenuIndex = CInt(lnk.Tag)
+        If m_mnuPaletteChoose IsNot Nothing Then
+            m_mnuPaletteChoose.Dispose()
+            m_mnuPaletteChoose = Nothing
+        End If
+        If m_fntPaletteBold IsNot Nothing Then
+            m_fntPaletteBold.Dispose()
+            m_fntPaletteBold = Nothing
+        End If
         Dim menu As New ContextMenuStrip()
+        m_mnuPaletteChoose = menu
 
         Dim objPreferences As PaletteOption = m_colPalettes(m_intPaletteMenuIndex)
 
@@ -191,7 +205,10 @@ Public Class cfgFeatures
                 If objPalette.ID <> strCurrentPaletteID Then
                     menuitem.Text += " " + Strings.Item("Config_PalettesActive", False)
                 End If
-                menuitem.Font = New Font(menuitem.Font, FontStyle.Bold)
+                If m_fntPaletteBold Is Nothing Then
+                    m_fntPaletteBold = New Font(menuitem.Font, FontStyle.Bold)
+                End If
+                menuitem.Font = m_fntPaletteBold
             End If
             AddHandler menuitem.Click, AddressOf mnuPaletteChoose_Click
 
