@@ -70,11 +70,13 @@ Public Class cfgIntroActivity
     ' Rename an activity
     Private Sub lnkActivityRename_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lnkActivityRename.LinkClicked
         ' Settings are marked changed only when the dialog returns OK.
-        If New frmActivityRename(m_objConfig.Document).ShowDialog = DialogResult.OK Then
-            ' Rename is done in real time
-            ' We have changed settings
-            WrittenToCurrent()
-        End If
+        Using frmRename As New frmActivityRename(m_objConfig.Document)
+            If frmRename.ShowDialog = DialogResult.OK Then
+                ' Rename is done in real time
+                ' We have changed settings
+                WrittenToCurrent()
+            End If
+        End Using
     End Sub
     ' *** Config data
 
