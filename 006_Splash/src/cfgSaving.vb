@@ -88,7 +88,7 @@ Public Class cfgSaving
 
     End Sub
 
-    Private Sub ReflectSave(sender As System.Object, e As System.EventArgs) Handles chkSaveShadowWorksheet.CheckedChanged, chkSaveSimplified.CheckedChanged
+    Private Sub ReflectSave(sender As System.Object, e As System.EventArgs) Handles chkSaveShadowWorksheet.CheckedChanged, chkSaveSimplified.CheckedChanged, rdoSaveWindows.CheckedChanged, rdoSaveMenu.CheckedChanged, rdoSaveFolder.CheckedChanged
 
         If m_bolFilling = False Then
 
