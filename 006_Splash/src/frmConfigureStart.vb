@@ -118,6 +118,7 @@ Public Class frmConfigureStart
         If m_strDocument = "" Then
             btnItem.Text = ""
             ClearItemImage()
+            Exit Sub
         End If
 
         Try
