@@ -50,7 +50,8 @@ Public Class frmCreatePackage
             ' Runs after the index 0 default, so the server language replaces "any".
             cmbLanguage.Text = Server.Language2
         Catch ex As Exception
-
+            MsgBox(ex.ToString)
+            Close()
         End Try
     End Sub
 
