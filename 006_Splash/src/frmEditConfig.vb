@@ -33,6 +33,7 @@ Public Class frmEditConfig
     Friend m_objPreviousApplied As AppliedConfig
     Friend m_objSubsequentApplied As AppliedConfig
     Private ReadOnly m_colSectionPanels As New List(Of ConfigPage)
+    Private m_intShownSection As Integer = -1
     Friend m_objTransaction As Transaction
     Friend m_bolFilling As Boolean = False
     Friend m_eUser As Users = Misc.AM.User
@@ -98,6 +99,12 @@ Public Class frmEditConfig
             ' search box.
             frm.m_objTransaction.Cancel()
         End If
+        Dim imgActivityUser As Image = frm.rdoActivityUser.Image
+        Dim imgActivityBoth As Image = frm.rdoActivityBoth.Image
+        frm.m_frmHightlight.Dispose()
+        frm.Dispose()
+        If imgActivityUser IsNot Nothing Then imgActivityUser.Dispose()
+        If imgActivityBoth IsNot Nothing Then imgActivityBoth.Dispose()
     End Function
     Private Sub New(objConfig As Config, eLevel As Config.Levels, objDocument As Document, Optional bolUserOnly As Boolean = False)
         m_bolFilling = True
@@ -435,7 +442,8 @@ Public Class frmEditConfig
     End Function
 
     Private Sub pnlSections_SelectedIndexChanged(sender As Object, e As EventArgs) Handles pnlSections.SelectedIndexChanged
-        If pnlSections.SelectedIndex >= 0 Then m_colSectionPanels(pnlSections.SelectedIndex).OnHide()
+        If m_intShownSection >= 0 AndAlso m_intShownSection <> pnlSections.SelectedIndex Then m_colSectionPanels(m_intShownSection).OnHide()
+        m_intShownSection = pnlSections.SelectedIndex
         For intLoop As Integer = 0 To m_colSectionPanels.Count - 1
             Dim pnl As ConfigPage = m_colSectionPanels(intLoop)
             If intLoop = pnlSections.SelectedIndex Then
