@@ -142,6 +142,7 @@ Partial Public Class frmMenu
         End While
 
         gr.DrawString(strText, objNewFont, Brushes.Black, rctText, format)
+        If objNewFont IsNot objFont Then objNewFont.Dispose()
     End Sub
     Private Sub pnlTop_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pnlTop.Resize
         pnlTop.Invalidate() 'Repaint the update
