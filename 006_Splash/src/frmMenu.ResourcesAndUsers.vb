@@ -341,7 +341,7 @@ Partial Public Class frmMenu
         If strName = "" Then Return False
 
         'Check the name does not exist
-        If AM.Usernames.Any(Function(s As String) s = strName) Then
+        If AM.Usernames.Any(Function(s As String) String.Compare(s, strName, True) = 0) Then
             MsgBox(Strings.Item("User_Name_Exists"))
             Return False
         End If
@@ -528,6 +528,7 @@ Partial Public Class frmMenu
         If intCount > 0 Then
             MsgBox(Strings.Item("Intro_Import_Included_Files"))
             If Not dlgFolder.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                objData.Close()
                 Exit Sub
             End If
 
@@ -564,7 +565,7 @@ Partial Public Class frmMenu
         If objData.Version >= 86 Then
             intCount = objData.ReadInt32
             For intLoop As Integer = 0 To intCount - 1
-                Dim strBase As String = Path.GetFullPath(AM.UserPath(strNewName) & Path.DirectorySeparatorChar & "MenuFiles")
+                Dim strBase As String = Path.GetFullPath(AM.UserPath(If(strNewName = "", Me.SelectedName, strNewName)) & Path.DirectorySeparatorChar & "MenuFiles")
                 Dim strFile As String = Path.GetFullPath(strBase & Path.DirectorySeparatorChar & objData.ReadString & ".splash")
                 Dim strPrefix As String = strBase.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
                 ' The name read from the file is normalised with GetFullPath, so a name containing
@@ -658,7 +659,7 @@ Partial Public Class frmMenu
         End If
 
         'Reload the root page (or the user page)
-        Dim intUser As Integer = Me.SelectedUser
+        Dim intUser As Integer = m_intSelected
         If TypeOf m_objRootPage Is StartUserSelection Then
             m_objRootPage = StartUserSelection.GetUserSelection(True)
         End If
