@@ -15,6 +15,7 @@ Partial Public Class frmMenu
     Private Sub SoftwareSearchComplete(ByVal bolSuccess As Boolean)
         For Each objSoftware In m_colSoftware
             Dim objItem = lstSoftware.Items.Add(objSoftware.Name)
+            objItem.Tag = objSoftware
             If objSoftware.Image IsNot Nothing Then
                 imlSoftware.Images.Add(objSoftware.Image)
                 ' Items without an image keep the default image index, so only software with an
@@ -48,7 +49,7 @@ Partial Public Class frmMenu
     End Sub
     Private Sub btnSoftwareAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSoftwareAdd.Click, lstSoftware.DoubleClick
         If lstSoftware.SelectedIndices.Count = 0 Then Exit Sub
-        Dim objItem = m_colSoftware(lstSoftware.SelectedIndices(0))
+        Dim objItem = DirectCast(lstSoftware.Items(lstSoftware.SelectedIndices(0)).Tag, ExternalSoftware)
 
         ' The chosen program is added as a user file at the end of the current page.
         Dim btn As New StartUserFile(objItem.LinkFile, m_objPage, Nothing)
@@ -529,10 +530,11 @@ Partial Public Class frmMenu
 #End Region
 
     Private Sub btnConfigureStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConfigureStart.Click
-        Dim frm As New frmConfigureStart
-        If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Misc.Jabberwocky()
-        End If
+        Using frm As New frmConfigureStart
+            If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Misc.Jabberwocky()
+            End If
+        End Using
     End Sub
 
     Private Sub btnChooseStartCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnChooseStartCancel.Click
@@ -582,9 +584,11 @@ Partial Public Class frmMenu
                 lblStartDescribe.Text = ""
             End If
         End If
-        ' Confirm is enabled whenever a description is shown. An empty description means nothing
+        ' Confirm is enabled whenever a description is shown, except for the teacher, whose
+        ' description explains why it cannot be chosen. An empty description means nothing
         ' is selected or the type cannot be chosen.
-        btnChooseStartConfirm.Enabled = lblStartDescribe.Text <> ""
+        btnChooseStartConfirm.Enabled = lblStartDescribe.Text <> "" AndAlso
+            Not (m_intSelected >= 0 AndAlso TypeOf DirectCast(pnlStartButtons.Controls(m_intSelected), StartButton).Item Is StartTeacher)
         EnableLeftButtons()
     End Sub
 
