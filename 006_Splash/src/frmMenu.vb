@@ -277,8 +277,9 @@ Partial Public Class frmMenu
         ' The first two controls of the location strip are kept. The rest are disposed and removed
         ' from the end.
         While pnlLocation.Controls.Count > 2
-            pnlLocation.Controls(pnlLocation.Controls.Count - 1).Dispose()
+            Dim objLast As Control = pnlLocation.Controls(pnlLocation.Controls.Count - 1)
             pnlLocation.Controls.RemoveAt(pnlLocation.Controls.Count - 1)
+            objLast.Dispose()
         End While
         DisplayPage(m_objRootPage)
     End Sub
@@ -434,7 +435,7 @@ Partial Public Class frmMenu
 
     Private Sub frmMenu_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         ' In edit mode, Enter opens the selected button as if it were double-clicked.
-        If e.KeyChar = vbCr AndAlso m_bolEditOpen AndAlso Not NoEditPanel AndAlso m_intSelected > 0 Then
+        If e.KeyChar = vbCr AndAlso m_bolEditOpen AndAlso Not NoEditPanel AndAlso m_intSelected >= 0 Then
             Call StartButton_DoubleClick(pnlStartButtons.Controls(m_intSelected), Nothing)
         End If
         If Misc.AM.User = Users.User AndAlso Misc.AM.CurrentConfig.Keyboard_User AndAlso Not TypeOf (m_objPage) Is StartUserSelection Then
@@ -462,7 +463,7 @@ Partial Public Class frmMenu
         ' needs confirmation, and cancelling skips every following step.
         If m_colHistory.Count < 2 Then
             If m_objPlacing IsNot Nothing Then
-                If MsgBox("Intro_Placing_Abandon", vbOKCancel) <> vbOK Then GoTo KeepPlacing Else m_objPlacing = Nothing : m_colPlacingHistory = Nothing
+                If MsgBox(Strings.Item("Intro_Placing_Abandon", False), vbOKCancel) <> vbOK Then GoTo KeepPlacing Else m_objPlacing = Nothing : m_colPlacingHistory = Nothing
             End If
 
             m_objRootPage = StartUserSelection.GetUserSelection(True)
