@@ -78,13 +78,14 @@ Public Class frmReviewResources
         For Each strDir As String In IO.Directory.GetDirectories(strFolder)
 
             Dim strDirent As String = IO.Path.GetFileName(strDir)
+            Dim strDirAge As String = strAge
 
             ' A folder named like "Age 5-7" gives the age range "5-7", the text after the
             ' four-character prefix.
             If strDirent.ToLower.StartsWith("age ") Then
-                strAge = strDirent.Substring(4)
+                strDirAge = strDirent.Substring(4)
             End If
-            ScanFolder(strDir, strAge)
+            ScanFolder(strDir, strDirAge)
         Next
     End Sub
 
