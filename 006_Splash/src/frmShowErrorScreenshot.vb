@@ -21,7 +21,7 @@ Public Class frmShowErrorScreenshot
     Private Sub frmShowErrorScreenshot_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         ' The destination comes from the current size on every paint. Resize invalidates the form
         ' so the image rescales.
-        Dim rctDestination As New Rectangle(Point.Empty, Size)
+        Dim rctDestination As New Rectangle(Point.Empty, ClientSize)
         CalcDestRect(m_bmp.Size, rctDestination, 1.0)
         e.Graphics.DrawImage(m_bmp, rctDestination)
     End Sub
