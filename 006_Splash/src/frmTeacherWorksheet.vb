@@ -33,21 +33,22 @@ Public Class frmTeacherWorksheet
 
     End Sub
     Friend Shared Function Display(objItem As StartResource, frmSource As Form) As Results
-        Dim dlg As New frmTeacherWorksheet(objItem.Index)
-        dlg.Owner = frmSource
-        Dim dlgres As DialogResult = dlg.ShowDialog
+        Using dlg As New frmTeacherWorksheet(objItem.Index)
+            dlg.Owner = frmSource
+            Dim dlgres As DialogResult = dlg.ShowDialog
 
-        ' Stays the result when the dialog is cancelled.
-        Display = Results.Cancel
-        If dlgres = DialogResult.Cancel Then
-        ElseIf dlg.rdoTry.Checked Then
-            Return Results.TryWorksheet
-        ElseIf dlg.rdoModify.Checked Then
-            Return Results.Modify
-        Else
-            ' Reached only with OK, which needs a selected user, so the index is zero or more.
-            Return CType(dlg.lstUsers.SelectedIndex, Results)
-        End If
+            ' Stays the result when the dialog is cancelled.
+            Display = Results.Cancel
+            If dlgres = DialogResult.Cancel Then
+            ElseIf dlg.rdoTry.Checked Then
+                Return Results.TryWorksheet
+            ElseIf dlg.rdoModify.Checked Then
+                Return Results.Modify
+            Else
+                ' Reached only with OK, which needs a selected user, so the index is zero or more.
+                Return CType(dlg.lstUsers.SelectedIndex, Results)
+            End If
+        End Using
 
     End Function
 
