@@ -18,7 +18,9 @@ Public Class wizAccessPointer2
         ' Display treats any size of 48 or more as checked. Unchecking removes the value,
         ' including any larger size.
         If chkLarge.Checked Then
-            m_objState.Config.Write("Toolbar_Button_Size", 48)
+            If m_objState.Config.ReadInteger("Toolbar_Button_Size", Nothing) < 48 Then
+                m_objState.Config.Write("Toolbar_Button_Size", 48)
+            End If
         Else
             m_objState.Config.RemoveValue("Toolbar_Button_Size")
         End If
