@@ -255,6 +255,10 @@ Public Class ShapesEditorTests
                 End If
                 intY -= 30
             Next
+            ' Chalk by the page's left edge paints around the click, not shifted off the page.
+            UseTool(frm, objView, Shape.Shapes.Chalk, New PointF(1, -100))
+            Dim ptChalk As Point = Point.Round(objPage.PixelCoordinate(New PointF(3, -100)))
+            Assert.NotEqual(0, objPage.Pixels.GetPixel(ptChalk.X, ptChalk.Y).A)
             Shape.CaretDestroy()
             Using bmp As Image = objPage.GenerateThumbnail(400, 96)
                 Assert.Equal(400, Math.Max(bmp.Width, bmp.Height))
