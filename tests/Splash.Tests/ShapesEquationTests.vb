@@ -26,6 +26,29 @@ Public Class ShapesEquationTests
         Assert.True(Math.Abs(objEquation.Bounds.Left - 20) < 2)
         objEquation.CombinedKey(Keys.Back, ChrW(0), objPage, False, Nothing)
         Assert.Equal("3+", objEquation.Text)
+        ' The line before a fraction, selected from the start and deleted, leaves the fraction.
+        Dim fnKey = Sub(eKey As Keys) objEquation.CombinedKey(eKey, ChrW(0), objPage, False, Nothing)
+        objEquation.OtherVerb(New EditableView.ClickPosition(PointF.Empty, objPage, 2, Shape.SnapModes.Off, Shape.SnapModes.Off, Nothing, EditableView.ClickPosition.Sources.VerbButton), frmMain.Verbs.EquationDivide)
+        objEquation.TextType("1")
+        fnKey(Keys.Down)
+        objEquation.TextType("2")
+        For Each eKey As Keys In {Keys.Left, Keys.Left, Keys.Left, Keys.Left, Keys.Left, Keys.Left, Keys.Home, Keys.Right Or Keys.Shift, Keys.Right Or Keys.Shift, Keys.Back}
+            fnKey(eKey)
+        Next
+        Assert.Equal("12", objEquation.Text)
+        Assert.True(objEquation.HasCaret)
+        ' Left from the start of a superscript goes to the end of its base, not past what follows.
+        objEquation = NewEquation(objPage)
+        objEquation.TextType("x")
+        fnKey(Keys.Up)
+        objEquation.TextType("2")
+        fnKey(Keys.Right)
+        objEquation.TextType("+1")
+        For Each eKey As Keys In {Keys.Left, Keys.Left, Keys.Left, Keys.Up, Keys.Left}
+            fnKey(eKey)
+        Next
+        objEquation.TextType("y")
+        Assert.Equal("xy2+1", objEquation.Text)
     End Sub
 
     <Fact>
