@@ -496,6 +496,16 @@ Public Class ShapesEditorTests
             Dim objProtractor As Shape = objView.CurrentPage.Shapes.Single
             Assert.Equal(New PointF(100, -100), objProtractor.Middle)
             Assert.True(objProtractor.HitTest(New PointF(100, -150), 1, True) AndAlso Not objProtractor.HitTest(New PointF(100, -170), 1, True))
+            ' Swept three quarters of a turn, the whole disc is drawn and can be clicked.
+            objView.CurrentPage.Shapes.Clear()
+            frm.PerformAction(New Config.Action(Shape.Shapes.Protractor))
+            objView.ClickAt(New PointF(100, -100), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ClickAt(New PointF(160, -100), EditableView.ClickPosition.Sources.Pointer, False, False)
+            For Each pt As PointF In {New PointF(100, -160), New PointF(40, -100), New PointF(100, -40)}
+                objView.FloatAt(pt, EditableView.ClickPosition.Sources.Pointer)
+            Next
+            objView.ClickAt(New PointF(100, -40), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.True(objView.CurrentPage.Shapes.Single.HitTest(New PointF(130, -70), 1, True))
         End Using
     End Sub
 
