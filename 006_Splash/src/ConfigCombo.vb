@@ -54,7 +54,9 @@ Imports System.ComponentModel
 
     Private Sub ConfigCombo_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         If m_bolLocked Then
-            e.Graphics.DrawImage(My.Resources.AM.lock_24, New Rectangle(0, 0, Me.Height, Me.Height))
+            Using imgLock As Bitmap = My.Resources.AM.lock_24
+                e.Graphics.DrawImage(imgLock, New Rectangle(0, 0, Me.Height, Me.Height))
+            End Using
         End If
     End Sub
 
