@@ -893,7 +893,9 @@ Public Class cfgShapes
             End If
 
             If Previous <> TriState.UseDefault Then
-                e.Graphics.DrawImage(My.Resources.AM.lock_32, New Rectangle(0, 0, MODIFIERSIZE, MODIFIERSIZE))
+                Using imgLock As Bitmap = My.Resources.AM.lock_32
+                    e.Graphics.DrawImage(imgLock, New Rectangle(0, 0, MODIFIERSIZE, MODIFIERSIZE))
+                End Using
             End If
 
         End Sub
