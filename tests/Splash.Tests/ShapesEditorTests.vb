@@ -173,6 +173,11 @@ Public Class ShapesEditorTests
             Assert.Equal(12, CInt(fldValue.GetValue(objLine)))
             Press(objView, Keys.Back, ChrW(0))
             Assert.Equal(1, CInt(fldValue.GetValue(objLine)))
+            ' 100 takes no fourth digit: the line goes no higher than 999.
+            Press(objView, Keys.D0, "0"c)
+            Press(objView, Keys.D0, "0"c)
+            Press(objView, Keys.D5, "5"c)
+            Assert.Equal(100, CInt(fldValue.GetValue(objLine)))
             objView.ConcludeOngoing(True)
 
             frm.PerformAction(New Config.Action(Shape.Shapes.Equation))
@@ -433,6 +438,7 @@ Public Class ShapesEditorTests
             AssertPoints({New PointF(50, -50), New PointF(50, -10)}, objLine.Vertices)
             Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
             AssertPoints(aOriginal, objLine.Vertices)
+
         End Using
     End Sub
 
