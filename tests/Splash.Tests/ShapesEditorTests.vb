@@ -404,7 +404,8 @@ Public Class ShapesEditorTests
 
     ''' <summary>
     ''' The transformation tools on a selected line: moved by the pointer's movement, copied (the
-    ''' copy moved, the line left), rotated a quarter turn about a centre; each undone.
+    ''' copy moved, the line left), rotated a quarter turn about a centre; each undone. A hundred
+    ''' grid scaled to half has cells of half the size.
     ''' </summary>
     <Fact>
     Public Sub Transformations_MoveCopyRotate_AndUndo()
@@ -439,6 +440,13 @@ Public Class ShapesEditorTests
             Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
             AssertPoints(aOriginal, objLine.Vertices)
 
+            ' Scale: about the grid's corner, from 40 to 20 along its top.
+            UseTool(frm, objView, Shape.Shapes.HundredGrid, New PointF(20, -250))
+            Dim objGrid As HundredGrid = objPage.Shapes.OfType(Of HundredGrid).Single
+            Dim rctCell As RectangleF = objGrid.CellBounds(1)
+            objPage.SelectOnly(objGrid)
+            UseTool(frm, objView, Shape.Shapes.TransformScale, rctCell.Location, rctCell.Location + New SizeF(40, 0), rctCell.Location + New SizeF(20, 0))
+            Assert.Equal(rctCell.Width / 2, objGrid.CellBounds(1).Width, 2)
         End Using
     End Sub
 
