@@ -48,7 +48,8 @@ Public Class FormsServerTests
     End Sub
 
     ''' <summary>
-    ''' A chunk that fails, or comes back short, is fetched again from the same place.
+    ''' A chunk that fails, or comes back short, is fetched again from the same place; a cancel is not
+    ''' retried.
     ''' </summary>
     <Fact>
     Public Sub Chunk_FailedOrShort_IsFetchedAgain()
@@ -67,6 +68,18 @@ Public Class FormsServerTests
         End Using
         Assert.Equal({0, 50000, 50000, 50000, 100000}, colCalls.ToArray)
         Assert.Equal(aData, File.ReadAllBytes(strFile))
+
+        ' A cancel stops the download at once: no retry, and no success.
+        colCalls.Clear()
+        Using frm As New frmDownloadProgress(1, aData.Length)
+            Assert.Throws(Of UserException)(Sub() Server.FetchFileInChunks(strFile, aData.Length, frm,
+                Function(intStart, intLength)
+                    colCalls.Add(intStart)
+                    frm.Cancel = True
+                    Return aData.Skip(intStart).Take(intLength).ToArray
+                End Function))
+        End Using
+        Assert.Equal({0}, colCalls.ToArray)
     End Sub
 
     ''' <summary>
