@@ -55,6 +55,16 @@ Public Class PackageTests
         Using reader As New DataReader(objIndex.GetMemoryStream, FileMarkers.Document)
             Assert.Equal(objDocument.ID, reader.ReadData(FileMarkers.Document).ID)
         End Using
+
+        ' An age folder's range is for its own worksheets; a sibling folder scanned after it has none.
+        Dim strAges As String = Path.Combine(objApp.SharedFolder, "ages")
+        SaveWorksheet(Path.Combine(strAges, "Shapes", "Age 5-7", "Counting.splash"))
+        Do
+            SaveWorksheet(Path.Combine(strAges, "Shapes", "Other" & Directory.GetDirectories(Path.Combine(strAges, "Shapes")).Length, "Squares.splash"))
+        Loop While Directory.GetDirectories(Path.Combine(strAges, "Shapes")).Last.EndsWith("Age 5-7")
+        Dim objAges As New WorksheetList With {.Name = "Ages", .ResourceType = WorksheetList.ResourceTypes.Worksheet}
+        objAges.ScanFolder(strAges, Path.Combine(objApp.SharedFolder, "ages.splix"), False, False)
+        Assert.Equal({"Counting.splash"}, objAges.Worksheets.Values.Where(Function(X) X.Info.AgeRange <> "").Select(Function(X) X.Leafname).ToArray)
     End Sub
 
     ''' <summary>
