@@ -16,6 +16,14 @@ Public Class FormsConfigTests
                 Dim trkVolume As TrackBar = FormsDriver.Find(Of TrackBar)(frm, Function(X) CStr(X.Tag) = Config.Speech_Volume)
                 Assert.True(trkVolume.Visible)
                 trkVolume.Value = 40
+                ' On the Saving page, the path box of the place chosen is the one enabled
+                frm.Section = frmEditConfig.Sections.Save
+                Dim pnlSave As cfgSaving = FormsDriver.Find(Of cfgSaving)(frm)
+                FormsDriver.Field(Of CheckBox)(pnlSave, "chkSaveSimplified").Checked = True
+                FormsDriver.Field(Of RadioButton)(pnlSave, "rdoSaveFolder").Checked = True
+                Assert.True(FormsDriver.Field(Of TextBox)(pnlSave, "txtSaveFolder").Enabled)
+                FormsDriver.Field(Of RadioButton)(pnlSave, "rdoSaveWindows").Checked = True
+                Assert.False(FormsDriver.Field(Of TextBox)(pnlSave, "txtSaveFolder").Enabled)
                 FormsDriver.Click(FormsDriver.Field(Of Button)(frm, "btnOK"))
             End Sub)
         Assert.Equal(DialogResult.OK, eResult)
