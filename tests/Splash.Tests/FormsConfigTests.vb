@@ -10,9 +10,15 @@ Public Class FormsConfigTests
     <Fact>
     Public Sub Setting_ChangedOnPage_SavedInUserFile()
         Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Config.User(0).ShapeSequence = {CStr(Shape.Shapes.Line)}
         Dim eResult As DialogResult = FormsDriver.WhileShown(Of frmEditConfig)(
             Function() frmEditConfig.EditConfig(Config.Levels.User, Nothing, Config.User(0), False, frmEditConfig.Sections.Speech),
             Sub(frm)
+                ' A change on a page that is then left for another is kept too
+                Dim pnlSections As SelectionPanel = FormsDriver.Field(Of SelectionPanel)(frm, "pnlSections")
+                FormsDriver.Click(pnlSections.Controls(frmEditConfig.Sections.ShapeSequence))
+                FormsDriver.Find(Of CheckBox)(frm, Function(X) X.Name = "chkEnable").Checked = False
+                FormsDriver.Click(pnlSections.Controls(frmEditConfig.Sections.Speech))
                 Dim trkVolume As TrackBar = FormsDriver.Find(Of TrackBar)(frm, Function(X) CStr(X.Tag) = Config.Speech_Volume)
                 Assert.True(trkVolume.Visible)
                 trkVolume.Value = 40
@@ -29,6 +35,7 @@ Public Class FormsConfigTests
         Assert.Equal(DialogResult.OK, eResult)
         Dim objRead As Config = Config.FromFile(Path.Combine(objApp.ConfigFolder, objApp.UserConfigFile("Ann")), Config.Levels.User)
         Assert.Equal(40, objRead.ReadInteger(Config.Speech_Volume))
+        Assert.Null(objRead.ShapeSequence)
     End Sub
 
     ''' <summary>
