@@ -49,6 +49,7 @@ Public Class FormsWizardTests
     <Fact>
     Public Sub AccessWizard_NextWaitsForAnAnswer_BackChangesThePath()
         TestApplication.Create("Ann")
+        Config.User(0).Write(Config.Toolbar_ButtonSize, 64)
         FormsDriver.WhileShown(Of frmWizard)(
             Function() frmWizard.Display(New WizardAccessState(False)),
             Sub(frm)
@@ -78,6 +79,8 @@ Public Class FormsWizardTests
         ' Each page commits its settings as it is left
         Assert.Equal(Config.AccessMethods.Pointer, CType(Config.User(0).ReadInteger(Config.Access_Method), Config.AccessMethods))
         Assert.Equal(TriState.True, Config.User(0).ReadBoolean(Config.Selection_Bounds))
+        ' The large buttons' box, left checked, keeps the larger size already set
+        Assert.Equal(64, Config.User(0).ReadInteger(Config.Toolbar_ButtonSize))
     End Sub
 
     ''' <summary>
