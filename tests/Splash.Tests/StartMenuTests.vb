@@ -51,6 +51,31 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
+    ''' A learner's file imported into the selected learner puts its menu files in that learner's folder.
+    ''' </summary>
+    <Fact>
+    Public Sub Import_IntoSelectedLearner_MenuFilesInItsFolder()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Dim strMenuFile As String = Path.Combine(objApp.SharedFolder, "Sums.splash")
+        File.WriteAllText(strMenuFile, "sums")
+        Dim objDocument As New Document(True)
+        objDocument.UserSettings = New Config
+        Dim strImport As String = Path.Combine(objApp.SharedFolder, "Ann.spluser")
+        Using objData As New DataWriter(strImport, FileMarkers.Document)
+            objData.Write(objDocument)
+            objData.Write(0)
+            objData.Write(1)
+            objData.Write("Sums")
+            objData.EmbedFile(strMenuFile, True)
+        End Using
+        Using frm As frmMenu = TestApplication.CreateMenu()
+            GetType(frmMenu).GetMethod("SelectButton", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {0})
+            GetType(frmMenu).GetMethod("DoImport", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {strImport, ""})
+        End Using
+        Assert.Equal("sums", File.ReadAllText(Path.Combine(objApp.UserPath("Ann"), AMApplication.MenuFiles, "Sums.splash")))
+    End Sub
+
+    ''' <summary>
     ''' The menu window: choosing a user shows the user's menu, a folder's button opens its page,
     ''' up and home go back, and up from the user's menu returns to the choice of users.
     ''' </summary>
