@@ -127,7 +127,7 @@ Public Class PackageTests
     Public Sub ErrorScreenshot_ShownCentred()
         Dim bmpShot As New Bitmap(40, 20)
         Using gr As Graphics = Graphics.FromImage(bmpShot) : gr.Clear(Color.Red) : End Using
-        Dim frm As New frmShowErrorScreenshot(bmpShot) With {.Size = New Size(400, 200)}
+        Dim frm As New frmShowErrorScreenshot(bmpShot) With {.ClientSize = New Size(400, 200)}
         Using bmp As New Bitmap(400, 200), gr As Graphics = Graphics.FromImage(bmp)
             GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New PaintEventArgs(gr, New Rectangle(0, 0, 400, 200))})
             Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(181, 91).ToArgb)
