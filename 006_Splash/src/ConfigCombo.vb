@@ -54,7 +54,9 @@ Imports System.ComponentModel
 
     Private Sub ConfigCombo_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         If m_bolLocked Then
-            e.Graphics.DrawImage(My.Resources.AM.lock_24, New Rectangle(0, 0, Me.Height, Me.Height))
+            Using imgLock As Bitmap = My.Resources.AM.lock_24
+                e.Graphics.DrawImage(imgLock, New Rectangle(0, 0, Me.Height, Me.Height))
+            End Using
         End If
     End Sub
 
@@ -118,7 +120,7 @@ Imports System.ComponentModel
         ' A value that is not in the list is shown as "?".
         If intIndex < 0 Then
             Return "?"
-        ElseIf intIndex = 0 Then
+        ElseIf intIndex = 0 AndAlso m_bolAllowDefault Then
             Return Strings.Item("Config_Default", False)
         Else
             Return CType(m_cmb.Items(intIndex), String)

@@ -10,17 +10,32 @@ Public Class FormsConfigTests
     <Fact>
     Public Sub Setting_ChangedOnPage_SavedInUserFile()
         Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Config.User(0).ShapeSequence = {CStr(Shape.Shapes.Line)}
         Dim eResult As DialogResult = FormsDriver.WhileShown(Of frmEditConfig)(
             Function() frmEditConfig.EditConfig(Config.Levels.User, Nothing, Config.User(0), False, frmEditConfig.Sections.Speech),
             Sub(frm)
+                ' A change on a page that is then left for another is kept too
+                Dim pnlSections As SelectionPanel = FormsDriver.Field(Of SelectionPanel)(frm, "pnlSections")
+                FormsDriver.Click(pnlSections.Controls(frmEditConfig.Sections.ShapeSequence))
+                FormsDriver.Find(Of CheckBox)(frm, Function(X) X.Name = "chkEnable").Checked = False
+                FormsDriver.Click(pnlSections.Controls(frmEditConfig.Sections.Speech))
                 Dim trkVolume As TrackBar = FormsDriver.Find(Of TrackBar)(frm, Function(X) CStr(X.Tag) = Config.Speech_Volume)
                 Assert.True(trkVolume.Visible)
                 trkVolume.Value = 40
+                ' On the Saving page, the path box of the place chosen is the one enabled
+                frm.Section = frmEditConfig.Sections.Save
+                Dim pnlSave As cfgSaving = FormsDriver.Find(Of cfgSaving)(frm)
+                FormsDriver.Field(Of CheckBox)(pnlSave, "chkSaveSimplified").Checked = True
+                FormsDriver.Field(Of RadioButton)(pnlSave, "rdoSaveFolder").Checked = True
+                Assert.True(FormsDriver.Field(Of TextBox)(pnlSave, "txtSaveFolder").Enabled)
+                FormsDriver.Field(Of RadioButton)(pnlSave, "rdoSaveWindows").Checked = True
+                Assert.False(FormsDriver.Field(Of TextBox)(pnlSave, "txtSaveFolder").Enabled)
                 FormsDriver.Click(FormsDriver.Field(Of Button)(frm, "btnOK"))
             End Sub)
         Assert.Equal(DialogResult.OK, eResult)
         Dim objRead As Config = Config.FromFile(Path.Combine(objApp.ConfigFolder, objApp.UserConfigFile("Ann")), Config.Levels.User)
         Assert.Equal(40, objRead.ReadInteger(Config.Speech_Volume))
+        Assert.Null(objRead.ShapeSequence)
     End Sub
 
     ''' <summary>

@@ -55,6 +55,16 @@ Public Class PackageTests
         Using reader As New DataReader(objIndex.GetMemoryStream, FileMarkers.Document)
             Assert.Equal(objDocument.ID, reader.ReadData(FileMarkers.Document).ID)
         End Using
+
+        ' An age folder's range is for its own worksheets; a sibling folder scanned after it has none.
+        Dim strAges As String = Path.Combine(objApp.SharedFolder, "ages")
+        SaveWorksheet(Path.Combine(strAges, "Shapes", "Age 5-7", "Counting.splash"))
+        Do
+            SaveWorksheet(Path.Combine(strAges, "Shapes", "Other" & Directory.GetDirectories(Path.Combine(strAges, "Shapes")).Length, "Squares.splash"))
+        Loop While Directory.GetDirectories(Path.Combine(strAges, "Shapes")).Last.EndsWith("Age 5-7")
+        Dim objAges As New WorksheetList With {.Name = "Ages", .ResourceType = WorksheetList.ResourceTypes.Worksheet}
+        objAges.ScanFolder(strAges, Path.Combine(objApp.SharedFolder, "ages.splix"), False, False)
+        Assert.Equal({"Counting.splash"}, objAges.Worksheets.Values.Where(Function(X) X.Info.AgeRange <> "").Select(Function(X) X.Leafname).ToArray)
     End Sub
 
     ''' <summary>
@@ -117,7 +127,7 @@ Public Class PackageTests
     Public Sub ErrorScreenshot_ShownCentred()
         Dim bmpShot As New Bitmap(40, 20)
         Using gr As Graphics = Graphics.FromImage(bmpShot) : gr.Clear(Color.Red) : End Using
-        Dim frm As New frmShowErrorScreenshot(bmpShot) With {.Size = New Size(400, 200)}
+        Dim frm As New frmShowErrorScreenshot(bmpShot) With {.ClientSize = New Size(400, 200)}
         Using bmp As New Bitmap(400, 200), gr As Graphics = Graphics.FromImage(bmp)
             GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, {New PaintEventArgs(gr, New Rectangle(0, 0, 400, 200))})
             Assert.Equal(Color.Red.ToArgb, bmp.GetPixel(181, 91).ToArgb)

@@ -173,6 +173,11 @@ Public Class ShapesEditorTests
             Assert.Equal(12, CInt(fldValue.GetValue(objLine)))
             Press(objView, Keys.Back, ChrW(0))
             Assert.Equal(1, CInt(fldValue.GetValue(objLine)))
+            ' 100 takes no fourth digit: the line goes no higher than 999.
+            Press(objView, Keys.D0, "0"c)
+            Press(objView, Keys.D0, "0"c)
+            Press(objView, Keys.D5, "5"c)
+            Assert.Equal(100, CInt(fldValue.GetValue(objLine)))
             objView.ConcludeOngoing(True)
 
             frm.PerformAction(New Config.Action(Shape.Shapes.Equation))
@@ -255,6 +260,10 @@ Public Class ShapesEditorTests
                 End If
                 intY -= 30
             Next
+            ' Chalk by the page's left edge paints around the click, not shifted off the page.
+            UseTool(frm, objView, Shape.Shapes.Chalk, New PointF(1, -100))
+            Dim ptChalk As Point = Point.Round(objPage.PixelCoordinate(New PointF(3, -100)))
+            Assert.NotEqual(0, objPage.Pixels.GetPixel(ptChalk.X, ptChalk.Y).A)
             Shape.CaretDestroy()
             Using bmp As Image = objPage.GenerateThumbnail(400, 96)
                 Assert.Equal(400, Math.Max(bmp.Width, bmp.Height))
@@ -395,7 +404,8 @@ Public Class ShapesEditorTests
 
     ''' <summary>
     ''' The transformation tools on a selected line: moved by the pointer's movement, copied (the
-    ''' copy moved, the line left), rotated a quarter turn about a centre; each undone.
+    ''' copy moved, the line left), rotated a quarter turn about a centre; each undone. A hundred
+    ''' grid scaled to half has cells of half the size.
     ''' </summary>
     <Fact>
     Public Sub Transformations_MoveCopyRotate_AndUndo()
@@ -429,6 +439,14 @@ Public Class ShapesEditorTests
             AssertPoints({New PointF(50, -50), New PointF(50, -10)}, objLine.Vertices)
             Assert.True(frm.PerformVerb(frmMain.Verbs.Undo, EditableView.ClickPosition.Sources.VerbButton))
             AssertPoints(aOriginal, objLine.Vertices)
+
+            ' Scale: about the grid's corner, from 40 to 20 along its top.
+            UseTool(frm, objView, Shape.Shapes.HundredGrid, New PointF(20, -250))
+            Dim objGrid As HundredGrid = objPage.Shapes.OfType(Of HundredGrid).Single
+            Dim rctCell As RectangleF = objGrid.CellBounds(1)
+            objPage.SelectOnly(objGrid)
+            UseTool(frm, objView, Shape.Shapes.TransformScale, rctCell.Location, rctCell.Location + New SizeF(40, 0), rctCell.Location + New SizeF(20, 0))
+            Assert.Equal(rctCell.Width / 2, objGrid.CellBounds(1).Width, 2)
         End Using
     End Sub
 
@@ -492,6 +510,16 @@ Public Class ShapesEditorTests
             Dim objProtractor As Shape = objView.CurrentPage.Shapes.Single
             Assert.Equal(New PointF(100, -100), objProtractor.Middle)
             Assert.True(objProtractor.HitTest(New PointF(100, -150), 1, True) AndAlso Not objProtractor.HitTest(New PointF(100, -170), 1, True))
+            ' Swept three quarters of a turn, the whole disc is drawn and can be clicked.
+            objView.CurrentPage.Shapes.Clear()
+            frm.PerformAction(New Config.Action(Shape.Shapes.Protractor))
+            objView.ClickAt(New PointF(100, -100), EditableView.ClickPosition.Sources.Pointer, False, False)
+            objView.ClickAt(New PointF(160, -100), EditableView.ClickPosition.Sources.Pointer, False, False)
+            For Each pt As PointF In {New PointF(100, -160), New PointF(40, -100), New PointF(100, -40)}
+                objView.FloatAt(pt, EditableView.ClickPosition.Sources.Pointer)
+            Next
+            objView.ClickAt(New PointF(100, -40), EditableView.ClickPosition.Sources.Pointer, False, False)
+            Assert.True(objView.CurrentPage.Shapes.Single.HitTest(New PointF(130, -70), 1, True))
         End Using
     End Sub
 
