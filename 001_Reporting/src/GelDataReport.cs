@@ -291,12 +291,12 @@ namespace Reporting
         /// </summary>
         private void ReadLane(XmlTextReader reader)
 		{
-			double num = 0.0;
-            string value = string.Empty;
-			double num2 = 0.0;
-			int num3 = 0;
+			double volume = 0.0;
+            string laneName = string.Empty;
+			double laneVolume = 0.0;
+			int channel = 0;
 			bool done = false;
-			int num4 = 0;
+			int numberBands = 0;
 			IRow iRow = this.laneTableGrid1.AddRow();
 			// Stops at MatchedRefLaneName, which is taken to end the lane; the lane name and total
 			// lane volume carry over to every channel row.
@@ -325,46 +325,46 @@ namespace Reporting
 										// The lane's band volume is the sum of its bands' raw
 										// volumes, e.g. bands of 1.5 and 2.25 give 3.75 with a
 										// band count of 2.
-										num += Reporting.GelDataReport.ReadBand(reader);
-										num4++;
+										volume += ReadBand(reader);
+										numberBands++;
 									}
 								}
 								else
 								{
-									num2 = Convert.ToDouble(DataReport.GetElementValue(reader), CultureInfo.InvariantCulture);
+									laneVolume = Convert.ToDouble(DataReport.GetElementValue(reader), CultureInfo.InvariantCulture);
 								}
 							}
 							else
 							{
-								value = DataReport.GetElementValue(reader);
+								laneName = DataReport.GetElementValue(reader);
 							}
 						}
 						else
 						{
-							num3++;
-							switch (num3)
+							channel++;
+							switch (channel)
 							{
 							case 2:
-								Reporting.GelDataReport.AddLaneRow(iRow, value, num4, num, num2);
+								AddLaneRow(iRow, laneName, numberBands, volume, laneVolume);
 								iRow = this.laneTableGrid2.AddRow();
 								break;
 							case 3:
-								Reporting.GelDataReport.AddLaneRow(iRow, value, num4, num, num2);
+								AddLaneRow(iRow, laneName, numberBands, volume, laneVolume);
 								iRow = this.laneTableGrid3.AddRow();
 								break;
 							case 4:
-								Reporting.GelDataReport.AddLaneRow(iRow, value, num4, num, num2);
+								AddLaneRow(iRow, laneName, numberBands, volume, laneVolume);
 								iRow = this.laneTableGrid4.AddRow();
 								break;
 							}
-							num4 = 0;
-							num = 0.0;
+							numberBands = 0;
+							volume = 0.0;
 						}
 					}
 				}
 			}
 			// Writes the row for the last channel read.
-			Reporting.GelDataReport.AddLaneRow(iRow, value, num4, num, num2);
+			AddLaneRow(iRow, laneName, numberBands, volume, laneVolume);
 		}
 
 		/// <summary>
