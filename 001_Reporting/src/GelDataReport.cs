@@ -84,9 +84,9 @@ namespace Reporting
 			if (this.numberChannels > 1)
 			{
 				this.AddGap();
-				IText text2 = this.section.AddText();
-				text2.Style = DataReport.subTitleStyle;
-				text2.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.LaneTableChannelTitle, new object[]
+				IText channelTitle = this.section.AddText();
+				channelTitle.Style = DataReport.subTitleStyle;
+				channelTitle.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.LaneTableChannelTitle, new object[]
 				{
 					2
 				}));
@@ -95,9 +95,9 @@ namespace Reporting
 			if (this.numberChannels > 2)
 			{
 				this.AddGap();
-				IText text3 = this.section.AddText();
-				text3.Style = DataReport.subTitleStyle;
-				text3.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.LaneTableChannelTitle, new object[]
+				IText channelTitle = this.section.AddText();
+				channelTitle.Style = DataReport.subTitleStyle;
+				channelTitle.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.LaneTableChannelTitle, new object[]
 				{
 					3
 				}));
@@ -106,9 +106,9 @@ namespace Reporting
 			if (this.numberChannels > 3)
 			{
 				this.AddGap();
-				IText text4 = this.section.AddText();
-				text4.Style = DataReport.subTitleStyle;
-				text4.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.LaneTableChannelTitle, new object[]
+				IText channelTitle = this.section.AddText();
+				channelTitle.Style = DataReport.subTitleStyle;
+				channelTitle.AddContent(string.Format(CultureInfo.InvariantCulture, Properties.Resources.LaneTableChannelTitle, new object[]
 				{
 					4
 				}));
