@@ -370,9 +370,9 @@ namespace Obmevel.Report {
             IElement element;
             // Section IDs are checked before the element ID table. A section and an element
             // sharing an ID resolve to the section.
-            foreach (var current in this.Sections) {
-                if (current.Id == id) {
-                    return (current);
+            foreach (var section in this.Sections) {
+                if (section.Id == id) {
+                    return (section);
                 }
             }
             if (this._ids.ContainsKey(id)) {
@@ -391,11 +391,11 @@ namespace Obmevel.Report {
             // drops it.
             if (this._projection == null) {
                 this._projection = new Projection.Projection();
-                foreach (var current in this.Sections) {
+                foreach (var section in this.Sections) {
                     // Each report section gets its own projection section, in section order. Each
                     // one is measured with a fresh Graphics that shares the report's TrueType font
                     // manager, so font metrics match the ones the output documents embed.
-                    current.Measure(this._projection.AddSection(), new Graphics.Graphics(this._ttfm));
+                    section.Measure(this._projection.AddSection(), new Graphics.Graphics(this._ttfm));
                 }
                 // Update runs only after every section is measured, so whatever it derives from
                 // the whole set of pages sees all of them.
@@ -566,8 +566,8 @@ namespace Obmevel.Report {
                         }
                         pdfDoc.Info.Created = this._info.Created;
                         pdfDoc.Info.Modified = this._info.Modified;
-                        foreach (var current in ((Info)this._info).Properties) {
-                            pdfDoc.Info.AddProperty(current.Key, current.Value);
+                        foreach (var property in ((Info)this._info).Properties) {
+                            pdfDoc.Info.AddProperty(property.Key, property.Value);
                         }
                         switch (this.Preferences.PDF.ColorSpace) {
                             case Obmevel.Report.Preferences.PDF.ColorSpace.Gray:
@@ -601,18 +601,18 @@ namespace Obmevel.Report {
                         // Every page is created before any page is drawn, in projection order.
                         // This lets pdfDoc.Pages be indexed by AbsoluteIndex, and lets bookmarks
                         // point at pages that come later in the document.
-                        foreach (var current in this._projection.Sections) {
-                            foreach (var current2 in current.Pages) {
-                                pdfDoc.AddPage(current2.Width, current2.Height);
+                        foreach (var section in this._projection.Sections) {
+                            foreach (var page in section.Pages) {
+                                pdfDoc.AddPage(page.Width, page.Height);
                             }
                         }
-                        foreach (var current in this._projection.Sections) {
-                            foreach (var current2 in current.Pages) {
+                        foreach (var section in this._projection.Sections) {
+                            foreach (var page in section.Pages) {
                                 // AbsoluteIndex counts pages across all sections from zero. It
                                 // lines up with pdfDoc.Pages only because the loop above added the
                                 // pages in the same order.
-                                var pdfPage = pdfDoc.Pages[current2.AbsoluteIndex];
-                                current2.Draw(pdfPage.Graphics);
+                                var pdfPage = pdfDoc.Pages[page.AbsoluteIndex];
+                                page.Draw(pdfPage.Graphics);
                                 // Flush after each page, so that page's drawing is finished before
                                 // the next page starts.
                                 pdfPage.Graphics.Flush();
@@ -622,14 +622,14 @@ namespace Obmevel.Report {
                         // bookmark panel only when at least one top-level bookmark exists.
                         if (this.Bookmarks.Count > 0) {
                             pdfDoc.DisplayMode = PDF.DisplayMode.Bookmarks;
-                            foreach (Bookmark current3 in this.Bookmarks) {
+                            foreach (Bookmark reportBookmark in this.Bookmarks) {
                                 // A reference that starts with "Page:" gives an explicit place.
                                 // The rest is split into one to three parts: page number, then y,
                                 // or page number, x and y. For example, three parts "3", "10" and
                                 // "20" give page index 2 at x 10, y 20 in points. Two parts "3"
                                 // and "20" give page index 2 at x 0, y 20.
-                                if (current3.Reference.StartsWith("Page:")) {
-                                    string[] array2 = Converter.Split(current3.Reference.Substring(5));
+                                if (reportBookmark.Reference.StartsWith("Page:")) {
+                                    string[] parts = Converter.Split(reportBookmark.Reference.Substring(5));
                                     // Page
                                     int pageNo = 1;
                                     // X (Points)
@@ -638,38 +638,38 @@ namespace Obmevel.Report {
                                     float y = 0f;
                                     // Any other part count, including zero or more than three,
                                     // keeps the defaults: first page, x 0, y 0.
-                                    switch (array2.Length) {
+                                    switch (parts.Length) {
                                         case 1:
-                                            pageNo = Converter.ToInt(array2[0]); break;
+                                            pageNo = Converter.ToInt(parts[0]); break;
                                         case 2:
-                                            pageNo = Converter.ToInt(array2[0]);
-                                            y = Converter.ToPoints(array2[1]);
+                                            pageNo = Converter.ToInt(parts[0]);
+                                            y = Converter.ToPoints(parts[1]);
                                             break;
                                         case 3:
-                                            pageNo = Converter.ToInt(array2[0]);
-                                            x = Converter.ToPoints(array2[1]);
-                                            y = Converter.ToPoints(array2[2]);
+                                            pageNo = Converter.ToInt(parts[0]);
+                                            x = Converter.ToPoints(parts[1]);
+                                            y = Converter.ToPoints(parts[2]);
                                             break;
                                     }
                                     // Page numbers in references start at 1, and the document's
                                     // page index starts at 0, so 1 is subtracted. A page number of
                                     // 0 gives index -1.
-                                    var bookmark = pdfDoc.AddBookmark(pageNo - 1, x, y, current3.Caption, current3.Opened);
-                                    this.BuildPDFBookmarks(current3.Content, bookmark);
+                                    var bookmark = pdfDoc.AddBookmark(pageNo - 1, x, y, reportBookmark.Caption, reportBookmark.Opened);
+                                    this.BuildPDFBookmarks(reportBookmark.Content, bookmark);
                                 }
                                 else {
                                     // Any other reference is an element ID. An unknown ID skips
                                     // the bookmark together with all of its child bookmarks.
-                                    if (!this._ids.ContainsKey(current3.Reference)) {
+                                    if (!this._ids.ContainsKey(reportBookmark.Reference)) {
                                         continue;
                                     }
-                                    var destination = this._ids[current3.Reference].GetDestination();
+                                    var destination = this._ids[reportBookmark.Reference].GetDestination();
                                     // An element with no destination, for example one that was
                                     // never laid out onto a page, is also skipped along with its
                                     // children.
                                     if (destination != null) {
-                                        var bookmark = pdfDoc.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, current3.Caption, current3.Opened);
-                                        this.BuildPDFBookmarks(current3.Content, bookmark);
+                                        var bookmark = pdfDoc.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, reportBookmark.Caption, reportBookmark.Opened);
+                                        this.BuildPDFBookmarks(reportBookmark.Content, bookmark);
                                     }
                                 }
                             }
@@ -705,61 +705,61 @@ namespace Obmevel.Report {
                         }
                         xpsDoc.Info.Created = this._info.Created;
                         xpsDoc.Info.Modified = this._info.Modified;
-                        foreach (var current in ((Info)this._info).Properties) {
-                            xpsDoc.Info.AddProperty(current.Key, current.Value);
+                        foreach (var property in ((Info)this._info).Properties) {
+                            xpsDoc.Info.AddProperty(property.Key, property.Value);
                         }
                         this.Measure();
-                        foreach (var current in this._projection.Sections) {
-                            foreach (var current2 in current.Pages) {
-                                xpsDoc.AddPage(current2.Width, current2.Height);
+                        foreach (var section in this._projection.Sections) {
+                            foreach (var page in section.Pages) {
+                                xpsDoc.AddPage(page.Width, page.Height);
                             }
                         }
                         // For XPS, bookmarks are added before the pages are drawn, while PDF adds
                         // them after. XPS bookmarks carry no opened state.
-                        foreach (Bookmark current3 in this.Bookmarks) {
-                            if (current3.Reference.StartsWith("Page:")) {
-                                string[] array2 = Converter.Split(current3.Reference.Substring(5));
+                        foreach (Bookmark reportBookmark in this.Bookmarks) {
+                            if (reportBookmark.Reference.StartsWith("Page:")) {
+                                string[] parts = Converter.Split(reportBookmark.Reference.Substring(5));
                                 // Page
                                 int pageNo = 1;
                                 // X (Points)
                                 float x = 0f;
                                 // Y (Points)
                                 float y = 0f;
-                                switch (array2.Length) {
+                                switch (parts.Length) {
                                     case 1:
-                                        pageNo = Converter.ToInt(array2[0]); break;
+                                        pageNo = Converter.ToInt(parts[0]); break;
                                     case 2:
-                                        pageNo = Converter.ToInt(array2[0]);
-                                        y = Converter.ToPoints(array2[1]);
+                                        pageNo = Converter.ToInt(parts[0]);
+                                        y = Converter.ToPoints(parts[1]);
                                         break;
                                     case 3:
-                                        pageNo = Converter.ToInt(array2[0]);
-                                        x = Converter.ToPoints(array2[1]);
-                                        y = Converter.ToPoints(array2[2]);
+                                        pageNo = Converter.ToInt(parts[0]);
+                                        x = Converter.ToPoints(parts[1]);
+                                        y = Converter.ToPoints(parts[2]);
                                         break;
                                 }
                                 // The same "Page:" parsing and the same 1-based to 0-based
                                 // conversion as in the PDF branch.
-                                var bookmark = xpsDoc.AddBookmark(pageNo - 1, x, y, current3.Caption);
-                                this.BuildXPSBookmarks(current3.Content, bookmark);
+                                var bookmark = xpsDoc.AddBookmark(pageNo - 1, x, y, reportBookmark.Caption);
+                                this.BuildXPSBookmarks(reportBookmark.Content, bookmark);
                             }
                             else {
-                                if (!this._ids.ContainsKey(current3.Reference)) {
+                                if (!this._ids.ContainsKey(reportBookmark.Reference)) {
                                     continue;
                                 }
-                                var destination = this._ids[current3.Reference].GetDestination();
+                                var destination = this._ids[reportBookmark.Reference].GetDestination();
                                 if (destination != null) {
-                                    var bookmark = xpsDoc.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, current3.Caption);
-                                    this.BuildXPSBookmarks(current3.Content, bookmark);
+                                    var bookmark = xpsDoc.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, reportBookmark.Caption);
+                                    this.BuildXPSBookmarks(reportBookmark.Content, bookmark);
                                 }
                             }
                         }
                         // Drawing goes through AbsoluteIndex, so it depends on the page-adding
                         // loop above keeping projection order.
-                        foreach (var current in this._projection.Sections) {
-                            foreach (var current2 in current.Pages) {
-                                var xpsPage = xpsDoc.Pages[current2.AbsoluteIndex];
-                                current2.Draw(xpsPage.Graphics);
+                        foreach (var section in this._projection.Sections) {
+                            foreach (var page in section.Pages) {
+                                var xpsPage = xpsDoc.Pages[page.AbsoluteIndex];
+                                page.Draw(xpsPage.Graphics);
                                 xpsPage.Graphics.Flush();
                             }
                         }
@@ -781,59 +781,59 @@ namespace Obmevel.Report {
                         leafDoc.Info.Creator = this._info.Creator;
                         leafDoc.Info.Created = this._info.Created;
                         leafDoc.Info.Modified = this._info.Modified;
-                        foreach (var current in ((Info)this._info).Properties) {
-                            leafDoc.Info.AddProperty(current.Key, current.Value);
+                        foreach (var property in ((Info)this._info).Properties) {
+                            leafDoc.Info.AddProperty(property.Key, property.Value);
                         }
                         this.Measure();
-                        foreach (var current in this._projection.Sections) {
-                            foreach (var current2 in current.Pages) {
-                                leafDoc.AddPage(current2.Width, current2.Height);
+                        foreach (var section in this._projection.Sections) {
+                            foreach (var page in section.Pages) {
+                                leafDoc.AddPage(page.Width, page.Height);
                             }
                         }
                         // For LEAF, bookmarks are added before drawing, as in XPS, but keep the
                         // opened state, as in PDF.
-                        foreach (Bookmark current3 in this.Bookmarks) {
-                            if (current3.Reference.StartsWith("Page:")) {
-                                string[] array2 = Converter.Split(current3.Reference.Substring(5));
+                        foreach (Bookmark reportBookmark in this.Bookmarks) {
+                            if (reportBookmark.Reference.StartsWith("Page:")) {
+                                string[] parts = Converter.Split(reportBookmark.Reference.Substring(5));
                                 // Page
                                 int pageNo = 1;
                                 // X (Points)
                                 float x = 0f;
                                 // Y (Points)
                                 float y = 0f;
-                                switch (array2.Length) {
+                                switch (parts.Length) {
                                     case 1:
-                                        pageNo = Converter.ToInt(array2[0]); break;
+                                        pageNo = Converter.ToInt(parts[0]); break;
                                     case 2:
-                                        pageNo = Converter.ToInt(array2[0]);
-                                        y = Converter.ToPoints(array2[1]);
+                                        pageNo = Converter.ToInt(parts[0]);
+                                        y = Converter.ToPoints(parts[1]);
                                         break;
                                     case 3:
-                                        pageNo = Converter.ToInt(array2[0]);
-                                        x = Converter.ToPoints(array2[1]);
-                                        y = Converter.ToPoints(array2[2]);
+                                        pageNo = Converter.ToInt(parts[0]);
+                                        x = Converter.ToPoints(parts[1]);
+                                        y = Converter.ToPoints(parts[2]);
                                         break;
                                 }
                                 // Same page number conversion as in the other formats: "Page:1"
                                 // goes to index 0.
-                                var bookmark = leafDoc.AddBookmark(pageNo - 1, x, y, current3.Caption, current3.Opened);
-                                this.BuildLEAFBookmarks(current3.Content, bookmark);
+                                var bookmark = leafDoc.AddBookmark(pageNo - 1, x, y, reportBookmark.Caption, reportBookmark.Opened);
+                                this.BuildLEAFBookmarks(reportBookmark.Content, bookmark);
                             }
                             else {
-                                if (!this._ids.ContainsKey(current3.Reference)) {
+                                if (!this._ids.ContainsKey(reportBookmark.Reference)) {
                                     continue;
                                 }
-                                var destination = this._ids[current3.Reference].GetDestination();
+                                var destination = this._ids[reportBookmark.Reference].GetDestination();
                                 if (destination != null) {
-                                    var bookmark = leafDoc.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, current3.Caption, current3.Opened);
-                                    this.BuildLEAFBookmarks(current3.Content, bookmark);
+                                    var bookmark = leafDoc.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, reportBookmark.Caption, reportBookmark.Opened);
+                                    this.BuildLEAFBookmarks(reportBookmark.Content, bookmark);
                                 }
                             }
                         }
-                        foreach (var current in this._projection.Sections) {
-                            foreach (var current2 in current.Pages) {
-                                var leafPage = leafDoc.Pages[current2.AbsoluteIndex];
-                                current2.Draw(leafPage.Graphics);
+                        foreach (var section in this._projection.Sections) {
+                            foreach (var page in section.Pages) {
+                                var leafPage = leafDoc.Pages[page.AbsoluteIndex];
+                                page.Draw(leafPage.Graphics);
                                 leafPage.Graphics.Flush();
                             }
                         }
@@ -849,40 +849,40 @@ namespace Obmevel.Report {
         /// destinations drop the whole subtree.
         /// </summary>
         private void BuildPDFBookmarks(IEnumerable<Bookmark> content, PDF.Bookmark pdfBookmark) {
-            foreach (var current in content) {
-                if (current.Reference.StartsWith("Page:")) {
-                    string[] array = Converter.Split(current.Reference.Substring(5));
+            foreach (var child in content) {
+                if (child.Reference.StartsWith("Page:")) {
+                    string[] parts = Converter.Split(child.Reference.Substring(5));
                     // No
                     int pageNo = 1;
                     // X (Points)
                     float x = 0f;
                     // Y (Points)
                     float y = 0f;
-                    switch (array.Length) {
+                    switch (parts.Length) {
                         case 1:
-                            pageNo = Converter.ToInt(array[0]); break;
+                            pageNo = Converter.ToInt(parts[0]); break;
                         case 2:
-                            pageNo = Converter.ToInt(array[0]);
-                            y = Converter.ToPoints(array[1]);
+                            pageNo = Converter.ToInt(parts[0]);
+                            y = Converter.ToPoints(parts[1]);
                             break;
                         case 3:
-                            pageNo = Converter.ToInt(array[0]);
-                            x = Converter.ToPoints(array[1]);
-                            y = Converter.ToPoints(array[2]);
+                            pageNo = Converter.ToInt(parts[0]);
+                            x = Converter.ToPoints(parts[1]);
+                            y = Converter.ToPoints(parts[2]);
                             break;
                     }
                     // Child page numbers are also 1-based, so "Page:2" targets index 1.
-                    var bookmark = pdfBookmark.AddBookmark(pageNo - 1, x, y, current.Caption, current.Opened);
-                    this.BuildPDFBookmarks(current.Content, bookmark);
+                    var bookmark = pdfBookmark.AddBookmark(pageNo - 1, x, y, child.Caption, child.Opened);
+                    this.BuildPDFBookmarks(child.Content, bookmark);
                 }
                 else {
-                    if (!this._ids.ContainsKey(current.Reference)) {
+                    if (!this._ids.ContainsKey(child.Reference)) {
                         continue;
                     }
-                    var destination = this._ids[current.Reference].GetDestination();
+                    var destination = this._ids[child.Reference].GetDestination();
                     if (destination != null) {
-                        var bookmark = pdfBookmark.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, current.Caption, current.Opened);
-                        this.BuildPDFBookmarks(current.Content, bookmark);
+                        var bookmark = pdfBookmark.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, child.Caption, child.Opened);
+                        this.BuildPDFBookmarks(child.Content, bookmark);
                     }
                 }
             }
@@ -892,39 +892,39 @@ namespace Obmevel.Report {
         /// The XPS counterpart of BuildPDFBookmarks, without the opened state.
         /// </summary>
         private void BuildXPSBookmarks(IEnumerable<Bookmark> content, XPS.Bookmark xpsBookmark) {
-            foreach (var current in content) {
-                if (current.Reference.StartsWith("Page:")) {
-                    string[] array = Converter.Split(current.Reference.Substring(5));
+            foreach (var child in content) {
+                if (child.Reference.StartsWith("Page:")) {
+                    string[] parts = Converter.Split(child.Reference.Substring(5));
                     // No
                     int pageNo = 1;
                     // X (Points)
                     float x = 0f;
                     // Y (Points)
                     float y = 0f;
-                    switch (array.Length) {
+                    switch (parts.Length) {
                         case 1:
-                            pageNo = Converter.ToInt(array[0]); break;
+                            pageNo = Converter.ToInt(parts[0]); break;
                         case 2:
-                            pageNo = Converter.ToInt(array[0]);
-                            y = Converter.ToPoints(array[1]);
+                            pageNo = Converter.ToInt(parts[0]);
+                            y = Converter.ToPoints(parts[1]);
                             break;
                         case 3:
-                            pageNo = Converter.ToInt(array[0]);
-                            x = Converter.ToPoints(array[1]);
-                            y = Converter.ToPoints(array[2]);
+                            pageNo = Converter.ToInt(parts[0]);
+                            x = Converter.ToPoints(parts[1]);
+                            y = Converter.ToPoints(parts[2]);
                             break;
                     }
-                    var bookmark = xpsBookmark.AddBookmark(pageNo - 1, x, y, current.Caption);
-                    this.BuildXPSBookmarks(current.Content, bookmark);
+                    var bookmark = xpsBookmark.AddBookmark(pageNo - 1, x, y, child.Caption);
+                    this.BuildXPSBookmarks(child.Content, bookmark);
                 }
                 else {
-                    if (!this._ids.ContainsKey(current.Reference)) {
+                    if (!this._ids.ContainsKey(child.Reference)) {
                         continue;
                     }
-                    var destination = this._ids[current.Reference].GetDestination();
+                    var destination = this._ids[child.Reference].GetDestination();
                     if (destination != null) {
-                        var bookmark = xpsBookmark.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, current.Caption);
-                        this.BuildXPSBookmarks(current.Content, bookmark);
+                        var bookmark = xpsBookmark.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, child.Caption);
+                        this.BuildXPSBookmarks(child.Content, bookmark);
                     }
                 }
             }
@@ -934,39 +934,39 @@ namespace Obmevel.Report {
         /// The LEAF counterpart of BuildPDFBookmarks, keeping the opened state.
         /// </summary>
         private void BuildLEAFBookmarks(IEnumerable<Bookmark> content, LEAF.Bookmark leafBookmark) {
-            foreach (var current in content) {
-                if (current.Reference.StartsWith("Page:")) {
-                    string[] array = Converter.Split(current.Reference.Substring(5));
+            foreach (var child in content) {
+                if (child.Reference.StartsWith("Page:")) {
+                    string[] parts = Converter.Split(child.Reference.Substring(5));
                     // No
                     int pageNo = 1;
                     // X (Points)
                     float x = 0f;
                     // Y (Points)
                     float y = 0f;
-                    switch (array.Length) {
+                    switch (parts.Length) {
                         case 1:
-                            pageNo = Converter.ToInt(array[0]); break;
+                            pageNo = Converter.ToInt(parts[0]); break;
                         case 2:
-                            pageNo = Converter.ToInt(array[0]);
-                            y = Converter.ToPoints(array[1]);
+                            pageNo = Converter.ToInt(parts[0]);
+                            y = Converter.ToPoints(parts[1]);
                             break;
                         case 3:
-                            pageNo = Converter.ToInt(array[0]);
-                            x = Converter.ToPoints(array[1]);
-                            y = Converter.ToPoints(array[2]);
+                            pageNo = Converter.ToInt(parts[0]);
+                            x = Converter.ToPoints(parts[1]);
+                            y = Converter.ToPoints(parts[2]);
                             break;
                     }
-                    var bookmark = leafBookmark.AddBookmark(pageNo - 1, x, y, current.Caption, current.Opened);
-                    this.BuildLEAFBookmarks(current.Content, bookmark);
+                    var bookmark = leafBookmark.AddBookmark(pageNo - 1, x, y, child.Caption, child.Opened);
+                    this.BuildLEAFBookmarks(child.Content, bookmark);
                 }
                 else {
-                    if (!this._ids.ContainsKey(current.Reference)) {
+                    if (!this._ids.ContainsKey(child.Reference)) {
                         continue;
                     }
-                    var destination = this._ids[current.Reference].GetDestination();
+                    var destination = this._ids[child.Reference].GetDestination();
                     if (destination != null) {
-                        var bookmark = leafBookmark.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, current.Caption, current.Opened);
-                        this.BuildLEAFBookmarks(current.Content, bookmark);
+                        var bookmark = leafBookmark.AddBookmark(destination.Page.AbsoluteIndex, destination.X, destination.Y, child.Caption, child.Opened);
+                        this.BuildLEAFBookmarks(child.Content, bookmark);
                     }
                 }
             }
@@ -979,11 +979,11 @@ namespace Obmevel.Report {
         public void Print(string printerName) {
             this.Measure();
             var pages = new Projection.PageCollection();
-            foreach (var current in this._projection.Sections) {
+            foreach (var section in this._projection.Sections) {
                 // Pages from all sections are gathered into one collection in projection order, so
                 // one print job covers the whole report.
-                foreach (Projection.Page current2 in current.Pages) {
-                    pages.Add(current2);
+                foreach (Projection.Page page in section.Pages) {
+                    pages.Add(page);
                 }
             }
             var printManager = new PrintManager(this, printerName);
@@ -999,9 +999,9 @@ namespace Obmevel.Report {
             // projection pages and do not copy them.
             this.Measure();
             var pages = new PageCollection();
-            foreach (var current in this._projection.Sections) {
-                foreach (var current2 in current.Pages) {
-                    pages.Add(new Page(this, current2));
+            foreach (var section in this._projection.Sections) {
+                foreach (var page in section.Pages) {
+                    pages.Add(new Page(this, page));
                 }
             }
             return (pages);
@@ -1015,8 +1015,8 @@ namespace Obmevel.Report {
             // The visitor sees Process for the report, then each section in order, then Exit for
             // the report last.
             visitor.Process(this);
-            foreach (var current in this.Sections) {
-                current.Process(visitor);
+            foreach (var section in this.Sections) {
+                section.Process(visitor);
             }
             visitor.Exit(this);
         }
@@ -1099,8 +1099,8 @@ namespace Obmevel.Report {
                             }
                             pdfDoc.Info.Created = this._report.Info.Created;
                             pdfDoc.Info.Modified = this._report.Info.Modified;
-                            foreach (var current in ((Info)this._report.Info).Properties) {
-                                pdfDoc.Info.AddProperty(current.Key, current.Value);
+                            foreach (var property in ((Info)this._report.Info).Properties) {
+                                pdfDoc.Info.AddProperty(property.Key, property.Value);
                             }
                             switch (this._report.Preferences.PDF.ColorSpace) {
                                 case Obmevel.Report.Preferences.PDF.ColorSpace.Gray:
@@ -1162,8 +1162,8 @@ namespace Obmevel.Report {
                             }
                             xpsDoc.Info.Created = this._report.Info.Created;
                             xpsDoc.Info.Modified = this._report.Info.Modified;
-                            foreach (var current in ((Info)this._report.Info).Properties) {
-                                xpsDoc.Info.AddProperty(current.Key, current.Value);
+                            foreach (var property in ((Info)this._report.Info).Properties) {
+                                xpsDoc.Info.AddProperty(property.Key, property.Value);
                             }
                             var xpsPage = xpsDoc.AddPage(this._page.Width, this._page.Height);
                             this._page.Draw(xpsPage.Graphics);
@@ -1187,8 +1187,8 @@ namespace Obmevel.Report {
                             leafDoc.Info.Creator = this._report.Info.Creator;
                             leafDoc.Info.Created = this._report.Info.Created;
                             leafDoc.Info.Modified = this._report.Info.Modified;
-                            foreach (var current in ((Info)this._report.Info).Properties) {
-                                leafDoc.Info.AddProperty(current.Key, current.Value);
+                            foreach (var property in ((Info)this._report.Info).Properties) {
+                                leafDoc.Info.AddProperty(property.Key, property.Value);
                             }
                             var leafPage = leafDoc.AddPage(this._page.Width, this._page.Height);
                             this._page.Draw(leafPage.Graphics);
