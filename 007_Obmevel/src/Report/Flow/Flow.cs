@@ -665,7 +665,7 @@ namespace Obmevel.Report.Flow
             int totalNumber = _columns.Count;
             Column column1 = _columns[number];
             Projection.Composition area = AddColumn(content, column1); // это новый контейнер, родитель $content колонок
-            bool flag = breakApart;
+            bool currentBreakApart = breakApart;
             int i = _marker;
             int j = _content.Count;
             int k = -1;
@@ -698,7 +698,7 @@ namespace Obmevel.Report.Flow
                 if (isPageBreak || isColumnBreak)
                     processed = MeasureResult.Some;
                 else
-                    processed = element.Measure(area, graphics, flag);
+                    processed = element.Measure(area, graphics, currentBreakApart);
                 if (processed != MeasureResult.All)
                 {
                     // Keep-solid moves the whole flow to the next page instead of splitting it,
@@ -746,7 +746,7 @@ namespace Obmevel.Report.Flow
                         content.Scene.Left += cw; // сдвигаем левую координату в композиции
                         column1 = _columns[number];
                         area = AddColumn(content, column1);
-                        flag = breakApart;
+                        currentBreakApart = breakApart;
                     }
                     // A break is used up when it moves to the next column; other partly placed
                     // elements remain at i and continue in the new column.
@@ -762,7 +762,7 @@ namespace Obmevel.Report.Flow
                 // Only the first element placed in a column gets the caller's breakApart
                 // permission, and a page break passes it on.
                 if (element.Type != ElementType.PageBreak) // в остальных случаях отменяем разрешение на размещение в recover-области
-                    flag = false;
+                    currentBreakApart = false;
                 if (chain == null || !chain.KeepWithNext)
                     k = -1;
             }

@@ -267,7 +267,7 @@ namespace Obmevel.Report.List {
             item.Height = composition.ResidualHeight;
             item.ResetScene();
 
-            bool flag = breakApart;
+            bool currentBreakApart = breakApart;
             int pageBreak = _marker;
             int count = _content.Count;
             int keepWithNext = -1;
@@ -281,7 +281,7 @@ namespace Obmevel.Report.List {
                     marker = Composition.Mark(item);
                 }
 
-                MeasureResult result = element.Measure(item, graphics, flag);
+                MeasureResult result = element.Measure(item, graphics, currentBreakApart);
                 if (result != MeasureResult.All) {
                     // The item must stay whole, so the children already touched are reset, letting
                     // the whole item restart on the next page.
@@ -318,7 +318,7 @@ namespace Obmevel.Report.List {
                 // A page break child does not use up the one permitted forced split, so the
                 // element after it may still split.
                 if (element.Type != ElementType.PageBreak) {
-                    flag = false;
+                    currentBreakApart = false;
                 }
 
                 // The run continues only while each child keeps with the next one. Any other child

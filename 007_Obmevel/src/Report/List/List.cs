@@ -298,7 +298,7 @@ namespace Obmevel.Report.List {
 
             scene.ResetScene();
 
-            bool flag = breakApart;
+            bool currentBreakApart = breakApart;
             int pageBreak = _marker;
             int keepWithNext = -1;
             Composition.Marker marker = null;
@@ -351,7 +351,7 @@ namespace Obmevel.Report.List {
                     marker = Composition.Mark(scene);
                 }
 
-                MeasureResult result = current.Measure(scene, graphics, flag);
+                MeasureResult result = current.Measure(scene, graphics, currentBreakApart);
 
                 if (result != MeasureResult.All) {
                     if (_keepSolid == true && breakApart == false) {
@@ -387,7 +387,7 @@ namespace Obmevel.Report.List {
                 }
 
                 ++pageBreak;
-                flag = false;
+                currentBreakApart = false;
                 success = bound ? enumerator.MoveNext() : pageBreak < _items.Count;
                 if (success == true) {
                     scene.ActiveHeight += _interval;

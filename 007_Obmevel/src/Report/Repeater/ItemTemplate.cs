@@ -305,7 +305,7 @@ namespace Obmevel.Report.Repeater
             probe.Width = composition.Scene.Width;
             probe.Height = composition.ResidualHeight;
             probe.ResetScene();
-            bool flag = breakApart;
+            bool currentBreakApart = breakApart;
             int i = _marker;
             int j = _content.Count;
             int k = -1;
@@ -319,7 +319,7 @@ namespace Obmevel.Report.Repeater
                     k = i;
                     mark = Projection.Composition.Mark(probe);
                 }
-                MeasureResult processed = element.Measure(probe, graphics, flag);
+                MeasureResult processed = element.Measure(probe, graphics, currentBreakApart);
                 if (processed != MeasureResult.All)
                 {
                     // Keep-solid rejects any split while splitting is not allowed, so the caller
@@ -360,7 +360,7 @@ namespace Obmevel.Report.Repeater
                 // Only the first element gets the caller's breakApart permission, and a page break
                 // passes it on.
                 if (element.Type != ElementType.PageBreak) // в остальных случаях отменяем разрешение на размещение в recover-области
-                    flag = false;
+                    currentBreakApart = false;
                 if (chain == null || !chain.KeepWithNext)
                     k = -1;
             }

@@ -272,7 +272,7 @@ namespace Obmevel.Report.Repeater {
 
             scene.ResetScene();
 
-            bool flag = breakApart;
+            bool currentBreakApart = breakApart;
             // pageBreak is the index of the record currently being laid out. It starts where the
             // previous page stopped.
             int pageBreak = _marker;     // 分页符位置
@@ -329,7 +329,7 @@ namespace Obmevel.Report.Repeater {
                         marker = Composition.Mark(scene);
                     }
 
-                    MeasureResult result = _template.Measure(scene, graphics, flag);
+                    MeasureResult result = _template.Measure(scene, graphics, currentBreakApart);
 
                     if (result != MeasureResult.All) {
                         // When the repeater must stay whole and splitting is not forced, any
@@ -364,7 +364,7 @@ namespace Obmevel.Report.Repeater {
                     ++pageBreak;    //处理的下一个数据项
                     // Only the first record may be force-split. Later records must fit or wait for
                     // the next page.
-                    flag = false;   //不再分页
+                    currentBreakApart = false;   //不再分页
                     success = enumerator.MoveNext();
                     if (success == true) {
                         scene.ActiveHeight += _interval;
