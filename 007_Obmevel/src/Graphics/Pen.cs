@@ -165,37 +165,37 @@ namespace Obmevel.Graphics
         /// <returns></returns>
         public override string ToString()
         {
-            // flag marks the last field that differs from the default. Only fields up to and
+            // fieldCount marks the last field that differs from the default. Only fields up to and
             // including it are written, so the output stays positional for Parse.
-            int flag = 1;
+            int fieldCount = 1;
             if (this.Width != 1.0f)
             {
-                flag = 2;
+                fieldCount = 2;
             }
             if (this.Style != DashStyle.Solid)
             {
-                flag = 3;
+                fieldCount = 3;
             }
             if (this.Cap != LineCap.Flat)
             {
-                flag = 4;
+                fieldCount = 4;
             }
             if (this.Join != LineJoin.Miter)
             {
-                flag = 5;
+                fieldCount = 5;
             }
             if (this.MiterLimit != 10.0f)
             {
-                flag = 6;
+                fieldCount = 6;
             }
             Obmevel.Utils.CharBuffer buffer = new Obmevel.Utils.CharBuffer();
             buffer.Add(this.Color.ToString());
-            if (flag > 1)
+            if (fieldCount > 1)
             {
                 buffer.Add(", ");
                 buffer.Add(Obmevel.Utils.Converter.ToString(this.Width, 3));
             }
-            if (flag > 2)
+            if (fieldCount > 2)
             {
                 buffer.Add(", ");
                 buffer.Add(Style.ToString());
@@ -207,17 +207,17 @@ namespace Obmevel.Graphics
                     buffer.Add(']');
                 }
             }
-            if (flag > 3)
+            if (fieldCount > 3)
             {
                 buffer.Add(", ");
                 buffer.Add(this.Cap.ToString());
             }
-            if (flag > 4)
+            if (fieldCount > 4)
             {
                 buffer.Add(", ");
                 buffer.Add(this.Join.ToString());
             }
-            if (flag > 5)
+            if (fieldCount > 5)
             {
                 buffer.Add(", ");
                 buffer.Add(Obmevel.Utils.Converter.ToString(this.MiterLimit, 3));
