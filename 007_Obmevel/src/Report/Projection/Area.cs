@@ -646,21 +646,21 @@ namespace Obmevel.Report.Projection
 					sy2 += ly2;
 				}
 
-				// b1 means a stroke path is open; b2 means the outline was broken somewhere, so it
+				// pathOpen: a stroke path is open; outlineBroken: the outline was broken somewhere, so it
 				// must not be closed at the end.
-				var b1 = false;
-				var b2 = false;
+				var pathOpen = false;
+				var outlineBroken = false;
 
 				if (penTop != null) {
 					graphics.Pen = penTop;
 					graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-					b1 = true;
+					pathOpen = true;
 
 					graphics.MoveTo(tx1, ty1);
 					graphics.LineTo(tx2, ty2);
 				}
 				else {
-					b2 = true;
+					outlineBroken = true;
 				}
 
 				if (trr > 0) {
@@ -668,48 +668,48 @@ namespace Obmevel.Report.Projection
 					if (pen != null) {
 						// Pens are compared by reference, so two equal but separate pen objects
 						// still start a new path.
-						if (b1 && (object)pen != (object)penTop) {
+						if (pathOpen && (object)pen != (object)penTop) {
 							graphics.EndShape();
-							b1 = false;
+							pathOpen = false;
 
-							b2 = true;
+							outlineBroken = true;
 						}
 
 						// A new path starts at this segment's first point, because the previous
 						// path ended here or no path was open.
-						if (!b1) {
+						if (!pathOpen) {
 							graphics.Pen = pen;
 							graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-							b1 = true;
+							pathOpen = true;
 
 							graphics.MoveTo(tx2, ty2);
 						}
 
 						graphics.CurveTo(cx1, cy1, cx2, cy2, x1, y1);
 					}
-					else if (b1) {
+					else if (pathOpen) {
 						graphics.EndShape();
-						b1 = false;
+						pathOpen = false;
 
-						b2 = true;
+						outlineBroken = true;
 					}
 				}
 
 				if (penRight != null) {
-					if (b1) {
+					if (pathOpen) {
 						// With no corner curve the side joins straight onto the previous side, so
 						// the pen to match is that side's pen instead of the corner pen.
 						if (trr > 0 && (object)penRight != (object)penCornerTopRight || trr == 0 && (object)penRight != (object)penTop) {
 							graphics.EndShape();
-							b1 = false;
+							pathOpen = false;
 
-							b2 = true;
+							outlineBroken = true;
 						}
 					}
-					if (!b1) {
+					if (!pathOpen) {
 						graphics.Pen = penRight;
 						graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-						b1 = true;
+						pathOpen = true;
 
 						graphics.MoveTo(x1, y1);
 					}
@@ -717,55 +717,55 @@ namespace Obmevel.Report.Projection
 					graphics.LineTo(x2, y2);
 				}
 				else {
-					if (b1) {
+					if (pathOpen) {
 						graphics.EndShape();
-						b1 = false;
+						pathOpen = false;
 					}
-					b2 = true;
+					outlineBroken = true;
 				}
 
 				if (brr > 0) {
 
 					var pen = penCornerBottomRight;
 					if (pen != null) {
-						if (b1 && (object)pen != (object)penRight) {
+						if (pathOpen && (object)pen != (object)penRight) {
 							graphics.EndShape();
-							b1 = false;
+							pathOpen = false;
 
-							b2 = true;
+							outlineBroken = true;
 						}
 
-						if (!b1) {
+						if (!pathOpen) {
 							graphics.Pen = pen;
 							graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-							b1 = true;
+							pathOpen = true;
 
 							graphics.MoveTo(x2, y2);
 						}
 
 						graphics.CurveTo(qx1, qy1, qx2, qy2, bx1, by1);
 					}
-					else if (b1) {
+					else if (pathOpen) {
 						graphics.EndShape();
-						b1 = false;
+						pathOpen = false;
 
-						b2 = true;
+						outlineBroken = true;
 					}
 				}
 
 				if (penBottom != null) {
-					if (b1) {
+					if (pathOpen) {
 						if (brr > 0 && (object)penBottom != (object)penCornerBottomRight || brr == 0 && (object)penBottom != (object)penRight) {
 							graphics.EndShape();
-							b1 = false;
+							pathOpen = false;
 
-							b2 = true;
+							outlineBroken = true;
 						}
 					}
-					if (!b1) {
+					if (!pathOpen) {
 						graphics.Pen = penBottom;
 						graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-						b1 = true;
+						pathOpen = true;
 
 						graphics.MoveTo(bx1, by1);
 					}
@@ -773,54 +773,54 @@ namespace Obmevel.Report.Projection
 					graphics.LineTo(bx2, by2);
 				}
 				else {
-					if (b1) {
+					if (pathOpen) {
 						graphics.EndShape();
-						b1 = false;
+						pathOpen = false;
 					}
-					b2 = true;
+					outlineBroken = true;
 				}
 
 				if (blr > 0) {
 					var pen = penCornerBottomLeft;
 					if (pen != null) {
-						if (b1 && (object)pen != (object)penBottom) {
+						if (pathOpen && (object)pen != (object)penBottom) {
 							graphics.EndShape();
-							b1 = false;
+							pathOpen = false;
 
-							b2 = true;
+							outlineBroken = true;
 						}
 
-						if (!b1) {
+						if (!pathOpen) {
 							graphics.Pen = pen;
 							graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-							b1 = true;
+							pathOpen = true;
 
 							graphics.MoveTo(bx2, by2);
 						}
 
 						graphics.CurveTo(rx1, ry1, rx2, ry2, lx1, ly1);
 					}
-					else if (b1) {
+					else if (pathOpen) {
 						graphics.EndShape();
-						b1 = false;
+						pathOpen = false;
 
-						b2 = true;
+						outlineBroken = true;
 					}
 				}
 
 				if (penLeft != null) {
-					if (b1) {
+					if (pathOpen) {
 						if (blr > 0 && (object)penLeft != (object)penCornerBottomLeft || blr == 0 && (object)penLeft != (object)penBottom) {
 							graphics.EndShape();
-							b1 = false;
+							pathOpen = false;
 
-							b2 = true;
+							outlineBroken = true;
 						}
 					}
-					if (!b1) {
+					if (!pathOpen) {
 						graphics.Pen = penLeft;
 						graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-						b1 = true;
+						pathOpen = true;
 
 						graphics.MoveTo(lx1, ly1);
 					}
@@ -828,45 +828,45 @@ namespace Obmevel.Report.Projection
 					graphics.LineTo(lx2, ly2);
 				}
 				else {
-					if (b1) {
+					if (pathOpen) {
 						graphics.EndShape();
-						b1 = false;
+						pathOpen = false;
 					}
-					b2 = true;
+					outlineBroken = true;
 				}
 
 				if (tlr > 0) {
 					var pen = penCornerTopLeft;
 					if (pen != null) {
-						if (b1 && (object)pen != (object)penLeft) {
+						if (pathOpen && (object)pen != (object)penLeft) {
 							graphics.EndShape();
-							b1 = false;
+							pathOpen = false;
 
-							b2 = true;
+							outlineBroken = true;
 						}
 
-						if (!b1) {
+						if (!pathOpen) {
 							graphics.Pen = pen;
 							graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
-							b1 = true;
+							pathOpen = true;
 
 							graphics.MoveTo(lx2, ly2);
 						}
 
 						graphics.CurveTo(sx1, sy1, sx2, sy2, tx1, ty1);
 					}
-					else if (b1) {
+					else if (pathOpen) {
 						graphics.EndShape();
-						b1 = false;
+						pathOpen = false;
 
-						b2 = true;
+						outlineBroken = true;
 					}
 				}
 
 				// The path is closed only when every side and corner was drawn in one unbroken
 				// run; a closed path is what joins the last segment to the first.
-				if (b1) {
-					if (!b2) {
+				if (pathOpen) {
+					if (!outlineBroken) {
 						graphics.ClosePath();
 					}
 
