@@ -306,7 +306,7 @@ namespace Obmevel.Graphics
             {
                 // The platform value indexes the per-platform cache array, so it must be below
                 // Native.PlatformCount.
-                obj = _nativePens[(int)(byte)platform];
+                obj = _nativePens[(int)platform];
             }
             else
             {
@@ -387,7 +387,7 @@ namespace Obmevel.Graphics
                     break;
             }
             // For Other, null is returned before caching; an unknown platform caches null.
-            _nativePens[(int)(byte)platform] = obj;
+            _nativePens[(int)platform] = obj;
             return obj;
         }
     }
