@@ -488,7 +488,7 @@ namespace Obmevel.TTF
                                     glyphs.Add(glyphId);
                                 }
 
-                                if ((flags & (uint)Defs.Arg1And2AreWords) != 0)
+                                if ((flags & Defs.Arg1And2AreWords) != 0)
                                 {
                                     _stream.Position += 4;
                                 }
@@ -497,20 +497,20 @@ namespace Obmevel.TTF
                                     _stream.Position += 2;
                                 }
 
-                                if ((flags & (uint)Defs.WeHaveAScale) != 0)
+                                if ((flags & Defs.WeHaveAScale) != 0)
                                 {
                                     _stream.Position += 2;
                                 }
-                                else if ((flags & (uint)Defs.WeHaveAnXAndYScale) != 0)
+                                else if ((flags & Defs.WeHaveAnXAndYScale) != 0)
                                 {
                                     _stream.Position += 4;
                                 }
-                                else if ((flags & (uint)Defs.WeHaveATwoByTwo) != 0)
+                                else if ((flags & Defs.WeHaveATwoByTwo) != 0)
                                 {
                                     _stream.Position += 8;
                                 }
 
-                                if ((flags & (uint)Defs.MoreComponents) == 0)
+                                if ((flags & Defs.MoreComponents) == 0)
                                 {
                                     moreComponents = false;
                                 }
