@@ -1180,7 +1180,7 @@ namespace Obmevel.Report
 		public float StringWidth(string text)
 		{
 			// Control characters (below 32) are measured as spaces. PrepareText does not do this.
-			return text.Sum(c => this.CharWidth(c < 32 ? (char)32 : (char)c));
+			return text.Sum(c => this.CharWidth(c < 32 ? (char)32 : c));
 		}
 
 
