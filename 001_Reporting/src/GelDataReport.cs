@@ -229,7 +229,6 @@ namespace Reporting
 		public bool ReadLaneData()
 		{
 			bool afterReferenceLane = false;
-			bool result;
 			try
 			{
 				using (XmlTextReader xmlTextReader = new XmlTextReader(this.reportParams.ExperimentFileName))
@@ -273,13 +272,11 @@ namespace Reporting
 			}
 			catch (XmlException)
 			{
-				result = false;
-				return result;
+				return false;
 			}
 			catch (FileNotFoundException)
 			{
-				result = false;
-				return result;
+				return false;
 			}
 			return true;
 		}
