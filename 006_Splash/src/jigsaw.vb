@@ -111,7 +111,7 @@ Public Const MAXIMUMPIECES As Integer = 200
     ''' 16 points form one start point plus five cubic Bezier segments of three points each, which
     ''' AddBeziers requires. The anchors are 0, 3, 6, 9, 12 and 15.
     ''' </summary>
-    Public ReadOnly Points(15) As PointF
+    Public ReadOnly Points(LAST) As PointF
     Public ReadOnly NobbleDirection As Integer
     Public ReadOnly Vertical As Boolean
     Public Socket As PointF
