@@ -59,55 +59,55 @@ namespace Obmevel.Report.Projection.Canvas
 				switch (b)
 				{
 					// Font
-					case 1:
+					case R.Canvas.Functions.Font:
 					{
 						graphics.Font = report.Fonts[crb.ReadInt()];
 						break;
 					}
 					// No Font
-					case 2:
+					case R.Canvas.Functions.ResetFont:
 					{
 						graphics.Font = null;
 						break;
 					}
 					// Brush
-					case 3:
+					case R.Canvas.Functions.Brush:
 					{
 						graphics.Brush = report.Brushes[crb.ReadInt()];
 						break;
 					}
 					// No Brush
-					case 4:
+					case R.Canvas.Functions.ResetBrush:
 					{
 						graphics.Brush = null;
 						break;
 					}
 					// Pen
-					case 5:
+					case R.Canvas.Functions.Pen:
 					{
 						graphics.Pen = report.Pens[crb.ReadInt()];
 						break;
 					}
 					// No Pen
-					case 6:
+					case R.Canvas.Functions.ResetPen:
 					{
 						graphics.Pen = null;
 						break;
 					}
 					// CharSpacing
-					case 7:
+					case R.Canvas.Functions.CharSpacing:
 					{
 						graphics.CharSpacing = crb.ReadFloat();
 						break;
 					}
 					// AlternateFill
-					case 8:
+					case R.Canvas.Functions.AlternateFill:
 					{
 						graphics.AlternateFill = crb.ReadBoolean();
 						break;
 					}
 					// SaveClip
-					case 9:
+					case R.Canvas.Functions.SaveClip:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -117,25 +117,25 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// RestoreClip
-					case 10:
+					case R.Canvas.Functions.RestoreClip:
 					{
 						graphics.RestoreClip();
 						break;
 					}
 					// SaveState
-					case 11:
+					case R.Canvas.Functions.SaveState:
 					{
 						graphics.SaveState();
 						break;
 					}
 					// RestoreState
-					case 12:
+					case R.Canvas.Functions.RestoreState:
 					{
 						graphics.RestoreState();
 						break;
 					}
 					// Transform
-					case 13:
+					case R.Canvas.Functions.Transform:
 					{
 						float a = crb.ReadFloat();
 						float b2 = crb.ReadFloat();
@@ -147,7 +147,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Start Hyperlink
-					case 14:
+					case R.Canvas.Functions.StartHyperlink:
 					{
 						// A flag selects the form: true means a URL string, false means a page
 						// index with a target point.
@@ -206,13 +206,13 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// End Hyperlink
-					case 15:
+					case R.Canvas.Functions.EndHyperlink:
 					{
 						graphics.EndHyperlink();
 						break;
 					}
 					// Hyperlink Area
-					case 16:
+					case R.Canvas.Functions.HyperlinkArea:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -223,7 +223,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// String
-					case 17:
+					case R.Canvas.Functions.DrawString:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -232,7 +232,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Rectangle
-					case 18:
+					case R.Canvas.Functions.DrawRectangle:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -244,7 +244,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Rrectangle
-					case 19:
+					case R.Canvas.Functions.DrawRoundRect:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -257,7 +257,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Line
-					case 20:
+					case R.Canvas.Functions.DrawLine:
 					{
 						float x1 = crb.ReadFloat();
 						float y1 = crb.ReadFloat();
@@ -267,14 +267,14 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Lines
-					case 21:
+					case R.Canvas.Functions.DrawLines:
 					{
 						PointCollection points = crb.ReadPoints();
 						graphics.DrawLines(points);
 						break;
 					}
 					// Polygon
-					case 22:
+					case R.Canvas.Functions.DrawPolygon:
 					{
 						PointCollection points = crb.ReadPoints();
 						PaintMode mode = (PaintMode)crb.ReadByte();
@@ -282,7 +282,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Ellipse
-					case 23:
+					case R.Canvas.Functions.DrawEllipse:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -293,7 +293,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Arc
-					case 24:
+					case R.Canvas.Functions.DrawArc:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -306,7 +306,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Pie
-					case 25:
+					case R.Canvas.Functions.DrawPie:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -319,7 +319,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Chord
-					case 26:
+					case R.Canvas.Functions.DrawChord:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -332,7 +332,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Curve
-					case 27:
+					case R.Canvas.Functions.DrawCurve:
 					{
 						PointCollection points = crb.ReadPoints();
 						float tension = crb.ReadFloat();
@@ -340,7 +340,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// ClosedCurve
-					case 28:
+					case R.Canvas.Functions.DrawClosedCurve:
 					{
 						PointCollection points = crb.ReadPoints();
 						float tension = crb.ReadFloat();
@@ -349,7 +349,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Bezier
-					case 29:
+					case R.Canvas.Functions.DrawBezier:
 					{
 						float a1 = crb.ReadFloat();
 						float b1 = crb.ReadFloat();
@@ -363,7 +363,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Beziers
-					case 30:
+					case R.Canvas.Functions.DrawBeziers:
 					{
 						PointCollection points = crb.ReadPoints();
 						PaintMode mode = (PaintMode)crb.ReadByte();
@@ -371,14 +371,14 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// Shape
-					case 31:
+					case R.Canvas.Functions.StartShape:
 					{
 						PaintMode mode = (PaintMode)crb.ReadByte();
 						graphics.StartShape(mode);
 						break;
 					}
 					// MoveTo
-					case 32:
+					case R.Canvas.Functions.MoveTo:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -386,7 +386,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// LineTo
-					case 33:
+					case R.Canvas.Functions.LineTo:
 					{
 						float x = crb.ReadFloat();
 						float y = crb.ReadFloat();
@@ -394,7 +394,7 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// CurveTo
-					case 34:
+					case R.Canvas.Functions.CurveTo:
 					{
 						float x1 = crb.ReadFloat();
 						float y1 = crb.ReadFloat();
@@ -406,19 +406,19 @@ namespace Obmevel.Report.Projection.Canvas
 						break;
 					}
 					// ClosePath
-					case 35:
+					case R.Canvas.Functions.ClosePath:
 					{
 						graphics.ClosePath();
 						break;
 					}
 					// EndShape
-					case 36:
+					case R.Canvas.Functions.EndShape:
 					{
 						graphics.EndShape();
 						break;
 					}
 					// Image
-					case 37:
+					case R.Canvas.Functions.DrawImage:
 					{
 						Obmevel.Graphics.Image image = report.Images[crb.ReadInt()];
 						float x = crb.ReadFloat();
