@@ -1,5 +1,6 @@
 using System.IO;
 using Obmevel.Graphics;
+using Functions = Obmevel.LEAF.Graphics.Functions;
 
 namespace Obmevel.Readers.LEAF
 {
@@ -79,7 +80,7 @@ namespace Obmevel.Readers.LEAF
 
                 switch (cmd)
                 {
-                    case 1:
+                    case Functions.SetFont:
                         {
                             int index = reader.ReadInt();
 
@@ -89,13 +90,13 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 2:
+                    case Functions.ResetFont:
                         {
                             graphics.Font = null;
 
                             break;
                         }
-                    case 3:
+                    case Functions.SetBrush:
                         {
                             int index = reader.ReadInt();
 
@@ -103,13 +104,13 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 4:
+                    case Functions.ResetBrush:
                         {
                             graphics.Brush = null;
 
                             break;
                         }
-                    case 5:
+                    case Functions.SetPen:
                         {
                             int index = reader.ReadInt();
 
@@ -117,13 +118,13 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 6:
+                    case Functions.ResetPen:
                         {
                             graphics.Pen = null;
 
                             break;
                         }
-                    case 7:
+                    case Functions.CharSpacing:
                         {
                             float spacing = reader.ReadFloat();
 
@@ -131,7 +132,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 8:
+                    case Functions.AlternateFill:
                         {
                             bool value = reader.ReadBoolean();
 
@@ -139,7 +140,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 9:
+                    case Functions.SaveClip:
                         {
                             float left = reader.ReadFloat();
                             float top = reader.ReadFloat();
@@ -150,25 +151,25 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 10:
+                    case Functions.RestoreClip:
                         {
                             graphics.RestoreClip();
 
                             break;
                         }
-                    case 11:
+                    case Functions.SaveState:
                         {
                             graphics.SaveState();
 
                             break;
                         }
-                    case 12:
+                    case Functions.RestoreState:
                         {
                             graphics.RestoreState();
 
                             break;
                         }
-                    case 13:
+                    case Functions.Transform:
                         {
                             float m11 = reader.ReadFloat();
                             float m12 = reader.ReadFloat();
@@ -181,7 +182,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 14:
+                    case Functions.StartHyperlink:
                         {
                             bool hasDestination = reader.ReadBoolean();
 
@@ -204,13 +205,13 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 15:
+                    case Functions.EndHyperlink:
                         {
                             graphics.EndHyperlink();
 
                             break;
                         }
-                    case 16:
+                    case Functions.HyperlinkArea:
                         {
                             float left = reader.ReadFloat();
 
@@ -224,7 +225,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 17:
+                    case Functions.DrawString:
                         {
                             float x = reader.ReadFloat();
                             float y = reader.ReadFloat();
@@ -244,7 +245,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 18:
+                    case Functions.DrawRectangle:
                         {
                             float left = reader.ReadFloat();
                             float top = reader.ReadFloat();
@@ -256,7 +257,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 19:
+                    case Functions.DrawRoundRect:
                         {
                             float left = reader.ReadFloat();
                             float top = reader.ReadFloat();
@@ -270,7 +271,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 20:
+                    case Functions.DrawLine:
                         {
                             float x1 = reader.ReadFloat();
                             float y1 = reader.ReadFloat();
@@ -281,7 +282,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 21:
+                    case Functions.DrawLines:
                         {
                             PointCollection points = reader.ReadPoints();
 
@@ -289,7 +290,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 22:
+                    case Functions.DrawPolygon:
                         {
                             PointCollection points = reader.ReadPoints();
                             PaintMode mode = (PaintMode)(byte)reader.ReadByte();
@@ -298,7 +299,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 23:
+                    case Functions.DrawEllipse:
                         {
                             float left = reader.ReadFloat();
                             float top = reader.ReadFloat();
@@ -310,7 +311,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 24:
+                    case Functions.DrawArc:
                         {
                             float left = reader.ReadFloat();
                             float top = reader.ReadFloat();
@@ -324,7 +325,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 25:
+                    case Functions.DrawPie:
                         {
                             float left = reader.ReadFloat();
                             float top = reader.ReadFloat();
@@ -338,7 +339,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 26:
+                    case Functions.DrawChord:
                         {
                             float left = reader.ReadFloat();
                             float top = reader.ReadFloat();
@@ -352,7 +353,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 27:
+                    case Functions.DrawCurve:
                         {
                             PointCollection points = reader.ReadPoints();
                             float tension = reader.ReadFloat();
@@ -361,7 +362,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 28:
+                    case Functions.DrawClosedCurve:
                         {
                             PointCollection points = reader.ReadPoints();
                             float tension = reader.ReadFloat();
@@ -371,7 +372,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 29:
+                    case Functions.DrawBezier:
                         {
                             float x1 = reader.ReadFloat();
                             float y1 = reader.ReadFloat();
@@ -386,7 +387,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 30:
+                    case Functions.DrawBeziers:
                         {
                             PointCollection points = reader.ReadPoints();
                             PaintMode mode = (PaintMode)(byte)reader.ReadByte();
@@ -395,7 +396,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 31:
+                    case Functions.StartShape:
                         {
                             PaintMode mode = (PaintMode)(byte)reader.ReadByte();
 
@@ -403,7 +404,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 32:
+                    case Functions.MoveTo:
                         {
                             float x = reader.ReadFloat();
                             float y = reader.ReadFloat();
@@ -412,7 +413,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 33:
+                    case Functions.LineTo:
                         {
                             float x = reader.ReadFloat();
                             float y = reader.ReadFloat();
@@ -421,7 +422,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 34:
+                    case Functions.CurveTo:
                         {
                             float x1 = reader.ReadFloat();
                             float y1 = reader.ReadFloat();
@@ -434,19 +435,19 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 35:
+                    case Functions.ClosePath:
                         {
                             graphics.ClosePath();
 
                             break;
                         }
-                    case 36:
+                    case Functions.EndShape:
                         {
                             graphics.EndShape();
 
                             break;
                         }
-                    case 37:
+                    case Functions.DrawImage:
                         {
                             int id = reader.ReadInt();
 
@@ -461,7 +462,7 @@ namespace Obmevel.Readers.LEAF
 
                             break;
                         }
-                    case 38:
+                    case Functions.Flush:
                         {
                             graphics.Flush();
 
