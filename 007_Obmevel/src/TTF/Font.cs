@@ -161,12 +161,12 @@ namespace Obmevel.TTF
 
                 bool isFixedPitch = (_tablePost.IsFixedPitch != 0);
 
-                uint flags = 0x00000020;
+                uint flags = Defs.Nonsymbolic;
 
-                if (_tableCMap.Win != null && _tableCMap.Win.EncodingId == 0)
+                if (_tableCMap.Win != null && _tableCMap.Win.EncodingId == Defs.WinEncodingId.Symbol)
                 {
-                    flags |= 0x00000004;
-                    flags &= 0xFFFFFFDF;
+                    flags |= Defs.Symbolic;
+                    flags &= ~Defs.Nonsymbolic;
                     _symbolic = true;
                 }
 
@@ -177,17 +177,17 @@ namespace Obmevel.TTF
 
                 if (isFixedPitch)
                 {
-                    flags |= 0x00000001;
+                    flags |= Defs.FixedWidth;
                 }
 
-                if ((_tableOS2.FSSelection & 0x0001) == 0x0001)
+                if ((_tableOS2.FSSelection & Defs.FSSelectionItalic) == Defs.FSSelectionItalic)
                 {
-                    flags |= 0x00000040;
+                    flags |= Defs.Italic;
                 }
 
-                if ((_tableOS2.FSSelection & 0x0020) == 0x0020)
+                if ((_tableOS2.FSSelection & Defs.FSSelectionBold) == Defs.FSSelectionBold)
                 {
-                    flags |= 0x00040000;
+                    flags |= Defs.ForceBold;
                 }
 
                 _descriptor.FontFlags = flags;
