@@ -824,7 +824,7 @@ namespace Obmevel.Report.Grid
 				grid.Scene.Height -= footerHeight;
 
 				bool firstAttempt = true;	// first attempt to add row to composition
-				bool local = breakApart;
+				bool currentBreakApart = breakApart;
 
 				int keepWithNext = -1;
 				SpanManager spansBackup = null;
@@ -910,7 +910,7 @@ namespace Obmevel.Report.Grid
 									spans2.Add(new SpanManager.Entry());
 							}
 
-							MeasureResult md = _template.Measure(grid, graphics, spans2, firstAttempt, local);
+							MeasureResult md = _template.Measure(grid, graphics, spans2, firstAttempt, currentBreakApart);
 
 							if (md != MeasureResult.All)
 							{
@@ -988,7 +988,7 @@ namespace Obmevel.Report.Grid
 
 								go = iterator.MoveNext();
 								firstAttempt = false;
-								local = false;
+								currentBreakApart = false;
 
 								if (_template.KeepWithNext == false)
 									keepWithNext = -1;
@@ -1053,7 +1053,7 @@ namespace Obmevel.Report.Grid
 								spans2.Add(new SpanManager.Entry());
 						}
 
-						MeasureResult md = row.Measure(grid, graphics, spans2, firstAttempt, local);
+						MeasureResult md = row.Measure(grid, graphics, spans2, firstAttempt, currentBreakApart);
 
 						if (md != MeasureResult.All)
 						{
@@ -1139,7 +1139,7 @@ namespace Obmevel.Report.Grid
 								go = false;
 
 							firstAttempt = false;
-							local = false;
+							currentBreakApart = false;
 
 							if (row.KeepWithNext == false)
 								keepWithNext = -1;
