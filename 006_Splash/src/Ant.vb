@@ -423,14 +423,14 @@ Public Class Ant
 
                 If m_bolRequireContainment Then
                     Using pthShape As GraphicsPath = Segment.CreatePathFromSegments(m_colSegments)
-                    ' IsOutlineVisible with a 1-wide pen also accepts a start point lying on the
-                    ' boundary, not only strictly inside it.
-                    If Not pthShape.IsVisible(m_ptStart) AndAlso Not pthShape.IsOutlineVisible(m_ptStart, Pens.Black) Then
-                        ' Not in the shape, so try again
-                        ShowStatus("Original point not within the shape, try again.")
-                        m_bolSuccess = False
-                        TryNextIntersection()
-                    End If
+                        ' IsOutlineVisible with a 1-wide pen also accepts a start point lying on the
+                        ' boundary, not only strictly inside it.
+                        If Not pthShape.IsVisible(m_ptStart) AndAlso Not pthShape.IsOutlineVisible(m_ptStart, Pens.Black) Then
+                            ' Not in the shape, so try again
+                            ShowStatus("Original point not within the shape, try again.")
+                            m_bolSuccess = False
+                            TryNextIntersection()
+                        End If
                     End Using
                 End If
             End If
