@@ -39,8 +39,7 @@ Public Class AppCustomization
         If regFox IsNot Nothing Then
             Try
                 ' Registry values are added after the XML ones. A name already taken by
-                ' customize.xml keeps its XML value. Non-string
-                ' values are stored via ToString.
+                ' customize.xml keeps its XML value. Non-string values are stored via ToString.
                 For Each strHKey As String In regFox.GetValueNames()
                     Dim strValue As String = regFox.GetValue(strHKey).ToString
                     If Not Values.ContainsKey(strHKey) Then
