@@ -354,7 +354,7 @@ Public Class WizardBackFileState
             SharedDocumentConversion(File, ImageFiles, CancellationToken.None, PagesInOriginal)
             PagesInOriginal = ImageFiles.Count
         Catch ex As IO.IOException
-            ' Setting ImageFiles to Nothing is how failure reaches tmrCheck_Tick.
+            ' RemoveImageFiles leaves ImageFiles Nothing, which is how failure reaches tmrCheck_Tick.
             RemoveImageFiles()
             MsgBox(Item("WizardBackFile_IO_Error", False) & ex.Message)
         Catch ex As UserException
