@@ -375,7 +375,7 @@ Public Class CSVFile
     Default Public ReadOnly Property Header1(ByVal intIndex1 As Integer) As String
         Get
             ' One-based: Header1(1) is the first column and 0 throws.
-            Return CStr(m_colHeaders.Item(intIndex1 - 1))
+            Return m_colHeaders.Item(intIndex1 - 1)
         End Get
     End Property
 

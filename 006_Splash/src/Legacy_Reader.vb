@@ -732,7 +732,7 @@ Public Class LegacyReader
         Public Function InterpretBounds(ByVal objFile As LegacyReader) As RectangleF
             ' Height is top minus bottom, because file Y grows upward. Left 100, top 300, right
             ' 400 and bottom 100 give (10, -30, 30, 20).
-            InterpretBounds = New RectangleF(nBndRctLeft, nBndRctTop, CShort(nBndRctRgt - nBndRctLeft), CShort(nBndRctTop - nBndRctBtm))
+            InterpretBounds = New RectangleF(nBndRctLeft, nBndRctTop, nBndRctRgt - nBndRctLeft, nBndRctTop - nBndRctBtm)
 
             If objFile.SoftwareMajor < 4 Then
                 InterpretBounds.Y -= 200

@@ -376,7 +376,7 @@ Public Class NumberArcLine
             If objResources.EdgeAlpha = 255 Then
                 objResources.MainPen = objResources.Graphics.CreateStroke(LineStyle.Colour, sngThickness.ToSng)
             Else
-                objResources.MainPen = objResources.Graphics.CreateStroke(Color.FromArgb(objResources.EdgeAlpha, CType(LineStyle.Colour, Color)), sngThickness.ToSng)
+                objResources.MainPen = objResources.Graphics.CreateStroke(Color.FromArgb(objResources.EdgeAlpha, LineStyle.Colour), sngThickness.ToSng)
             End If
             objResources.MainPen.MiterLimit = 2.0!
         End Sub

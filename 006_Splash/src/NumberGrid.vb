@@ -1395,7 +1395,7 @@ Public Class NumberGrid
         ' A change to one must be made to both.
         MyBase.Load(reader)
 
-        Me.Values = DirectCast(reader.ReadListInteger.ToArray, Integer())
+        Me.Values = reader.ReadListInteger.ToArray
         ' An empty list loads as Nothing, the no-value state.
         If Me.Values.Length = 0 Then Me.Values = Nothing
 

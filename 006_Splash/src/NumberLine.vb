@@ -629,7 +629,7 @@ Public Class NumberLine
 		' Move to the given offset, animating if requested
 		Dim intTime As Integer = CInt(100 * (sngNewOffset - m_sngScrollOffset) / 10)
 		If AnimationController.HasAnimation(Me) Then
-			CType(AnimationController.Item(Me), AnimationLinear).ChangeMaximumValue(CInt(sngNewOffset * 100), intTime)
+			AnimationController.Item(Me).ChangeMaximumValue(CInt(sngNewOffset * 100), intTime)
 		Else
 			AnimationLinear.CreateStart(Me, CInt(sngNewOffset * 100), intTime)
 		End If
@@ -840,7 +840,7 @@ Public Class NumberLine
 			If intGo = 0 Then
 				AnimationController.EnsureNoAnimation(Me)
 			ElseIf AnimationController.HasAnimation(Me) Then
-				CType(AnimationController.Item(Me), AnimationLinear).ChangeMaximumValue(CInt(sngValue * 1000), intGo)
+				AnimationController.Item(Me).ChangeMaximumValue(CInt(sngValue * 1000), intGo)
 			Else
 				AnimationLinear.CreateStart(Me, CInt(sngValue * 1000), intGo)
 			End If

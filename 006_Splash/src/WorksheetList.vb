@@ -638,8 +638,8 @@ Public Class WorksheetList : Inherits Datum
 
         ' From version 67, this enables us to read the header information first, then load the index as we actually access the refined data
         '  embedded further down the file.
-        Writer.Write(CInt(IndexSize))
-        Writer.Write(CInt(PackageSize))
+        Writer.Write(IndexSize)
+        Writer.Write(PackageSize)
 
         ' VB.Net writes 32-bit lengths by default
         Writer.Write(Worksheets.Count)

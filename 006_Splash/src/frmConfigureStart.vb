@@ -104,7 +104,7 @@ Public Class frmConfigureStart
 
         ' Allow selection of a resource or activity
         If cmbUser.SelectedIndex >= 0 AndAlso cmbUser.SelectedIndex < cmbUser.Items.Count - 1 Then
-            intUserIndex = CInt(cmbUser.SelectedIndex)
+            intUserIndex = cmbUser.SelectedIndex
         Else
             intUserIndex = Misc.AM.UserIndex
         End If
