@@ -488,14 +488,14 @@ Public Class Config
                 ' Each cell is 40% of the image, e.g. 32 gives CInt(12.8) = 13, and the grid is
                 ' centred with a margin of CInt((32 - 26) / 2) = 3.
                 intShapeSize = CInt(intSize * 4 / 5 / 2)
-                Dim intLeft As Integer = CInt((intSize - ((intShapeSize * 2) + 0)) / 2)
+                Dim intLeft As Integer = CInt((intSize - intShapeSize * 2) / 2)
                 Dim intTop As Integer = intLeft
                 Dim intDrawn As Integer = 0
                 Dim intShape As Integer = 0
                 While intDrawn <= 3 AndAlso intShape < Shapes.Count
                     If Misc.AM.CurrentConfig.ShapeEnabled(Shapes(intShape)) Then
-                        Dim intX As Integer = intLeft + ((intDrawn Mod 2) * (intShapeSize + 0))
-                        Dim intY As Integer = intTop + ((intDrawn \ 2) * (intShapeSize + 0))
+                        Dim intX As Integer = intLeft + (intDrawn Mod 2) * intShapeSize
+                        Dim intY As Integer = intTop + (intDrawn \ 2) * intShapeSize
                         Dim r As New Rectangle(intX, intY, intShapeSize, intShapeSize)
                         ' The shape is rendered at the next multiple of 16 (13 gives 16), then
                         ' scaled into the cell.
