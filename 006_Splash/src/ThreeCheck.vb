@@ -230,7 +230,7 @@ Imports System.ComponentModel
             If (Me.Dock = DockStyle.Fill) Or (Me.Dock = DockStyle.Top) Or (Me.Dock = DockStyle.Bottom) Then
                 If Text <> "" Then
                     'We know our width, and we need to know how big the text is
-                    scrTextSize = g.MeasureString(Text, Font, Me.Width - Me.Padding.Left - Me.Padding.Right - ImageWidth - 2 - 1)
+                    scrTextSize = g.MeasureString(Text, Font, Me.Width - Me.Padding.Left - Me.Padding.Right - ImageWidth - IMAGETEXTGAP - 1)
                 End If
                 ' Height is at least the 24 pixel image plus vertical padding.
                 Size = New Drawing.Size(Width, CInt(Math.Max(IMAGEHEIGHT, scrTextSize.Height) + Me.Padding.Vertical))
@@ -242,7 +242,7 @@ Imports System.ComponentModel
                 End If
                 ' E.g. ImageWidth 72, text 100 wide, gap 2, horizontal padding 6 and 4 spare give
                 ' a width of 184.
-                Size = New Drawing.Size(CInt(ImageWidth + scrTextSize.Width + 2 + Padding.Horizontal + 4), _
+                Size = New Drawing.Size(CInt(ImageWidth + scrTextSize.Width + IMAGETEXTGAP + Padding.Horizontal + 4), _
                                         CInt(Math.Max(IMAGEHEIGHT, scrTextSize.Height) + Me.Padding.Vertical))
             End If
         End Using
@@ -323,11 +323,11 @@ Imports System.ComponentModel
                      ContentAlignment.MiddleRight, _
                      ContentAlignment.BottomRight
                     scrImageArea = New Rectangle(Width - ImageWidth - Padding.Right, Padding.Top, ImageWidth, IMAGEHEIGHT)
-                    scrDestination = New Rectangle(Padding.Left, Padding.Top, Width - ImageWidth - 2 - Padding.Horizontal, Height - Padding.Vertical)
+                    scrDestination = New Rectangle(Padding.Left, Padding.Top, Width - ImageWidth - IMAGETEXTGAP - Padding.Horizontal, Height - Padding.Vertical)
                     scrForm.Alignment = StringAlignment.Far
                 Case Else
                     scrImageArea = New Rectangle(Padding.Left, Padding.Top, ImageWidth, IMAGEHEIGHT)
-                    scrDestination = New Rectangle(Padding.Left + ImageWidth + 2, Padding.Top, Width - ImageWidth - 2 - Padding.Horizontal, Height - Padding.Vertical)
+                    scrDestination = New Rectangle(Padding.Left + ImageWidth + IMAGETEXTGAP, Padding.Top, Width - ImageWidth - IMAGETEXTGAP - Padding.Horizontal, Height - Padding.Vertical)
                     scrForm.Alignment = StringAlignment.Near
             End Select
             e.Graphics.DrawString(Text, Font, If(Enabled, Brushes.Black, Brushes.Gray), scrDestination, scrForm)
