@@ -162,7 +162,7 @@ Public Class FloatingHint
         m_objArrow.CloseFigure()
         ' Text sits between the shaft base and the far body edge. Example: 347 minus 3 minus 8
         ' gives 336.
-        m_rctText = New Rectangle((Math.Min(sngBase, intHorizontalNear) + TEXTPADDING), 3 + TEXTPADDING, _
+        m_rctText = New Rectangle((Math.Min(sngBase, intHorizontalNear) + TEXTPADDING), PATHMARGIN + TEXTPADDING, _
                                   CInt(Math.Abs(sngBase - intHorizontalNear) - 2 * TEXTPADDING), _
                                   Me.Height - PATHMARGIN - TEXTPADDING)
     End Sub
