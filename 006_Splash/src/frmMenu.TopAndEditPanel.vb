@@ -234,7 +234,7 @@ Partial Public Class frmMenu
             lblEditExplain.Top = 0 - lblEditExplain.Height
             ' The target matches the open position used in pnlTop_Resize; the panel moves left, so
             ' the step is negative.
-            AnimationLinear.CreateStart(Me, EDITOPENGAP, -64, 0)
+            AnimationLinear.CreateStart(Me, EDITOPENGAP, -SLIDESTEP, 0)
         ElseIf Not m_bolEditHidden AndAlso Not NoEditPanel Then
             AnimationLinear.CreateStart(Me, pnlTop.Width - 32, SLIDESTEP, 0)
         Else
