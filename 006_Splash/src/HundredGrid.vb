@@ -808,7 +808,7 @@ Public Class HundredGrid : Inherits w
 
       If AM.CurrentConfig.ReadBoolean("VI_ChangeText", False) Then
 
-        brsText = New SolidBrush(Color.FromArgb(AM.CurrentConfig.ReadInteger("VI_TextColour", -16777080)))
+        brsText = New SolidBrush(Color.FromArgb(AM.CurrentConfig.ReadInteger("VI_TextColour", Config.VI_Text_Default)))
 
       Else
 

@@ -64,13 +64,13 @@ Public Class cfgAccessibility
             FillThreeCheck(chkVIBackground, "VI_ReplaceBackground", False, True, "")
             ctrVIBackground.Visible = chkVIBackground.Checked And m_eLevel > Config.Levels.Application
             ' This default colour must match the one set when the option is unticked.
-            ctrVIBackground.CurrentColour = Color.FromArgb(m_objApplied.ReadInteger("VI_Background", -3690))
+            ctrVIBackground.CurrentColour = Color.FromArgb(m_objApplied.ReadInteger("VI_Background", Config.VI_Background_Default))
             chkVIBackground.Visible = m_eLevel > Config.Levels.Application
 
             FillThreeCheck(chkVIText, "VI_ChangeText", False, True, "")
             ctrVIText.Visible = chkVIText.Checked And m_eLevel > Config.Levels.Application
             ' This default colour must match the one set when the option is unticked.
-            ctrVIText.CurrentColour = Color.FromArgb(m_objApplied.ReadInteger("VI_TextColour", -16777080))
+            ctrVIText.CurrentColour = Color.FromArgb(m_objApplied.ReadInteger("VI_TextColour", Config.VI_Text_Default))
             chkVIText.Visible = m_eLevel > Config.Levels.Application
 
             FillThreeCheck(chkShowPointerButtons, "Show_PointerButtons", True, True, "")
@@ -121,7 +121,7 @@ Public Class cfgAccessibility
         If Not chkVIBackground.Checked Then
             m_objConfig.RemoveValue("VI_Background")
             ' Reset to the same default that OnLevelChanged reads when no colour is stored.
-            ctrVIBackground.CurrentColour = Color.FromArgb(-3690)
+            ctrVIBackground.CurrentColour = Color.FromArgb(Config.VI_Background_Default)
         End If
     End Sub
 
@@ -139,7 +139,7 @@ Public Class cfgAccessibility
         ctrVIText.Visible = chkVIText.Checked
         If Not chkVIText.Checked Then
             m_objConfig.RemoveValue("VI_TextColour")
-            ctrVIText.CurrentColour = Color.FromArgb(-16777080)
+            ctrVIText.CurrentColour = Color.FromArgb(Config.VI_Text_Default)
         End If
     End Sub
 
