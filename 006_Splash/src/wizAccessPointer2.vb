@@ -18,8 +18,8 @@ Public Class wizAccessPointer2
         ' Display treats any size of 48 or more as checked. Unchecking removes the value,
         ' including any larger size.
         If chkLarge.Checked Then
-            If m_objState.Config.ReadInteger("Toolbar_Button_Size", Nothing) < 48 Then
-                m_objState.Config.Write("Toolbar_Button_Size", 48)
+            If m_objState.Config.ReadInteger("Toolbar_Button_Size", Nothing) < Config.Toolbar_ButtonSize_Larger Then
+                m_objState.Config.Write("Toolbar_Button_Size", Config.Toolbar_ButtonSize_Larger)
             End If
         Else
             m_objState.Config.RemoveValue("Toolbar_Button_Size")
@@ -46,7 +46,7 @@ Public Class wizAccessPointer2
             objState.PageTitle = Strings.Item("Wizard_Access_Both_PointerTitle")
         End If
         chk45.Checked = m_objState.Config.ReadBoolean("Angle_45") = TriState.True
-        chkLarge.Checked = m_objState.Config.ReadInteger("Toolbar_Button_Size", Nothing) >= 48
+        chkLarge.Checked = m_objState.Config.ReadInteger("Toolbar_Button_Size", Nothing) >= Config.Toolbar_ButtonSize_Larger
 
         ' Progress runs on from the earlier pointer page, which sets 3.
         objState.ProgressValue = 4
