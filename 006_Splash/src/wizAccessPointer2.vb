@@ -40,7 +40,7 @@ Public Class wizAccessPointer2
         m_objState = CType(objState, WizardAccessState)
 
         objState.Image = My.Resources.AM.Access_Pointer_160
-        If m_objState.Config.ReadInteger("Access_Method", Nothing) = 2 Then
+        If m_objState.Config.ReadInteger("Access_Method", Nothing) = Config.AccessMethods.Pointer Then
             objState.PageTitle = Strings.Item("Config_Access_Method_Pointer") & " " & Strings.Item("Wizard_Access_MethodSettings")
         Else
             objState.PageTitle = Strings.Item("Wizard_Access_Both_PointerTitle")
