@@ -797,8 +797,7 @@ Public Class WorksheetList : Inherits Datum
 
             ' The package path comes from the index path by swapping the extension, so
             ' "maths.splix" becomes "maths.splpack".
-            Dim strPackageFile As String = IO.Path.ChangeExtension(m_strFile, ".splpack")
-            Return strPackageFile
+            Return IO.Path.ChangeExtension(m_strFile, ".splpack")
 
         End Get
     End Property
