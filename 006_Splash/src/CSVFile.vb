@@ -142,14 +142,14 @@ Public Class CSVFile
     Public Function NumericItem(ByVal varKey As Object, Optional ByVal intDefault As Int32 = -1) As Double
         ' The fact that this routine returns a double avoids a conversion in VB (since all numbers are converted to doubles for internal use, it also reduces object creation
         ' Therefore, in very large files it will be VERY much faster (4%)
-        Dim strKey As String = ResolveKey2(varKey)
+        Dim intIndex As Integer = ResolveKey2(varKey)
         ' A key of -1 is not special here; it indexes the list and throws. Empty and non-numeric
         ' fields both return intDefault, the latter after logging.
-        Dim strValue As String = m_colValues.Item(CType(strKey, Integer))
+        Dim strValue As String = m_colValues.Item(intIndex)
         If Not strValue = "" Then
             If Not IsNumeric(strValue) Then
                 ' Generate an error, and return the default
-                Misc.LogSubError("Field (" & m_colHeaders.Item(CType(strKey, Integer)) & ") in CSV file does not contain a number when it should, at line " & m_intLine & ": " & m_strCompleteLine, False, False)
+                Misc.LogSubError("Field (" & m_colHeaders.Item(intIndex) & ") in CSV file does not contain a number when it should, at line " & m_intLine & ": " & m_strCompleteLine, False, False)
                 Return intDefault
             Else
                 Return CType(strValue, Double)
