@@ -163,7 +163,7 @@ Public Class CSVFile
         ' Any numeric-looking key is treated as a column index, so a header named like "2010" can
         ' only be reached by index. Unknown names throw.
         If IsNumeric(varKey) Then Return CType(varKey, Integer)
-        Return CType(m_hashHeaders.Item(CType(varKey, String)), Integer)
+        Return m_hashHeaders.Item(CType(varKey, String))
     End Function
 
 

@@ -882,7 +882,7 @@ Public Class NumberArcLine
             Case Keys.Shift Or Keys.Tab, Keys.Tab
                 If Not FindPage.IsShapeSelected(Me) OrElse m_colArcs.Count = 0 Then Return VerbResult.Unexpected
                 ' Tab selects the leftmost arc and Shift+Tab the rightmost.
-                FindPage.SelectOnly(DirectCast(ArcsInSequence(If(eKey = Keys.Tab, 0, m_colArcs.Count - 1)), Shape))
+                FindPage.SelectOnly(ArcsInSequence(If(eKey = Keys.Tab, 0, m_colArcs.Count - 1)))
                 Return VerbResult.Continuing
             Case Keys.Control Or Keys.Back
                 ' Consumed so Ctrl+Back does nothing to the line itself.
