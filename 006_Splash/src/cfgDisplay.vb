@@ -11,10 +11,10 @@ Public Class cfgDisplay
         cmbUnits.AddItem("inch", 2)
         cmbUnits.AddItem("GridSquare_Name", 3)
 
-        cmbToolbarSize.AddItem("Config_Toolbar_Size_Normal", 40)
-        cmbToolbarSize.AddItem("Config_Toolbar_Size_Larger", 48)
-        cmbToolbarSize.AddItem("Config_Toolbar_Size_Large", 60)
-        cmbToolbarSize.AddItem("Config_Toolbar_Size_Huge", 80)
+        cmbToolbarSize.AddItem("Config_Toolbar_Size_Normal", Config.Toolbar_ButtonSize_Default)
+        cmbToolbarSize.AddItem("Config_Toolbar_Size_Larger", Config.Toolbar_ButtonSize_Larger)
+        cmbToolbarSize.AddItem("Config_Toolbar_Size_Large", Config.Toolbar_ButtonSize_Large)
+        cmbToolbarSize.AddItem("Config_Toolbar_Size_Huge", Config.Toolbar_ButtonSize_Huge)
 
     End Sub
 
@@ -37,7 +37,7 @@ Public Class cfgDisplay
             FillConfigCombo(cmbUnits, "Units", 0)
             ' The default of 40 matches the value of the Normal entry, so the fallback is always
             ' one of the listed sizes.
-            FillConfigCombo(cmbToolbarSize, "Toolbar_Button_Size", 40)
+            FillConfigCombo(cmbToolbarSize, "Toolbar_Button_Size", Config.Toolbar_ButtonSize_Default)
 
             FillThreeCheck(chkSmallerTools, "Smaller_Tools", False, True, "")
             FillThreeCheck(chkDisplayOrigin, "Display_Origin", False, True, "")

@@ -14,7 +14,7 @@ Public Class wizAccessComplete
     Public Function Commit(ByVal objExistingNext As IWizardPage) As IWizardPage Implements IWizardPage.Commit
         ' With toolbar buttons of size 60 or more, these seven verbs are dropped from the toolbar,
         ' and measurement info and prompts are hidden.
-        If m_objState.Config.ReadInteger("Toolbar_Button_Size") >= 60 Then
+        If m_objState.Config.ReadInteger("Toolbar_Button_Size") >= Config.Toolbar_ButtonSize_Large Then
             For Each eVerb As frmMain.Verbs In New frmMain.Verbs() {frmMain.Verbs.Redo, frmMain.Verbs.Open, frmMain.Verbs.Zoom100, frmMain.Verbs.ZoomIn, frmMain.Verbs.ZoomOut, frmMain.Verbs.ZoomPage, frmMain.Verbs.EditPaper}
                 m_objState.Config.Write(Config.ToolbarIncludeKey(eVerb), False)
             Next

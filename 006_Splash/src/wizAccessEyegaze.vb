@@ -19,7 +19,7 @@ Public Class wizAccessEyegaze
     Public Function Commit(ByVal objExistingNext As IWizardPage) As IWizardPage Implements IWizardPage.Commit
         ' These four values are written on every commit whatever was stored before; the page
         ' has no controls to change them.
-        m_objState.Config.Write("Toolbar_Button_Size", 60)
+        m_objState.Config.Write("Toolbar_Button_Size", Config.Toolbar_ButtonSize_Large)
         m_objState.Config.Write("Shape_Resize", False)
         m_objState.Config.Write("Tooltips", False)
         m_objState.Config.Write("Angle_45", True)

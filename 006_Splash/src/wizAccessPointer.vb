@@ -34,11 +34,11 @@ Public Class wizAccessPointer
         chkNoDrag.Checked = (m_objState.Config.ReadBoolean("Allow_Drag_Placement") = TriState.False)
 
         ' The info line and its bullet appear only when Access_Method is 2.
-        lblInfo.Visible = (m_objState.Config.ReadInteger("Access_Method", Nothing) = 2)
-        bullet1.Visible = (m_objState.Config.ReadInteger("Access_Method", Nothing) = 2)
+        lblInfo.Visible = (m_objState.Config.ReadInteger("Access_Method", Nothing) = Config.AccessMethods.Pointer)
+        bullet1.Visible = (m_objState.Config.ReadInteger("Access_Method", Nothing) = Config.AccessMethods.Pointer)
 
         objState.Image = My.Resources.AM.Access_Pointer_160
-        If m_objState.Config.ReadInteger("Access_Method", Nothing) = 2 Then
+        If m_objState.Config.ReadInteger("Access_Method", Nothing) = Config.AccessMethods.Pointer Then
             objState.PageTitle = Strings.Item("Config_Access_Method_Pointer") & " " & Strings.Item("Wizard_Access_MethodSettings")
         Else
             objState.PageTitle = Strings.Item("Wizard_Access_Both_PointerTitle")

@@ -29,8 +29,8 @@ Public Class wizAccessSpeech
         If chkColours.Checked Then
             m_objState.Config.Write("VI_ReplaceBackground", True)
             m_objState.Config.Write("VI_ChangeText", True)
-            m_objState.Config.Write("VI_Background", -3690)
-            m_objState.Config.Write("VI_TextColour", -16777080)
+            m_objState.Config.Write("VI_Background", Config.VI_Background_Default)
+            m_objState.Config.Write("VI_TextColour", Config.VI_Text_Default)
         Else
             ' Unticking removes all four values rather than writing False, so any colours
             ' chosen earlier are dropped as well.

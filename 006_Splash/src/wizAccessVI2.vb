@@ -14,7 +14,7 @@ Public Class wizAccessVI2
     Public Function Commit(ByVal objExistingNext As IWizardPage) As IWizardPage Implements IWizardPage.Commit
 
         ' Display treats only 80 as checked, so unchecked writes 48.
-        m_objState.Config.Write("Toolbar_Button_Size", If(chkHugeButtons.Checked, 80, 48))
+        m_objState.Config.Write("Toolbar_Button_Size", If(chkHugeButtons.Checked, Config.Toolbar_ButtonSize_Huge, Config.Toolbar_ButtonSize_Larger))
 
         If TypeOf objExistingNext Is wizAccessSpeech Then Return objExistingNext
 
@@ -26,7 +26,7 @@ Public Class wizAccessVI2
 
         ' Unset reads as 0; any size but 80, such as 64, leaves the box unchecked and Commit then
         ' writes 48.
-        chkHugeButtons.Checked = m_objState.Config.ReadInteger("Toolbar_Button_Size", 0) = 80
+        chkHugeButtons.Checked = m_objState.Config.ReadInteger("Toolbar_Button_Size", 0) = Config.Toolbar_ButtonSize_Huge
         objState.ProgressValue = 6
         objState.Image = My.Resources.AM.Wizard_Access_VI
     End Sub
