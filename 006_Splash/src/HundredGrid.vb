@@ -804,18 +804,17 @@ Public Class HundredGrid : Inherits w
       ' position when zero is hidden.
       Dim rctCell As New RectangleF(m_ptOrigin.X - m_sngSizeX, m_ptOrigin.Y, m_sngSizeX, m_sngSizeY)
       If Not ShowZero Then rctCell.X += m_sngSizeX
-      Dim brsText As SolidBrush
+      Dim fillText As Fill
 
       If AM.CurrentConfig.ReadBoolean("VI_ChangeText", False) Then
 
-        brsText = New SolidBrush(Color.FromArgb(AM.CurrentConfig.ReadInteger("VI_TextColour", Config.VI_Text_Default)))
+        fillText = gr.CreateFill(Color.FromArgb(AM.CurrentConfig.ReadInteger("VI_TextColour", Config.VI_Text_Default)))
 
       Else
 
-        brsText = New SolidBrush(Color.Black)
+        fillText = gr.CreateFill(Color.Black)
 
       End If
-      Dim fillText As Fill = gr.CreateFill(brsText.Color)
 
       For intIndex As Integer = Minimum To Maximum
 
@@ -886,7 +885,6 @@ Public Class HundredGrid : Inherits w
 
       Next
 
-      brsText.Dispose()
       fillText.Dispose()
 
     End If
