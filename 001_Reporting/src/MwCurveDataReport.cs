@@ -567,12 +567,12 @@ namespace Reporting
             AddValue(currentRow, bandNumber);
             AddValue(currentRow, position);
             AddValue(currentRow, bandRfText);
-            // With no size from the curve, the entered value goes in the Calculated MW column and
-            // the Entered MW column shows "-".
+            // With no size from the curve, the entered value goes in the Entered MW column and
+            // the Calculated MW column shows "-".
             if (molSizeFromCurveText.Length == 0)
             {
-                AddValue(currentRow, "-");
                 AddValue(currentRow, molSizeText);
+                AddValue(currentRow, "-");
                 AddValue(currentRow, "N/A");
             }
             else

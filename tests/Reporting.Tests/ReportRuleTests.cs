@@ -6,7 +6,7 @@ namespace Reporting.Tests
 {
     /// <summary>
     /// The rules the reports rest on: the approval lines and the watermark, which lanes a lane
-    /// report covers, and a bitmap that is not there.
+    /// report covers, the column an entered molecular size stands in, and a bitmap that is not there.
     /// </summary>
     public class ReportRuleTests
     {
@@ -90,6 +90,22 @@ namespace Reporting.Tests
                 Assert.Contains("Lane Two", text);
                 Assert.DoesNotContain("Lane One", text);
                 Assert.DoesNotContain("Gel Data Report", text);
+            }
+        }
+
+        [Fact]
+        public void MwReport_BandWithAnEnteredSizeAndNoneFromTheCurve_ShowsItAsEntered()
+        {
+            using (var folder = new ReportFolder())
+            {
+                File.WriteAllText(folder.Experiment, File.ReadAllText(folder.Experiment).Replace("<MolecularSize>-1</MolecularSize>", "<MolecularSize>30.0</MolecularSize>"));
+                var parameters = folder.ParsedParameters("<ReportType>MW Report</ReportType><LaneNumber>2</LaneNumber>" +
+                    "<BitmapFileName>" + folder.Bitmap("mw.bmp") + "</BitmapFileName><Approved>2</Approved>");
+
+                var text = ReportFolder.PdfText(new MwCurveDataReport(parameters, ReportFolder.Logo).CreateReport());
+
+                // Band No, Position, Rf, Entered MW, Calculated MW, Difference.
+                Assert.Matches(@"130 +0\.300 +30\.000 +- +N/A", text);
             }
         }
 
