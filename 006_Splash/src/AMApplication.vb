@@ -663,7 +663,7 @@ Class AMApplication
     Public Sub ClearDocuments()
         StoreEvent("ClearDocuments")
         ' Each document is closed, then the single Nothing slot from the constructor is restored.
-        For Each objDocument As Document In m_colDocuments
+        For Each objDocument As Document In m_colDocuments.ToArray
             CloseDocument(objDocument)
         Next
         m_colDocuments.Clear()

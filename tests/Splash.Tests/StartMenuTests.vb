@@ -99,6 +99,28 @@ Public Class StartMenuTests
     End Sub
 
     ''' <summary>
+    ''' Back at the menu from three open worksheets, the first with a custom palette of its settings
+    ''' open beside it for editing: all of them are closed.
+    ''' </summary>
+    <Fact>
+    Public Sub Menu_Redisplayed_ClosesDocumentsAndTheirOpenPalette()
+        Dim objApp As AMApplication = TestApplication.Create("Ann")
+        Config.User(0).Write(Config.Multiple_Documents, True)
+        Dim objWorksheet As New Document(False) With {.UserSettings = New Config}
+        Dim objPalette As New Document(False) With {.PaletteWithin = objWorksheet.UserSettings}
+        objWorksheet.UserSettings.CustomPalettes.Add(objPalette)
+        Using frm As frmMenu = TestApplication.CreateMenu()
+            For Each objDocument As Document In {objWorksheet, objPalette, New Document(False)}
+                objApp.SelectDocument(objDocument)
+            Next
+            Assert.Equal(3, objApp.DocumentsCount)
+            frm.Redisplay()
+            Assert.Equal(1, objApp.DocumentsCount)
+            Assert.Null(objApp.CurrentDocument)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' In edit mode a page added through the appearance dialog joins the user's menu; a button
     ''' selected and deleted leaves it, and undelete puts it back.
     ''' </summary>
