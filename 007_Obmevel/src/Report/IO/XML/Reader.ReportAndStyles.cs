@@ -315,9 +315,9 @@ namespace Obmevel.Report.IO.XML
 
 		private void LoadEncryptor(Preferences.PDF.IEncryptor encryptor)
 		{
+			encryptor.Cipher = (Preferences.PDF.Cipher) Enum.Parse(typeof(Preferences.PDF.Cipher),GetAttribute("Cipher","Default"));
 			if( _reader.IsEmptyElement )
 				return;
-			encryptor.Cipher = (Preferences.PDF.Cipher) Enum.Parse(typeof(Preferences.PDF.Cipher),GetAttribute("Cipher","Default"));
 			while( Next() )
 			{
 				if( !_encryptorSymbols.ContainsKey(_reader.Name) )
