@@ -119,5 +119,31 @@ namespace Obmevel.Tests
             Assert.Contains("Row1", pages[0]);
             Assert.Contains("Row80", pages[pages.Length - 1]);
         }
+
+        [Fact]
+        public void GradientBrushUsedByTwoCanvasesGetsAPatternPlacedForEach()
+        {
+            var report = new Report.Report();
+            var section = report.AddSection();
+            section.Spacings = new Spacings(36);
+            var brush = new LinearGradientDirectBrush(new ColorBlend(Colors.Red, Colors.Blue), new Graphics.Rectangle(0, 0, 100, 0), new Matrix());
+            for (int i = 0; i < 2; i++)
+            {
+                var canvas = section.AddCanvas();
+                canvas.Height = Height.Parse("60");
+                canvas.Brush = brush;
+                canvas.DrawRectangle(0, 0, 100, 50, PaintMode.Fill);
+            }
+
+            string file = Publish(report);
+            string pdf = File.ReadAllText(file, System.Text.Encoding.GetEncoding("ISO-8859-1"));
+            File.Delete(file);
+
+            // Each canvas is drawn at its own place on the page, so each fill has its own pattern
+            // matrix.
+            var matrices = System.Text.RegularExpressions.Regex.Matches(pdf, @"/PatternType 2\s*/Matrix \[([^\]]*)\]")
+                .Cast<System.Text.RegularExpressions.Match>().Select(m => m.Groups[1].Value).Distinct().ToArray();
+            Assert.Equal(2, matrices.Length);
+        }
     }
 }

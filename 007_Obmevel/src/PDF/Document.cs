@@ -22,7 +22,7 @@ namespace Obmevel.PDF
         private Dictionary<Obmevel.Graphics.Font, Font> _fontHash;
         private Dictionary<Obmevel.Graphics.Image, Image> _imageHash;
         private Dictionary<ExtGState, ExtGState> _egStateHash;
-        private Dictionary<Brush, Pattern> _patternHash;
+        private Dictionary<Tuple<Brush, Matrix>, Pattern> _patternHash;
         private Dictionary<string, URIAction> _uriHash;
         private Bookmark _bookmarks;
         private Catalog _catalog;
@@ -126,7 +126,7 @@ namespace Obmevel.PDF
             _fontHash = new Dictionary<Obmevel.Graphics.Font, Font>(100);
             _imageHash = new Dictionary<Obmevel.Graphics.Image, Image>(100);
             _egStateHash = new Dictionary<ExtGState, ExtGState>(100);
-            _patternHash = new Dictionary<Brush, Pattern>(100);
+            _patternHash = new Dictionary<Tuple<Brush, Matrix>, Pattern>(100);
             _uriHash = new Dictionary<string, URIAction>(100);
 
             // Initialize standard properties
@@ -281,14 +281,15 @@ namespace Obmevel.PDF
         }
 
         /// <summary>
-        /// Patterns are cached per brush. The page transform in effect at the first use is baked
-        /// into the matrix, and later uses of the same brush reuse it.
+        /// Patterns are cached per brush and page transform. The page transform in effect is baked
+        /// into the matrix, so a brush used again under another transform gets its own pattern.
         /// </summary>
         public Pattern GetPattern(Brush brush, Page page)
         {
-            if (_patternHash.ContainsKey(brush))
+            var key = Tuple.Create(brush, page.Graphics.Transformation);
+            if (_patternHash.ContainsKey(key))
             {
-                return _patternHash[brush];
+                return _patternHash[key];
             }
 
             Pattern pattern = null;
@@ -361,7 +362,7 @@ namespace Obmevel.PDF
             }
 
             // Add to storage
-            _patternHash.Add(brush, pattern);
+            _patternHash.Add(key, pattern);
 
             // Add to document
             Add(pattern);

@@ -28,7 +28,7 @@ namespace Obmevel.Sparkle.PDF
         private Dictionary<Graphics.Font, Font> _fontHash;
         private Dictionary<Graphics.Image, Image> _imageHash;
         private Dictionary<ExtGState, ExtGState> _egStateHash;
-        private Dictionary<Brush, Pattern> _patternHash;
+        private Dictionary<System.Tuple<Brush, Graphics.Matrix>, Pattern> _patternHash;
         private Dictionary<string, URIAction> _uriHash;
 
         private Info _info;
@@ -56,7 +56,7 @@ namespace Obmevel.Sparkle.PDF
             _fontHash = new Dictionary<Graphics.Font, Font>(100);
             _imageHash = new Dictionary<Graphics.Image, Image>(100);
             _egStateHash = new Dictionary<ExtGState, ExtGState>(100);
-            _patternHash = new Dictionary<Brush, Pattern>(100);
+            _patternHash = new Dictionary<System.Tuple<Brush, Graphics.Matrix>, Pattern>(100);
             _uriHash = new Dictionary<string, URIAction>(100);
 
             _info = new Info();
@@ -267,15 +267,16 @@ namespace Obmevel.Sparkle.PDF
         }
 
         /// <summary>
-        /// Returns one pattern per brush instance. The page's current transformation is folded into
-        /// the pattern matrix, so a brush first used on one page keeps that page's transformation
-        /// when reused.
+        /// Returns one pattern per brush instance and page transformation. The page's current
+        /// transformation is folded into the pattern matrix, so a brush used again under another
+        /// transformation gets its own pattern.
         /// </summary>
         internal Pattern GetPattern(Brush brush, Page page)
         {
-            if (_patternHash.ContainsKey(brush))
+            var key = System.Tuple.Create(brush, page.Graphics.Transformation);
+            if (_patternHash.ContainsKey(key))
             {
-                return _patternHash[brush];
+                return _patternHash[key];
             }
 
             Pattern res = null;
@@ -330,7 +331,7 @@ namespace Obmevel.Sparkle.PDF
             }
             // A brush type outside the three handled cases leaves res null, and null is still
             // cached and added.
-            _patternHash.Add(brush, res);
+            _patternHash.Add(key, res);
             Add(res);
             return res;
         }
