@@ -145,5 +145,35 @@ namespace Obmevel.Tests
                 .Cast<System.Text.RegularExpressions.Match>().Select(m => m.Groups[1].Value).Distinct().ToArray();
             Assert.Equal(2, matrices.Length);
         }
+
+        [Fact]
+        public void PageLinkDrawnThroughACanvasGraphicsGoesToThatPage()
+        {
+            var report = new Report.Report();
+            var section = report.AddSection();
+            section.Spacings = new Spacings(36);
+            var canvas = section.AddCanvas();
+            canvas.Height = Height.Parse("60");
+            var graphics = canvas.AsGraphics();
+            graphics.StartHyperlink(3, 0, 0);
+            graphics.HyperlinkArea(0, 0, 100, 20);
+            graphics.EndHyperlink();
+            for (int i = 2; i <= 4; i++)
+            {
+                section.AddPageBreak();
+                section.AddText().AddContent("Page " + i);
+            }
+
+            string file = Publish(report);
+            string pdf = File.ReadAllText(file, System.Text.Encoding.GetEncoding("ISO-8859-1"));
+            File.Delete(file);
+
+            string kids = System.Text.RegularExpressions.Regex.Match(pdf, @"/Kids \[([^\]]*)\]").Groups[1].Value;
+            string[] pages = System.Text.RegularExpressions.Regex.Matches(kids, @"(\d+ 0) R")
+                .Cast<System.Text.RegularExpressions.Match>().Select(m => m.Groups[1].Value).ToArray();
+            string target = System.Text.RegularExpressions.Regex.Match(pdf, @"/S /GoTo\s*/D \[ (\d+ 0) R").Groups[1].Value;
+            Assert.Equal(4, pages.Length);
+            Assert.Equal(pages[3], target);
+        }
     }
 }

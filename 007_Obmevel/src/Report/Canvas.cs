@@ -461,9 +461,7 @@ namespace Obmevel.Report
 
 			public void StartHyperlink(int pageIndex, float x, float y)
 			{
-				// The page index is halved before it is passed on, so values from IGraphics
-				// callers differ from direct Canvas calls.
-				_canvas.StartHyperlink(pageIndex / 2, x, y);
+				_canvas.StartHyperlink(pageIndex, x, y);
 			}
 
 			public void EndHyperlink()
