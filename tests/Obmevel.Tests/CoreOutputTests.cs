@@ -126,5 +126,43 @@ namespace Obmevel.Tests
             using (var process = Process.Start(info))
                 Assert.Contains("Page size:       612 x 792 pts", process.StandardOutput.ReadToEnd());
         }
+
+        [Fact]
+        public void PathWithTwoOpenFiguresDrawsNoLineBetweenThem()
+        {
+            var path = new Obmevel.Graphics.Path();
+            path.MoveTo(10, 10);
+            path.LineTo(50, 10);
+            path.MoveTo(10, 50);
+            path.LineTo(50, 50);
+
+            // Replayed onto the printer's graphics (in points, 96 pixels to 72 points).
+            using (var bitmap = new System.Drawing.Bitmap(80, 80))
+            {
+                using (var native = System.Drawing.Graphics.FromImage(bitmap))
+                {
+                    native.Clear(System.Drawing.Color.White);
+                    var graphics = new Report.Printing.Graphics(native, new Obmevel.TTF.FontManager());
+                    graphics.Pen = new Obmevel.Graphics.Pen(Obmevel.Graphics.Colors.Black, 1);
+                    graphics.StartShape(Obmevel.Graphics.PaintMode.Stroke);
+                    path.Playback(graphics);
+                    graphics.EndShape();
+                }
+                Assert.True(bitmap.GetPixel(20, 13).R < 128);
+                Assert.Equal(255, bitmap.GetPixel(67, 40).R);
+            }
+
+            // Built as a System.Drawing path.
+            using (var bitmap = new System.Drawing.Bitmap(80, 80))
+            {
+                using (var native = System.Drawing.Graphics.FromImage(bitmap))
+                {
+                    native.Clear(System.Drawing.Color.White);
+                    native.DrawPath(System.Drawing.Pens.Black, (System.Drawing.Drawing2D.GraphicsPath)path.ToNative(Obmevel.Graphics.Native.Platform.GDIPlus));
+                }
+                Assert.True(bitmap.GetPixel(30, 10).R < 128);
+                Assert.Equal(255, bitmap.GetPixel(30, 30).R);
+            }
+        }
     }
 }

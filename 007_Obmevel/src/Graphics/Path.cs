@@ -168,7 +168,7 @@ public void ClosePath()
 
 /// <summary>
 /// Replays the commands onto the target. A LineTo or CurveTo with no open figure starts one at the
-/// current point, and ClosePath draws an explicit line back to the first MoveTo before closing.
+/// current point, and ClosePath draws an explicit line back to the figure's MoveTo before closing.
 /// </summary>
 internal void Playback(IGraphics graphics)
 {
@@ -183,15 +183,11 @@ internal void Playback(IGraphics graphics)
 		case CommandType.MoveTo:
 		{
 			MoveToCommand mt = (MoveToCommand)cmd;
-			// Only the first MoveTo of a figure sets the closing point. Later MoveTos just move
-			// the current point without starting a new figure.
-			if (!bHasPath)
-			{
-				x0 = mt.X;
-				y0 = mt.Y;
-				graphics.MoveTo(x0, y0);
-				bHasPath = true;
-			}
+			// Each MoveTo starts a new figure there, and ClosePath returns to it.
+			x0 = mt.X;
+			y0 = mt.Y;
+			graphics.MoveTo(x0, y0);
+			bHasPath = true;
 			xr = mt.X;
 			yr = mt.Y;
 		}
@@ -444,13 +440,10 @@ internal virtual object ToNative(Native.Platform platform)
 			case CommandType.MoveTo:
 			{
 				MoveToCommand mt = (MoveToCommand)cmd;
-				if (!bHasPath)
-				{
-					x0 = mt.X;
-					y0 = mt.Y;
-					gp.StartFigure();
-					bHasPath = true;
-				}
+				x0 = mt.X;
+				y0 = mt.Y;
+				gp.StartFigure();
+				bHasPath = true;
 				xr = mt.X;
 				yr = mt.Y;
 			}
