@@ -164,5 +164,21 @@ namespace Obmevel.Tests
                 Assert.Equal(255, bitmap.GetPixel(30, 30).R);
             }
         }
+
+        [Fact]
+        public void SystemDrawingPathKeepsItsFiguresInTheModel()
+        {
+            using (var native = new System.Drawing.Drawing2D.GraphicsPath(System.Drawing.Drawing2D.FillMode.Winding))
+            {
+                native.AddLines(new[] { new System.Drawing.PointF(0, 0), new System.Drawing.PointF(10, 0), new System.Drawing.PointF(10, 10) });
+                native.CloseFigure();
+                native.AddBezier(20, 0, 25, 5, 30, 5, 35, 0);
+
+                var path = new Obmevel.Wrappers.GDIPlus.Path(native);
+
+                // The path data as written into XPS.
+                Assert.Equal("F 1 M 0, 0 L 10, 0 10, 10 Z M 20, 0 C 25, 5 30, 5 35, 0", path.ToString());
+            }
+        }
     }
 }

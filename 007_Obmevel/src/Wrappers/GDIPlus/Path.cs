@@ -14,6 +14,29 @@ namespace Obmevel.Wrappers.GDIPlus
 				throw new ArgumentNullException("path");
 			}
 			_path = new WeakReference(path);
+
+			// The figures are copied into the model, from which the other platforms draw and the
+			// GDI+ path is rebuilt once the source is gone.
+			System.Drawing.PointF[] points = path.PointCount > 0 ? path.PathPoints : new System.Drawing.PointF[0];
+			byte[] types = path.PointCount > 0 ? path.PathTypes : new byte[0];
+			for (int i = 0; i < points.Length; i++) {
+				switch ((PathPointType)(types[i] & (byte)PathPointType.PathTypeMask)) {
+				case PathPointType.Start:
+					MoveTo(points[i].X, points[i].Y);
+					break;
+				case PathPointType.Line:
+					LineTo(points[i].X, points[i].Y);
+					break;
+				case PathPointType.Bezier:
+					CurveTo(points[i].X, points[i].Y, points[i + 1].X, points[i + 1].Y, points[i + 2].X, points[i + 2].Y);
+					i += 2;
+					break;
+				}
+				if ((types[i] & (byte)PathPointType.CloseSubpath) != 0) {
+					ClosePath();
+				}
+			}
+			Mode = path.FillMode == System.Drawing.Drawing2D.FillMode.Winding ? FillMode.Winding : FillMode.Alternate;
 		}
 
 		internal override object ToNative(Platform platform)
